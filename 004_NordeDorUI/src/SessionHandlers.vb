@@ -1,0 +1,300 @@
+Imports NordeDor.Common
+Imports NordeDor.ElviLio
+Imports PowerPointImport
+Imports NordeDor.Demonstration
+Imports System.IO.Path
+Imports System.IO.File
+Imports NordeDor.Communication
+Imports System.Threading
+Imports System.Net.Sockets
+Imports NordeDor.Audio
+Imports NordeDor.ElviLio.Enums
+Imports System.Drawing
+Imports System.Runtime.InteropServices
+Imports System.Drawing.Imaging
+Imports NordeDor.Interop
+Imports NordeDor.ElviLio.Client
+Imports NordeDor.ElviLio.Controls
+Imports mdiNORDEDOR.PopupControls
+Imports NordeDor.UI.SessionHandlers
+
+
+
+
+Partial Public Class SessionHandlers
+
+    ''' <summary>
+    ''' Used only to run BringMediaToFrontAsync through BeginInvoke.
+    ''' </summary>
+    Private Delegate Sub VoidMethodDelegate()
+
+    Private Shared asyncBringImageToFront As VoidMethodDelegate = AddressOf BringMediaToFrontAsync
+
+    ''' <summary>
+    ''' Returns True only when the start dialog closes with OK, or the offered join succeeds. Return
+    ''' Nothing in a Boolean function yields False.
+    ''' </summary>
+    Public Shared Function StartSession(ByVal mClassID As Guid, ByVal mClassName As String, ByVal mModerator As CUserType, ByVal mInSession As Boolean, ByVal mUsingMedia As Boolean) As Boolean
+#Region "Code Body"
+        Dim retValue As Boolean = False
+        If ServerCon.Srv.bVision = False Then
+            MessageBox.Show(My.Resources.MustHaveValidNordeDorVision, My.Resources.InvalidSession, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Return Nothing
+        End If
+
+        Cursor.Current = Cursors.WaitCursor
+        ' Only one session is allowed per client. retValue stays False, and the cursor is reset at
+        ' the end.
+        If ServerCon.InSession Then
+            MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.YouMayOnlyBeInOneSessionAtATime, My.Resources.Session, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Cursor.Current = Cursors.WaitCursor
+        ElseIf mInSession Then
+            Dim rValue As DialogResult = MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.SessionExistsJoin, My.Resources.Session, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            Cursor.Current = Cursors.WaitCursor
+            If rValue = DialogResult.Yes Then
+                retValue = JoinSession(mClassID, mClassName, mModerator, mInSession, False, mUsingMedia)
+            Else
+                retValue = False
+            End If
+        Else
+            ' bMonitor picks the monitor start dialog over the advanced one. A nonzero RetCode
+            ' means the dialog could not be prepared, so it is not shown and the result stays
+            ' False.
+            If ServerCon.Srv.bMonitor = True Then
+                Dim frmSt As New frmVisionMonitorStart2(mClassID, My.Resources.StartSession, False)
+                If frmSt.RetCode = 0 Then
+                    If frmSt.ShowDialog() = DialogResult.OK Then
+                        Cursor.Current = Cursors.Default
+                        retValue = True
+                    Else
+                        Cursor.Current = Cursors.Default
+                        retValue = False
+                    End If
+                Else
+                    ErrorHandling(frmSt.RetCode)
+                End If
+            Else
+                Dim frmS As New frmSessionAdvanced2(mClassID, My.Resources.StartSession, False)
+                If frmS.RetCode = 0 Then
+                    If frmS.ShowDialog() = DialogResult.OK Then
+                        Cursor.Current = Cursors.Default
+                        retValue = True
+                    Else
+                        Cursor.Current = Cursors.Default
+                        retValue = False
+                    End If
+                Else
+                    ErrorHandling(frmS.RetCode)
+                End If
+            End If
+        End If
+
+        Cursor.Current = Cursors.Default
+        ' BeginInvoke returns at once, with no callback. The media window is raised on another
+        ' thread after the 1.5 second pause in BringMediaToFrontAsync.
+        If retValue AndAlso ServerCon.InSession AndAlso ServerCon.SessionX.MediaActive Then
+            asyncBringImageToFront.BeginInvoke(Nothing, Nothing)
+        End If
+        Return retValue
+#End Region
+
+    End Function
+
+    ''' <summary>
+    ''' This notebook overload does not check whether this client is already in a session. It joins
+    ''' through Session_Join directly, skipping JoinSession's blocked and confirmation checks. Media
+    ''' is raised synchronously.
+    ''' </summary>
+    Public Shared Function StartSession(ByVal mClassID As Guid, ByVal mClassName As String, ByVal mModerator As CUserType, ByVal inSession As Boolean, ByVal nBook As NoteBook) As Boolean
+#Region "Code Body"
+        Dim retValue As Boolean = False
+        If ServerCon.Srv.bVision = False Then
+            MessageBox.Show(My.Resources.MustHaveValidNordeDorVision, My.Resources.InvalidSession, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Return Nothing
+        End If
+
+        Cursor.Current = Cursors.WaitCursor
+
+        If inSession Then
+            Dim rValue As DialogResult = MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.SessionExistsJoin, My.Resources.Session, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            If rValue = DialogResult.Yes Then
+                retValue = Session_Join(mClassID, mClassName, mModerator)
+            Else
+                retValue = False
+            End If
+        ElseIf ServerCon.Srv.bMonitor = True Then
+            Dim frmSt As New frmVisionMonitorStart2(mClassID, nBook, My.Resources.StartSession, False)
+            If frmSt.RetCode = 0 Then
+                If frmSt.ShowDialog() = DialogResult.OK Then
+                    retValue = True
+                Else
+                    retValue = False
+                End If
+            Else
+                ErrorHandling(frmSt.RetCode)
+            End If
+        Else
+            Dim frmS As New frmSessionAdvanced2(mClassID, nBook, My.Resources.StartSession, False)
+            If frmS.RetCode = 0 Then
+                If frmS.ShowDialog() = DialogResult.OK Then
+                    retValue = True
+                Else
+                    retValue = False
+                End If
+            Else
+                ErrorHandling(frmS.RetCode)
+            End If
+        End If
+
+        Cursor.Current = Cursors.Default
+        If retValue AndAlso ServerCon.InSession AndAlso ServerCon.SessionX.MediaActive Then
+            'attempt to bring the window to the front -- may not work but ensures that it is opened in front by default
+            ServerCon.SessionX.oSessionMedia.BringToFront()
+        End If
+
+        Return retValue
+#End Region
+
+    End Function
+
+    ''' <summary>
+    ''' Returns True only when a join dialog closes with OK, or a guest join succeeds. Any exception
+    ''' is logged and shown, and the result is False.
+    ''' </summary>
+    Public Shared Function JoinSession(ByVal mClassID As Guid, ByVal mClassName As String, ByVal mModerator As CUserType, ByVal mInSession As Boolean, ByVal isBlocked As Boolean, ByVal isUsingMedia As Boolean) As Boolean
+        Dim retValue As Boolean = False
+        Try
+            If isBlocked Then
+                MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.AccessToClassBlocked, NordeDor.ElviLio.Controls.Properties.Resources.Warning)
+                Cursor.Current = Cursors.WaitCursor
+                retValue = False
+                ' Exit Try jumps to the code after End Try, where retValue is still False.
+                Exit Try
+            End If
+
+            If ServerCon.InSession Then
+                MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.YouMayOnlyBeInOneSessionAtATime, My.Resources.Session, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Cursor.Current = Cursors.WaitCursor
+                retValue = False
+                Exit Try
+            End If
+
+            Dim av As ActiveView
+            Dim lRet As Integer = 0
+            Dim confirmedSession As Boolean = False
+            ' ActiveView reports its status through lRet, which must be 0 before it is used.
+            av = New ActiveView(lRet)
+            If lRet = 0 Then
+                confirmedSession = av.GetClassSession(mClassID)
+                ' The caller's isUsingMedia is replaced by the server's value for the class.
+                isUsingMedia = av.GetClassUsingMedia(mClassID)
+                If confirmedSession = False Then
+                    MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.SorryClassNoLonger, NordeDor.ElviLio.Controls.Properties.Resources.Warning, MessageBoxButtons.OK)
+                    retValue = False
+                ' Do we have a moderator?
+                ElseIf Not (mModerator = CUserType.GUEST) Then
+                    If (ServerCon.Srv.bMonitor = True) Then
+                        Dim frmSt As New frmVisionMonitorStart2(mClassID, My.Resources.Resources.JoinSession, isUsingMedia)
+                        If frmSt.RetCode = 0 Then
+                            If frmSt.ShowDialog() = DialogResult.OK Then
+                                Cursor.Current = Cursors.Default
+                                retValue = True
+                            Else
+                                Cursor.Current = Cursors.Default
+                                retValue = False
+                            End If
+                        Else
+                            ErrorHandling(frmSt.RetCode)
+                            retValue = False
+                        End If
+                    Else
+                        Dim frmS As New frmSessionAdvanced2(mClassID, My.Resources.JoinSession, isUsingMedia)
+                        If frmS.RetCode = 0 Then
+                            If frmS.ShowDialog() = DialogResult.OK Then
+                                Cursor.Current = Cursors.Default
+                                retValue = True
+                            Else
+                                Cursor.Current = Cursors.Default
+                                retValue = False
+                            End If
+                        Else
+                            ErrorHandling(frmS.RetCode)
+                            retValue = False
+                        End If
+                    End If
+                Else
+                    OnTaskListener.StartListening()
+                    retValue = Session_Join(mClassID, mClassName, mModerator)
+                End If
+            Else
+                ErrorHandling(lRet)
+                Return False
+            End If
+        Catch ex As Exception
+            Log.WriteException(ex)
+            MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.ErrorOccuredJoingSession & ex.Message, My.Resources.JoinSession)
+            retValue = False
+        End Try
+
+        Cursor.Current = Cursors.Default
+        If retValue AndAlso ServerCon.InSession Then
+            ' Only non-guests get the answer-management image changed.
+            If Not mModerator = CUserType.GUEST Then
+                CType(mdiNORDEDOR.Instance, mdiNORDEDOR).bAnswerManagement.ImageIndex = 3
+            End If
+            If ServerCon.SessionX.MediaActive Then
+                ServerCon.SessionX.oSessionMedia.BringToFront()
+            End If
+
+
+        End If
+        Return retValue
+    End Function
+
+    ''' <summary>
+    ''' Session documents are named after the class. Other documents get a numbered notebook name
+    ''' from DocIndex. ServerCon.SessionX must be set, because the last line writes to it even when
+    ''' isSession is False.
+    ''' </summary>
+    Public Shared Sub BuildDocument(ClassName As String, mClassID As Guid, ClassUserType As CUserType, isSession As Boolean)
+        Cursor.Current = Cursors.WaitCursor
+
+        Dim d As New frmDocument(If(isSession, Client.GlobalHelpers.DefaultClassName(ClassName), String.Format(My.Resources.NotebookWithFormat, mdiNORDEDOR.DocIndex)), mClassID, ClassName, ClassUserType, isSession)
+        d.MyFilmStrip.SetContextMenuSessionState(isSession, Not (ClassUserType = CUserType.GUEST))
+        Try
+            ' Prepared notes are loaded only for a moderator's session document. A failure is
+            ' logged and shown, but the document is still kept.
+            If isSession And ClassUserType = CUserType.MODERATOR And (Not (mdiNORDEDOR.nbPreparedNotes Is Nothing)) Then d.SetPreparedNotebook(mdiNORDEDOR.nbPreparedNotes)
+        Catch ex As Exception
+            Log.WriteException(ex)
+            MessageBox.Show(My.Resources.ErrorCreatingPrepareNotesFilm, My.Resources.ErrorMsg, MessageBoxButtons.OK)
+        End Try
+        CType(mdiNORDEDOR.Instance, mdiNORDEDOR).Activate()
+        Cursor.Current = Cursors.Default
+        ServerCon.SessionX.bSesDocCreated = True
+    End Sub
+
+
+    ''' <summary>
+    ''' Code 900000102 and communication errors force the client offline. Any other code is logged
+    ''' and shown as an error message.
+    ''' </summary>
+    Private Shared Sub ErrorHandling(ByVal RetCode As Integer)
+#Region "Item Condition Code"
+        If RetCode = 900000102 Then
+            CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ForcedOffline(RetCode)
+        ElseIf Errors.IsCommunicationError(RetCode) Then
+            CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ForcedOffline(RetCode)
+        Else
+            Log.WriteError(Errors.getMessage(RetCode))
+            MessageBox.Show(Errors.getMessage(RetCode), My.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End If
+#End Region
+    End Sub
+
+    Private Shared Sub BringMediaToFrontAsync()
+        Threading.Thread.Sleep(1500)
+        ServerCon.SessionX.oSessionMedia.BringToFront()
+    End Sub
+
+End Class

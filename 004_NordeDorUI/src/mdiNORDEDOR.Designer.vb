@@ -1,0 +1,64 @@
+Partial Class mdiNORDEDOR
+    Inherits DevComponents.DotNetBar.Office2007RibbonForm
+
+    Friend WithEvents bOlive As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bMaroon As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bGray As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bSilver As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bWhite As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bSeaGreen As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bSaddleBrown As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bOrange As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bGold As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bEraser As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bModeratorEraser As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bParticipantEraser As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bHighlighter As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bYellowHighlight As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bAquaHighlight As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bLimeHighlight As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bFuchsiaHighlight As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bTextMode As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bSelection As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents rbClipboard As DevComponents.DotNetBar.RibbonBar
+    Friend WithEvents bPaste As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bCut As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bCopy As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bColor As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents rbInteraction As DevComponents.DotNetBar.RibbonBar
+    Friend WithEvents bMCAnswers As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bAnswerManagement As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bDelete As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents icShapes1 As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents icShapes2 As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents icShowResizeHelper As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents icShapesContainersContainer As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents icShapesInsertResizeHelper As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents icShapesInsertResizeHelper2 As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents icShapesInsertResizeHelper3 As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents icInteractionSessionResizeHelper As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents icInteractionSessionResizeHelper2 As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents icInteractionSessionResizeHelper3 As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents icInteractionHomeResizeHelper As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents icInteractionHomeResizeHelper2 As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents icInteractionHomeResizeHelper3 As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents icMonitorResizeHelper As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents icMonitorResizeHelper2 As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents icPanelActions As DevComponents.DotNetBar.ItemContainer
+    Friend WithEvents rbShow As DevComponents.DotNetBar.RibbonBar
+    Friend WithEvents bDemonstration As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents btnViewScreenHome As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bPartControl As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bPartControlHome As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bWorkgroup As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents mnuClock As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents rpMonitor As DevComponents.DotNetBar.RibbonPanel
+    Friend WithEvents rtabMonitor As DevComponents.DotNetBar.RibbonTabItem
+    Friend WithEvents rbMonitor As DevComponents.DotNetBar.RibbonBar
+    Friend WithEvents rbMonitorHome As DevComponents.DotNetBar.RibbonBar
+    Friend WithEvents bAttentionHome As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents bAppBlockingHome As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents rpView As DevComponents.DotNetBar.RibbonPanel
+    Friend WithEvents rbScreen As DevComponents.DotNetBar.RibbonBar
+
+End Class

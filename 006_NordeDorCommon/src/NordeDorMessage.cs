@@ -1,0 +1,8 @@
+using System.CodeDom.Compiler;
+
+namespace NordeDor.Common
+{
+    /// <remarks/>
+    [GeneratedCodeAttribute("wsdl", "2.0.50727.42")]
+    public delegate void NordeDorMessageCompletedEventHandler(object sender, NordeDorMessageCompletedEventArgs e);
+}

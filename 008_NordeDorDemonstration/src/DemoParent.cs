@@ -1,0 +1,11 @@
+namespace NordeDor.Demonstration
+{
+		/// <summary>
+		/// Records whether a demonstration was started from the vision or the monitor feature.
+		/// </summary>
+		public enum DemoParent
+		{
+			VISION,
+			MONITOR
+		}
+}

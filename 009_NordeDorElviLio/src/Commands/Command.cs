@@ -1,0 +1,42 @@
+namespace NordeDor.ElviLio.Commands
+{
+    using System.IO.Compression;
+    using System.IO.Pipes;
+    using System.Windows.Forms;
+
+    using NordeDor.Admin.Common;
+    using NordeDor.Admin.Common.Security;
+    using NordeDor.Admin.Common.Sessions;
+    using NordeDor.Common.Security;
+    using NordeDor.Common;
+    using NordeDor.ElviLio.Client;
+    using NordeDor.Common.Chat;
+    using NordeDor.Common.Controls;
+
+    using DScrollType = NordeDor.ElviLio.Client.DScrollType;
+    using NordeDor.ElviLio.Controls;
+
+
+   public delegate void AddedEventHandler();
+
+    /// <summary>
+    /// Defines whether the command is a start, stop command,
+    /// or request to start/stop
+    /// </summary>    
+
+    public enum CmdType : byte { Start, Stop, RequestToStart, Resize }
+
+    /// <summary>
+    /// Byte-sized send scopes: all, moderators, a target, or no send.
+    /// </summary>
+    public enum SCode : byte {All, Mods, Target,NoSend}
+    /// <summary>
+    /// Byte-sized kinds of update.
+    /// </summary>
+    public enum UpdateType : byte { AvailableStatuses, JoiningClass, LeavingClass, UserUpdate, ModClear,OnTask}
+
+    /// <summary>
+    /// Byte-sized answer kinds.
+    /// </summary>
+    public enum AnsType : byte { Request, Response, Push }
+}

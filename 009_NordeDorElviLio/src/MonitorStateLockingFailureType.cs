@@ -1,0 +1,12 @@
+namespace NordeDor.ElviLio
+{
+    /// <summary>
+    /// Kinds of monitor state locking failure.
+    /// </summary>
+    public enum MonitorStateLockingFailureType
+    {
+        DKINTERACTION,
+        WINPROCESS,
+        FENVORIA
+    }
+}

@@ -1,0 +1,115 @@
+using System;
+using System.Runtime.InteropServices;
+
+namespace NordeDor.Monitor.Util
+{
+    /// <summary>
+    /// Injects synthetic keyboard input through SendInput; each method throws when no input event
+    /// was inserted.
+    /// </summary>
+    public class KeySender
+    {
+        [DllImport("user32.dll", SetLastError = true)]
+        private static extern uint SendInput(uint numberOfInputs, INPUT[] inputs, int sizeOfInputStructure);
+
+        /// <summary>
+        /// Down then up in one SendInput call so the pair is not interleaved with other input.
+        /// </summary>
+        public static void SendKeyPress(KeyCode keyCode)
+        {
+            INPUT inputDown = new INPUT()
+            {
+                Type = (uint)InputType.Keyboard,
+                Data = new MOUSEKEYBDHARDWAREINPUT()
+                {
+                    Keyboard = new KEYBDINPUT()
+                    {
+                        Vk = (ushort)keyCode,
+                        Scan = 0,
+                        Flags = 0,
+                        Time = 0,
+                        ExtraInfo = IntPtr.Zero,
+                    }
+                }
+            };
+
+            INPUT inputUp = new INPUT()
+            {
+                Type = (uint)InputType.Keyboard,
+                Data = new MOUSEKEYBDHARDWAREINPUT()
+                {
+                    Keyboard = new KEYBDINPUT()
+                    {
+                        Vk = (ushort)keyCode,
+                        Scan = 0,
+                        Flags = (uint)(KeyEvent.KeyUp),
+                        Time = 0,
+                        ExtraInfo = IntPtr.Zero,
+                    }
+                }
+            };
+
+            INPUT[] inputs = new INPUT[] { inputDown, inputUp };
+            // The struct size must match the native INPUT layout or SendInput rejects the call and
+            // returns zero.
+            int result = (int)SendInput(2, inputs, Marshal.SizeOf(typeof(INPUT)));
+            if (result == 0)
+                throw new Exception();
+        }
+
+        /// <summary>
+        /// Leaves the key held until SendKeyUp is sent for the same code.
+        /// </summary>
+        public static void SendKeyDown(KeyCode keyCode)
+        {
+            INPUT inputDown = new INPUT()
+            {
+                Type = (uint)InputType.Keyboard,
+                Data = new MOUSEKEYBDHARDWAREINPUT()
+                {
+                    Keyboard = new KEYBDINPUT()
+                    {
+                        Vk = (ushort)keyCode,
+                        Scan = 0,
+                        Flags = 0,
+                        Time = 0,
+                        ExtraInfo = IntPtr.Zero,
+                    }
+                }
+            };
+
+            INPUT[] inputs = new INPUT[] { inputDown };
+            int result = (int)SendInput(1, inputs, Marshal.SizeOf(typeof(INPUT)));
+            if (result == 0)
+                throw new Exception();
+        }
+
+        /// <summary>
+        /// Releases a key pressed with SendKeyDown.
+        /// </summary>
+        public static void SendKeyUp(KeyCode keyCode)
+        {
+            INPUT inputUp = new INPUT()
+            {
+                Type = (uint)InputType.Keyboard,
+                Data = new MOUSEKEYBDHARDWAREINPUT()
+                {
+                    Keyboard = new KEYBDINPUT()
+                    {
+                        Vk = (ushort)keyCode,
+                        Scan = 0,
+                        Flags = (uint)(KeyEvent.KeyUp),
+                        Time = 0,
+                        ExtraInfo = IntPtr.Zero,
+                    }
+                }
+            };
+
+            INPUT[] inputs = new INPUT[] { inputUp };
+            int result = (int)SendInput(1, inputs, Marshal.SizeOf(typeof(INPUT)));
+            if (result == 0)
+                throw new Exception();
+        }
+
+    }
+}

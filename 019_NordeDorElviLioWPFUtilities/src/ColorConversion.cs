@@ -1,0 +1,89 @@
+using System;
+using System.Drawing;
+using System.Windows.Media;
+
+namespace NordeDor.ElviLio.WPFUtilities
+{
+    public class ColorConversion
+    {
+
+        /// <summary>
+        /// Known colours go by name so the named WPF colour comes back; any other colour is copied
+        /// channel by channel, alpha included.
+        /// </summary>
+        public static global::System.Windows.Media.Color ConvertFromDrawingColor(global::System.Drawing.Color colorIn)
+        {
+
+            if (colorIn.IsKnownColor)
+                return (global::System.Windows.Media.Color)global::System.Windows.Media.ColorConverter.ConvertFromString(colorIn.ToKnownColor().ToString());
+            else
+                return new global::System.Windows.Media.Color()
+                {
+                    A = colorIn.A,
+                    R = colorIn.R,
+                    G = colorIn.G,
+                    B = colorIn.B
+                };        
+        }
+
+        /// <summary>
+        /// The twenty listed colours come back as named System.Drawing colours, so IsKnownColor
+        /// holds for them; every other value is rebuilt from its ARGB channels.
+        /// </summary>
+        public static global::System.Drawing.Color ConvertFromMediaColor(global::System.Windows.Media.Color colorIn)
+        {
+            global::System.Drawing.Color realColor;
+            global::System.Windows.Media.Color colorcheck = colorIn;
+
+            // Equals compares the channel values, so a colour equal to Colors.Black maps to
+            // "Black" no matter how it was made.
+            if (colorcheck.Equals(Colors.Black))
+                realColor = global::System.Drawing.Color.FromName("Black");
+            else if (colorcheck.Equals(Colors.Navy))
+                realColor = global::System.Drawing.Color.FromName("Navy");
+            else if (colorcheck.Equals(Colors.Green))
+                realColor = global::System.Drawing.Color.FromName("Green");
+            else if (colorcheck.Equals(Colors.SeaGreen))
+                realColor = global::System.Drawing.Color.FromName("SeaGreen");
+            else if (colorcheck.Equals(Colors.Maroon))
+                realColor = global::System.Drawing.Color.FromName("Maroon");
+            else if (colorcheck.Equals(Colors.Gray))
+                realColor = global::System.Drawing.Color.FromName("Gray");
+            else if (colorcheck.Equals(Colors.Blue))
+                realColor = global::System.Drawing.Color.FromName("Blue");
+            else if (colorcheck.Equals(Colors.Lime))
+                realColor = global::System.Drawing.Color.FromName("Lime");
+            else if (colorcheck.Equals(Colors.SaddleBrown))
+                realColor = global::System.Drawing.Color.FromName("SaddleBrown");
+            else if (colorcheck.Equals(Colors.Red))
+                realColor = global::System.Drawing.Color.FromName("Red");
+            else if (colorcheck.Equals(Colors.Silver))
+                realColor = global::System.Drawing.Color.FromName("Silver");
+            else if (colorcheck.Equals(Colors.Teal))
+                realColor = global::System.Drawing.Color.FromName("Teal");
+            else if (colorcheck.Equals(Colors.Olive))
+                realColor = global::System.Drawing.Color.FromName("Olive");
+            else if (colorcheck.Equals(Colors.Orange))
+                realColor = global::System.Drawing.Color.FromName("Orange");
+            else if (colorcheck.Equals(Colors.Fuchsia))
+                realColor = global::System.Drawing.Color.FromName("Fuchsia");
+            else if (colorcheck.Equals(Colors.White))
+                realColor = global::System.Drawing.Color.FromName("White");
+            else if (colorcheck.Equals(Colors.Aqua))
+                realColor = global::System.Drawing.Color.FromName("Aqua");
+            else if (colorcheck.Equals(Colors.Yellow))
+                realColor = global::System.Drawing.Color.FromName("Yellow");
+            else if (colorcheck.Equals(Colors.Gold))
+                realColor = global::System.Drawing.Color.FromName("Gold");
+            else if (colorcheck.Equals(Colors.Purple))
+                realColor = global::System.Drawing.Color.FromName("Purple");
+            else
+            realColor = global::System.Drawing.Color.FromArgb(colorIn.A, colorIn.R, colorIn.G, colorIn.B);
+            
+            return realColor;        
+
+        }
+
+
+    }
+}

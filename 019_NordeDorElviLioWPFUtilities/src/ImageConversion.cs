@@ -1,0 +1,37 @@
+using System.Windows.Media.Imaging;
+using System.Drawing.Imaging;
+using System.IO;
+using System.Windows.Media;
+using System.Windows;
+using System.Windows.Controls;
+
+namespace NordeDor.ElviLio.WPFUtilities
+{
+    public class ImageConversion
+    {
+        /// <summary>
+        /// Goes through PNG in memory so transparency survives the conversion to System.Drawing.
+        /// </summary>
+        public static System.Drawing.Image ConvertFromBitmapSource(BitmapSource b)
+        {
+            System.Drawing.Image theImage = null;
+
+            using (MemoryStream ms = new MemoryStream())
+            {
+                BitmapEncoder TestEncoder = new PngBitmapEncoder();
+
+                BitmapFrame myBitmapFrame = BitmapFrame.Create(b);
+                TestEncoder.Frames.Add(myBitmapFrame);
+                TestEncoder.Save(ms);
+                ms.Flush();
+
+                // GDI+ keeps reading a Bitmap's stream after construction, and this stream is
+                // disposed when the using block ends.
+                theImage = new System.Drawing.Bitmap(ms);
+            }
+
+            return theImage;
+        }
+
+    }
+}
