@@ -1499,6 +1499,25 @@ namespace NordeDor.Common
 		/// </summary>
 		public const int ERR_UPDATE_BLOCK_AERO_PREVIEW = 980000050;
 
+		#region Notebook and image loader codes
+		// Names the notebook and image loaders use, pointed at the codes above where one has the
+		// same meaning; the two without one get their own numbers.
+		public const int DK_ERR_NONE = SUCCESS;
+		public const int DK_ERR_INCOMPATIBLE = WARN_NOTEBOOK_INCOMPATIBLE;
+		public const int DK_ERR_ALLOC = ERR_NORDEDOR_LOAD_OUT_OF_MEMORY;
+		public const int DK_ERR_NBFILE_EMPTY = ERR_NOREAD_NOTEBOOKDATA;
+		public const int DK_ERR_NOTFOUND = ERR_DIMAGE_NOT_FOUND;
+		public const int DK_ERR_FILE_NOT_FOUND = ERR_NO_IMAGE;
+		public const int DK_ERR_PRIMARY_KEY = ERR_DATA_SAVEIMG_PK_VIOLATION;
+		public const int IMG_SERVER_FILE_NOT_FOUND = ERR_NO_IMAGE;
+		public const int IMG_SAVE_TO_SERVER_FAIL = ERR_SERVER_SAVEIMAGE;
+		public const int NET_SERVERCONNECTION_DIED = ERR_WEB_CONNECTION_CLOSED;
+		/// <summary>A local file (an image file on this machine) is missing.</summary>
+		public const int FILE_NOT_FOUND = 900000600;
+		/// <summary>No server connection object exists (not signed on).</summary>
+		public const int DK_ERR_BADCLASS = 900000601;
+		#endregion
+
 		/// <summary>
 		/// True for 800000000 through 899999999, bounds included. The lower bound follows
 		/// WARN_INVALID_NORDEDOR_SERVER; the upper bound is a literal, so changing that constant
