@@ -6,7 +6,7 @@ dotnet build NordeDor.sln -c Debug -nologo -v:q -clp:ErrorsOnly
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 export MONO_IOMAP=all
 status=0
-for t in tests/*/bin/Debug/net48/NordeDor*.Tests.dll; do
+for t in tests/*/bin/Debug/NordeDor*.Tests.dll; do
   xvfb-run -a mono "$runner" "$t" -noshadow -parallel none || status=1
 done
 exit $status
