@@ -1,11 +1,14 @@
 namespace NordeDor.Demonstration
 {
 		/// <summary>
-		/// Records whether a demonstration was started from the vision or the monitor feature.
+		/// Records which feature a demonstration belongs to: the vision feature, the monitor
+		/// broadcast, the real-time screen view of a student (Receiver) or a class session.
 		/// </summary>
 		public enum DemoParent
 		{
 			VISION,
-			MONITOR
+			Monitor,
+			Receiver,
+			NordeDor
 		}
 }
