@@ -30,7 +30,17 @@ namespace WinOSServices.Applications
 
             foreach (IntPtr hwnd in windows)
             {
-                AppWindow app = CreateApp(hwnd);
+                AppWindow app = null;
+                try
+                {
+                    app = CreateApp(hwnd);
+                }
+                catch (Exception ex)
+                {
+                    // A window whose process can't be read is skipped.
+                    Log.WriteFormatted("AppWindowIterator", "Could not read the app of window " + hwnd);
+                    Log.WriteException(ex);
+                }
                 if (app != null)
                     action(app);
             }
