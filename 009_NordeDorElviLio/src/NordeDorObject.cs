@@ -12,6 +12,116 @@ namespace NordeDor.ElviLio
     using NordeDor.Common.Security;
     using NordeDor.Common;
     using System.Runtime.Serialization.Formatters.Binary;
+    using System;
+    using System.IO;
+    using System.IO.Compression;
+    using System.Text;
+    using System.Xml;
+    using System.Xml.Serialization;
+
+    /// <summary>
+    /// Base of everything a notebook or a session carries (pages, graphics, commands, print
+    /// settings). The XML form comes from the XmlSerializer attributes of each class; Load reads
+    /// it back into args.theType and Serialize writes it. A notebook file is written gzip
+    /// compressed; NoteBook reads compressed and plain files.
+    /// </summary>
+    [Serializable]
+    public abstract class NordeDorObject
+    {
+        private NordeDorType m_MyType;
+
+        /// <summary>
+        /// What the object is; each class sets it in its constructors, so it is not written.
+        /// </summary>
+        [XmlIgnore]
+        public NordeDorType MyType
+        {
+            get { return m_MyType; }
+            set { m_MyType = value; }
+        }
+
+        /// <summary>
+        /// Reads an object of args.theType from args.Data (LoadString/SDLoadServer: XML text;
+        /// SDLoadFile: a file path) or from args.DataStream (LoadStream). Unknown elements and
+        /// attributes are skipped. On failure it returns null, with args.retCode and args.Message
+        /// telling why.
+        /// </summary>
+        public static NordeDorObject Load(NordeDorLoadArgs args)
+        {
+            args.retCode = Errors.DK_ERR_NONE;
+            try
+            {
+                XmlSerializer ser = new XmlSerializer(args.theType);
+                switch (args.Type)
+                {
+                    case NordeDorArgType.LoadString:
+                    case NordeDorArgType.SDLoadServer:
+                        using (StringReader reader = new StringReader(args.Data))
+                        {
+                            return (NordeDorObject)ser.Deserialize(reader);
+                        }
+                    case NordeDorArgType.LoadStream:
+                        return (NordeDorObject)ser.Deserialize(args.DataStream);
+                    case NordeDorArgType.SDLoadFile:
+                        using (FileStream fs = File.OpenRead(args.Data))
+                        {
+                            return (NordeDorObject)ser.Deserialize(fs);
+                        }
+                }
+                args.retCode = Errors.DK_ERR_BADCLASS;
+            }
+            catch (FileNotFoundException ex)
+            {
+                args.retCode = Errors.DK_ERR_FILE_NOT_FOUND;
+                args.Message = ex.Message;
+            }
+            catch (Exception ex)
+            {
+                Log.WriteException(ex);
+                args.retCode = ex is OutOfMemoryException || ex.InnerException is OutOfMemoryException ? Errors.DK_ERR_ALLOC : Errors.DK_ERR_INCOMPATIBLE;
+                args.Message = ex.Message;
+            }
+            return null;
+        }
+
+        /// <summary>
+        /// Writes this object as XML: into args.Data (SerializeString, no declaration) or to the
+        /// file path in args.Data (SerializeFile). Returns DK_ERR_NONE or the failure code.
+        /// </summary>
+        public int Serialize(NordeDorSerializeArgs args)
+        {
+            try
+            {
+                XmlSerializer ser = new XmlSerializer(GetType());
+                XmlSerializerNamespaces ns = new XmlSerializerNamespaces();
+                ns.Add(string.Empty, string.Empty);
+                switch (args.Type)
+                {
+                    case NordeDorArgType.SerializeString:
+                        StringBuilder sb = new StringBuilder();
+                        using (XmlWriter writer = XmlWriter.Create(sb, new XmlWriterSettings { OmitXmlDeclaration = true }))
+                        {
+                            ser.Serialize(writer, this, ns);
+                        }
+                        args.Data = sb.ToString();
+                        return Errors.DK_ERR_NONE;
+                    case NordeDorArgType.SerializeFile:
+                        using (FileStream fs = File.Create(args.Data))
+                        using (Stream target = MyType == NordeDorType.NoteBook ? (Stream)new GZipStream(fs, CompressionMode.Compress) : fs)
+                        {
+                            ser.Serialize(target, this, ns);
+                        }
+                        return Errors.DK_ERR_NONE;
+                }
+                return Errors.DK_ERR_BADCLASS;
+            }
+            catch (Exception ex)
+            {
+                Log.WriteException(ex);
+                return ex is OutOfMemoryException || ex.InnerException is OutOfMemoryException ? Errors.DK_ERR_ALLOC : Errors.DK_ERR_INCOMPATIBLE;
+            }
+        }
+    }
 
     /// <summary>
     /// The numeric values are explicit and have gaps. Existing numbers should be kept as they are,

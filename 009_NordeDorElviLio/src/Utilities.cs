@@ -699,7 +699,7 @@ namespace NordeDor.ElviLio
                     PicHeight = Convert.ToInt32((PicWidth * Source.Height) / Source.Width);
                 }
                 Bitmap Dest = new Bitmap(PicWidth, PicHeight);
-                Graphics gra = Graphics.FromImage(Dest);
+                System.Drawing.Graphics gra = System.Drawing.Graphics.FromImage(Dest);
                 gra.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.HighQualityBicubic;                
                 gra.DrawImage(Source, new Rectangle(0, 0, PicWidth, PicHeight));
                 return Dest;

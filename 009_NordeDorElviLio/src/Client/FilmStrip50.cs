@@ -914,7 +914,7 @@ namespace NordeDor.ElviLio.Client
                             // A location with no file draws as a blank white thumbnail at the
                             // current size.
                             tmpBitmap = new Bitmap(this.imgWidth, this.imgHeight);
-                            using (Graphics g = Graphics.FromImage(tmpBitmap))
+                            using (System.Drawing.Graphics g = System.Drawing.Graphics.FromImage(tmpBitmap))
                             {
                                 g.FillRectangle(Brushes.White, new RectangleF(0, 0, imgWidth, imgHeight));
                             }
@@ -928,7 +928,7 @@ namespace NordeDor.ElviLio.Client
                             tmp.DrawingRect = new Rectangle(this.imgStart, this.MARGIN, this.imgWidth, this.imgHeight);
 
                         ImageList[i] = tmp;
-                        using (Graphics countG = Graphics.FromImage(bgImage))
+                        using (System.Drawing.Graphics countG = System.Drawing.Graphics.FromImage(bgImage))
                         {
                             countG.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias;
                             #region CurrentPanelEmphasis

@@ -1,7 +1,6 @@
 using System;
 using System.Drawing;
 using System.Windows.Forms;
-using NordeDor.ElviLio.Common.Logging;
 
 using NordeDor.ElviLio.Properties;
 

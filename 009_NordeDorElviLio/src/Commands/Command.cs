@@ -29,11 +29,24 @@ namespace NordeDor.ElviLio.Commands
     /// <summary>
     /// Byte-sized send scopes: all, moderators, a target, or no send.
     /// </summary>
-    public enum SCode : byte {All, Mods, Target,NoSend}
+    public enum SCode : byte
+    {
+        All, Mods, Target, NoSend,
+        // Other names of the same codes: chat type choices (None is the "disabled" entry,
+        // Coordinators the monitor's "chat off" entry) and the codes of status lines, which are
+        // never sent.
+        ToAll = All, Moderator = Mods, ToModerator = Mods, Participant = Target, None = Target,
+        StatusMessage = NoSend, Coordinators = NoSend
+    }
     /// <summary>
     /// Byte-sized kinds of update.
     /// </summary>
-    public enum UpdateType : byte { AvailableStatuses, JoiningClass, LeavingClass, UserUpdate, ModClear,OnTask}
+    public enum UpdateType : byte
+    {
+        AvailableStatuses, JoiningClass, LeavingClass, UserUpdate, ModClear,OnTask,
+        // The class status view reads the available-status update under this name.
+        ClassStatus = AvailableStatuses
+    }
 
     /// <summary>
     /// Byte-sized answer kinds.

@@ -13,7 +13,7 @@ using System.ComponentModel;
 
 namespace NordeDor.ElviLio.Controls
 {
-    public class FileManager2 : System.Windows.Forms.UserControl
+    public partial class FileManager2 : System.Windows.Forms.UserControl
     {
         #region PInvoke declarations
 

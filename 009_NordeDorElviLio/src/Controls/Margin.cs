@@ -63,7 +63,7 @@ namespace NordeDor.ElviLio.Controls
         [XmlArrayItem(typeof(NordeDor.ElviLio.Graphics.Image), ElementName = "IMG")]
         [XmlArrayItem(typeof(Line), ElementName = "LINE")]
         [XmlArrayItem(typeof(Link), ElementName = "LINK")]
-        [XmlArrayItem(typeof(Pen), ElementName = "PEN")]
+        [XmlArrayItem(typeof(NordeDor.ElviLio.Graphics.Pen), ElementName = "PEN")]
         [XmlArrayItem(typeof(PageNav), ElementName = "PGNAV")]
         [XmlArrayItem(typeof(NordeDor.ElviLio.Graphics.Rectangle), ElementName = "RECT")]
         [XmlArrayItem(typeof(DelObj), ElementName = "DEOB")]

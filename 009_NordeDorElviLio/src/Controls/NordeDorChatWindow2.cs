@@ -319,7 +319,7 @@ namespace NordeDor.ElviLio.Controls
                 // DPI change is not picked up. CreateGraphics creates the window handle if needed.
                 if (m_CurrentDPI == 0)
                 {
-                    Graphics g = this.CreateGraphics();
+                    System.Drawing.Graphics g = this.CreateGraphics();
                     m_CurrentDPI = g.DpiX;
                     g.Dispose();
                 }

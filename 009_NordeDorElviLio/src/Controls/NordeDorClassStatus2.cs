@@ -1097,7 +1097,7 @@ namespace NordeDor.ElviLio.Controls
                 if (m_CurrentDPI == 0)
                 {
                     // Get CurrentGraphics to determine DPI
-                    Graphics newGraphics = this.CreateGraphics();
+                    System.Drawing.Graphics newGraphics = this.CreateGraphics();
                     m_CurrentDPI = newGraphics.DpiX;
                     newGraphics.Dispose();
                 }
@@ -1516,7 +1516,7 @@ namespace NordeDor.ElviLio.Controls
                 if (allUsers.Count > 0)
                 {
                     Bitmap bm = new Bitmap(picPie.Width, picPie.Height);
-                    Graphics g = Graphics.FromImage((Image)bm);
+                    System.Drawing.Graphics g = System.Drawing.Graphics.FromImage((Image)bm);
                     g.InterpolationMode = InterpolationMode.HighQualityBicubic;
                     g.SmoothingMode = SmoothingMode.AntiAlias;
                     float[] percentages = GetPercentages();

@@ -34,7 +34,7 @@ namespace NordeDor.ElviLio.Controls
 			if (e.Index > -1)
 			{
 				string strText = ((NordeDorComboItem)this.Items[e.Index]).Text;
-				Graphics g = this.CreateGraphics();
+				System.Drawing.Graphics g = this.CreateGraphics();
 				e.ItemHeight = (int)g.MeasureString(strText, new Font(strText, 10)).Height;
 				int iTestWidth = 0;
 				iTestWidth = (int)g.MeasureString(strText, new Font(strText, 10)).Width;

@@ -804,7 +804,7 @@ namespace NordeDor.ElviLio.Controls
             float scale = 1f;
             try
             {
-                Graphics g = Graphics.FromHwnd(this.Handle);
+                System.Drawing.Graphics g = System.Drawing.Graphics.FromHwnd(this.Handle);
                 dpi = (int)g.DpiX;
                 if (dpi > 96)
                 {

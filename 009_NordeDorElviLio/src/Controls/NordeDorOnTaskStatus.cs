@@ -534,7 +534,7 @@ namespace NordeDor.ElviLio.Controls {
                     otamPicBox.Width = otamPicBox.Location.X + (userList.Location.X - 16);
                 }
                 var chart = new Bitmap(otamPicBox.Width, otamPicBox.Height);
-                using (var g = Graphics.FromImage(chart)) {
+                using (var g = System.Drawing.Graphics.FromImage(chart)) {
 
                     g.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.HighQualityBicubic;
                     g.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias;

@@ -870,7 +870,7 @@ namespace NordeDor.ElviLio.Controls
         /// name shares the first text line and adds no height. An empty list gives 0 pages. Short
         /// names are measured, as in DrawChatItem.
         /// </summary>
-        public int calculatePages(Graphics grfx, Rectangle pageSize)
+        public int calculatePages(System.Drawing.Graphics grfx, Rectangle pageSize)
         {
             int num = 0;
             int num2 = 0;
@@ -974,7 +974,7 @@ namespace NordeDor.ElviLio.Controls
         /// needed. The caller keeps the three ref values between pages, starting them at 0, false
         /// and 0. DrawChatItem moves the top of printArea down as each chat is drawn.
         /// </summary>
-        public bool PrintChatList(Graphics e, Rectangle printArea, string UserName, ref int currentChatIndex, ref bool currentChatIsSplit, ref int currentChatNextLine)
+        public bool PrintChatList(System.Drawing.Graphics e, Rectangle printArea, string UserName, ref int currentChatIndex, ref bool currentChatIsSplit, ref int currentChatNextLine)
         {
             int nextLine = 0;
             bool isSplit = false;
@@ -1038,7 +1038,7 @@ namespace NordeDor.ElviLio.Controls
         /// drawn and do not move the pen down. The text keeps the sender-name indent so it lines up
         /// with the part on the earlier page.
         /// </summary>
-        private void DrawSplitChatItem(Chat msg, int line, Graphics grfx, ref Rectangle area, ref bool isSplit, ref int nextLine)
+        private void DrawSplitChatItem(Chat msg, int line, System.Drawing.Graphics grfx, ref Rectangle area, ref bool isSplit, ref int nextLine)
         {
             isSplit = false;
             nextLine = 0;
@@ -1139,7 +1139,7 @@ namespace NordeDor.ElviLio.Controls
         /// leave area and the split values unchanged. When room runs out it sets isSplit and
         /// returns with nextLine set to the lines already printed, leaving area unchanged.
         /// </summary>
-        private void DrawChatItem(Chat msg, string UserName, Graphics grfx, ref Rectangle area, ref bool isSplit, ref int nextLine)
+        private void DrawChatItem(Chat msg, string UserName, System.Drawing.Graphics grfx, ref Rectangle area, ref bool isSplit, ref int nextLine)
         {
             if (msg.SendCode != NordeDor.ElviLio.Commands.SCode.NoSend)
             {

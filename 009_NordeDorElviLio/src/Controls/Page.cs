@@ -332,7 +332,7 @@ namespace NordeDor.ElviLio.Controls
 		[XmlArrayItem(typeof(Table), ElementName = "TBLE")]
 		[XmlArrayItem(typeof(WebPanel), ElementName = "WEBPNL")]
 		[XmlArrayItem(typeof(ClrObj), ElementName = "CEOB")]
-		[XmlArrayItem(typeof(Group), ElementName = "GRP")]
+		[XmlArrayItem(typeof(NordeDor.ElviLio.Graphics.Group), ElementName = "GRP")]
 		[XmlArrayItem(typeof(EditObj), ElementName = "EDOB")]
 		[XmlArrayItem(typeof(EditDet), ElementName = "EDDE")]
 		[XmlArrayItem(typeof(DelObj), ElementName = "DEOB")]
@@ -440,12 +440,12 @@ namespace NordeDor.ElviLio.Controls
 				if (GroupingOn())
 				{
 					startgroup = true;
-					ItemsList.Add(new Group(GroupType.StartGroup));
+					ItemsList.Add(new NordeDor.ElviLio.Graphics.Group(GroupType.StartGroup));
 				}
 			}
 			ItemsList.Add(o);
 			if (startgroup)
-				ItemsList.Add(new Group(GroupType.StopGroup));
+				ItemsList.Add(new NordeDor.ElviLio.Graphics.Group(GroupType.StopGroup));
 		}
 
 		public void AddItem(List<GraphicsObject> iList)
@@ -468,7 +468,7 @@ namespace NordeDor.ElviLio.Controls
 			bool foundon = false;
 			for (int i = 0; i < ItemsList.Count; i++)
 				if (ItemsList[i].MyType == NordeDorType.Group)
-					foundon = ((Group)ItemsList[i]).myGroupType == GroupType.StartGroup ? true : false;
+					foundon = ((NordeDor.ElviLio.Graphics.Group)ItemsList[i]).myGroupType == GroupType.StartGroup ? true : false;
 
 			return foundon;
 		}
@@ -477,7 +477,7 @@ namespace NordeDor.ElviLio.Controls
 		{
 			int end = index;
 			for (; end < ItemsList.Count; end++)
-				if (ItemsList[end].MyType == NordeDorType.Group && ((Group)ItemsList[end]).myGroupType == GroupType.StopGroup)
+				if (ItemsList[end].MyType == NordeDorType.Group && ((NordeDor.ElviLio.Graphics.Group)ItemsList[end]).myGroupType == GroupType.StopGroup)
 				{
 					// The end index is advanced past the StopGroup so the copied range includes
 					// the closing marker.

@@ -1,4 +1,4 @@
-using NordeDorMonitorWksStatus;
+using static NordeDor.ElviLio.Controls.NordeDorMonitorWksStatus;
 using System.Collections.Generic;
 
 namespace NordeDor.ElviLio.Controls

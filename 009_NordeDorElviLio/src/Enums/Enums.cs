@@ -30,7 +30,11 @@ namespace NordeDor.ElviLio.Enums
     /// </summary>
     public enum ContentsColor { isPublic, isPrivate, isMix }
 
-    public enum DUserType { Student, Faculty, Admin }
+    public enum DUserType
+    {
+        Student, Faculty, Admin,
+        Participant = Student, Instructor = Faculty
+    }
 
     public enum ListStyle { None, Bulleted, Numbered }
 

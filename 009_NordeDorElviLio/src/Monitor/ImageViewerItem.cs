@@ -27,7 +27,7 @@ namespace NordeDor.ElviLio.Monitor
 		public System.Guid Value;
 		private bool isSelected;
 		private Pen selectedPen;
-		private Graphics savedGraphics;
+		private System.Drawing.Graphics savedGraphics;
 		private Label lblOutdated;
 		private System.ComponentModel.Container components;
 		public event ImageViewerEventHandler raise_dClick;

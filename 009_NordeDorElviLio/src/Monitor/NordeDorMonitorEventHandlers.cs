@@ -16,6 +16,11 @@ namespace NordeDor.ElviLio.Monitor
     /// Defines whether the command is a start, stop command or
     /// request to start/stop
     /// </summary>
-    public enum CmdType : byte { Start, Stop, RequestToStart, Resize }     
+    public enum CmdType : byte
+    {
+        Start, Stop, RequestToStart, Resize,
+        // The names the instructor's monitor broadcast uses.
+        StartDemo = Start, StopDemo = Stop, RequestToStartDemo = RequestToStart, SetDisplaySize = Resize
+    }     
 
 }
