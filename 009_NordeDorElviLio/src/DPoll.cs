@@ -3,7 +3,6 @@ using System.Text;
 using System.Xml.Serialization;
 using System.IO;
 using System.Xml;
-using NordeDorInterop;
 
 namespace NordeDor.ElviLio
 {

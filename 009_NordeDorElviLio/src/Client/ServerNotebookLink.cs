@@ -26,6 +26,31 @@ namespace NordeDor.ElviLio.Client
         public bool IsShared;
 
         /// <summary>
+        /// Writes a link file for the notebook; false when it can't be written.
+        /// </summary>
+        public bool CreateLink(string path, string connStr, string classGuid, string className, string noteName, string noteOwner, bool isShared)
+        {
+            try
+            {
+                ServerNotebookLink link = new ServerNotebookLink
+                {
+                    ConnectionString = connStr, ClassID = classGuid, ClassName = className,
+                    NotebookName = noteName, NotebookOwner = noteOwner, IsShared = isShared
+                };
+                using (FileStream fs = File.Create(path))
+                {
+                    new XmlSerializer(typeof(ServerNotebookLink)).Serialize(fs, link);
+                }
+                return true;
+            }
+            catch (Exception ex)
+            {
+                Log.WriteException(ex);
+                return false;
+            }
+        }
+
+        /// <summary>
         /// Reads the link file; false when it can't be read or names no class or notebook.
         /// </summary>
         public bool GetInfoFromLink(string path, out string connStr, out string classGuid, out string className, out string noteName, out string noteOwner, out bool isShared)

@@ -7,10 +7,6 @@ namespace NordeDor.ElviLio.Controls
 
     using NordeDor.Common;
     /// <summary>
-    /// Receives a buffer pointer and its size in bytes.
-    /// </summary>
-    internal delegate void BufferDoneEventHandler(IntPtr data, int size);
-    /// <summary>
     /// Audio events: nugget and file transfers, plus exception and error.
     /// </summary>
     public enum AudioEventCode

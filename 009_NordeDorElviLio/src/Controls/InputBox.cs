@@ -12,6 +12,14 @@ namespace NordeDor.ElviLio.Controls
         private readonly TextBox txtInput = new TextBox();
 
         public InputBox(string title, string prompt, string defaultText)
+            : this(title, prompt, defaultText, null)
+        {
+        }
+
+        /// <summary>
+        /// message, when given, is shown under the text box (what the entry will be used for).
+        /// </summary>
+        public InputBox(string title, string prompt, string defaultText, string message)
         {
             Text = title;
             FormBorderStyle = FormBorderStyle.FixedDialog;
@@ -19,15 +27,17 @@ namespace NordeDor.ElviLio.Controls
             MinimizeBox = false;
             MaximizeBox = false;
             ShowInTaskbar = false;
-            ClientSize = new Size(360, 110);
+            int buttonsTop = string.IsNullOrEmpty(message) ? 75 : 100;
+            ClientSize = new Size(360, buttonsTop + 35);
 
             Label lblPrompt = new Label { Text = prompt, Location = new Point(10, 10), Size = new Size(340, 30) };
             txtInput.Location = new Point(10, 45);
             txtInput.Width = 340;
             txtInput.Text = defaultText;
-            Button btnOK = new Button { Text = "OK", DialogResult = DialogResult.OK, Location = new Point(190, 75) };
-            Button btnCancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel, Location = new Point(275, 75) };
-            Controls.AddRange(new Control[] { lblPrompt, txtInput, btnOK, btnCancel });
+            Label lblMessage = new Label { Text = message, Location = new Point(10, 72), Size = new Size(340, 25) };
+            Button btnOK = new Button { Text = "OK", DialogResult = DialogResult.OK, Location = new Point(190, buttonsTop) };
+            Button btnCancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel, Location = new Point(275, buttonsTop) };
+            Controls.AddRange(new Control[] { lblPrompt, txtInput, lblMessage, btnOK, btnCancel });
             AcceptButton = btnOK;
             CancelButton = btnCancel;
         }

@@ -103,7 +103,7 @@ namespace NordeDor.ElviLio.Monitor
 
     /// <summary>
     /// Kinds of MonitorEventData raised by MCRClass. The RS_* values travel as remote-screen
-    /// command numbers, so they stay clear of MonitorCommand.
+    /// command numbers, so they stay clear of MonitorCommand and of MonitorTypes.MCR_COMMAND_TYPE.
     /// </summary>
     public enum MonitorEventType
     {
@@ -122,7 +122,7 @@ namespace NordeDor.ElviLio.Monitor
         FILE_TRANSFER_DOWNLOAD,
         FILE_TRANSFER_WKS_FILE,
         FILE_TRANSFER_FILE_DUPLICATE,
-        RS_RC_INIT = 101,
+        RS_RC_INIT = 301,
         RS_RC_INPUT,
         RS_RC_END,
         RS_END,
