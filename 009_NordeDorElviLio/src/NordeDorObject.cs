@@ -151,7 +151,11 @@ namespace NordeDor.ElviLio
             EmbeddedPoll = 87,
             UndoPlaceHolder_Animation = 88,
             ShowTimer=89,
-            OnTaskStatusObject=90
+            OnTaskStatusObject=90,
+            /// <summary>The single audio marker of a notebook made only to hold a recording.</summary>
+            MBAudio = 91,
+            // Other names of existing types.
+            Erase = Eraser, Modified = EditObj, MBWebViewer = WebPanel, NordeDorEmbeddedPoll = EmbeddedPoll, NordeDorLink = Link
     }
 
     /// <summary>

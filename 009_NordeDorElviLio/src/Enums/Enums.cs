@@ -1,13 +1,26 @@
 namespace NordeDor.ElviLio.Enums
 {
-    public enum AnimationType { Appear, TextAppear }
+    public enum AnimationType
+    {
+        Appear, TextAppear,
+        // Other names: the whole object at once, or paragraph by paragraph (PowerPoint's on-click
+        // paragraph steps and whole-object steps).
+        AllAtOnce = Appear, AppearByObject = Appear, ONACTION = Appear,
+        ByParagraph = TextAppear, AppearByParagraph = TextAppear, Paragraph = TextAppear, PageView = TextAppear, ONCLICK = TextAppear
+    }
 
     /// <summary>
     /// State of autosaved data: none recoverable, all retrieved, all autosaved, or a mix.
     /// </summary>
     public enum AutoSaveState { NoRecoverable, AllRetrieve, AllAutosave, Mixture }
 
-    public enum BrowserFlag { Moderator, ParticipantWithBrowsing, ParticipantWithoutBrowsing }
+    public enum BrowserFlag
+    {
+        Moderator, ParticipantWithBrowsing, ParticipantWithoutBrowsing,
+        // Other names: what an embedded browser may do (open windows, navigate).
+        dkBrowserFlag_FireFox = Moderator, Allow = Moderator, Display = ParticipantWithBrowsing, @true = ParticipantWithBrowsing,
+        DoNotAllow = ParticipantWithoutBrowsing, BrowserLocked = ParticipantWithoutBrowsing, @false = ParticipantWithoutBrowsing
+    }
 
     public enum BrowserPos
     {
@@ -20,15 +33,31 @@ namespace NordeDor.ElviLio.Enums
         TopRight,
         BottomRight,
         BottomLeft,
-        Center
+        Center,
+        // Other names: the letters the inbox maps a browser's place to, and the split names.
+        F = FullScreen, B = TopHalf, D = BottomHalf, C = LeftHalf, E = RightHalf,
+        H = TopLeft, I = TopRight, J = BottomRight, K = BottomLeft, G = Center,
+        Full = FullScreen, Left = LeftHalf, Right = RightHalf, UpperLeftSplit = TopLeft, FullRight = TopRight,
+        LeftSplit = BottomLeft, RightSplit = BottomRight, Middle = Center
     }
 
-    public enum CUserType { Participant, Moderator }
+    public enum CUserType
+    {
+        Participant, Moderator,
+        INSTRUCTOR = Moderator
+    }
 
     /// <summary>
     /// Whether contents are public, private, or a mix of both.
     /// </summary>
-    public enum ContentsColor { isPublic, isPrivate, isMix }
+    public enum ContentsColor
+    {
+        isPublic, isPrivate, isMix,
+        /// <summary>A text box whose contents have no colour of their own.</summary>
+        Transparent,
+        // The colours private text is shown in.
+        Private = isPrivate, PrivateInk = isPrivate, Purple = isPrivate, Red = isPrivate
+    }
 
     public enum DUserType
     {
@@ -42,7 +71,15 @@ namespace NordeDor.ElviLio.Enums
 
     public enum MoveDirection { Left, Up, Right, Down }
 
-    public enum ObjectUserType { Participant, Moderator, Background }
+    public enum ObjectUserType
+    {
+        Participant, Moderator, Background,
+        /// <summary>An object that belongs to no user, such as a time stamp.</summary>
+        Anonymous,
+        /// <summary>No user type chosen yet.</summary>
+        NONE = -1,
+        Instructor = Moderator, Tutor = Moderator, Students = Participant, Individual = Participant
+    }
 
     /// <summary>
     /// Whether a user is in control.

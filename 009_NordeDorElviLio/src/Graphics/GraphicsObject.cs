@@ -44,6 +44,12 @@ namespace NordeDor.ElviLio.Graphics
             protected int m_DPI = 96;
         #endregion
 
+        /// <summary>
+        /// The advance-animation step that shows this object, if it has one. Held only in memory.
+        /// </summary>
+        [XmlIgnore]
+        public AdvanceAnimation Animation { get; set; }
+
         #region Serialized Properties
             [XmlIgnore]
             public Color TheColor

@@ -5,5 +5,11 @@ namespace NordeDor.ElviLio.Graphics
     /// or if the group of points is all in one line
     /// </summary>
 
-    public enum GroupType : byte { StartGroup = 1, StopGroup = 2}
+    public enum GroupType : byte
+    {
+        StartGroup = 1, StopGroup = 2,
+        /// <summary>Bracket the strokes of one dashed line.</summary>
+        StartDashed = 3, EndDashed = 4,
+        Start = StartGroup, End = StopGroup
+    }
 }
