@@ -5,11 +5,9 @@ namespace NordeDor.ElviLio
     using System.Windows.Forms;
 
     // NordeDor namespaces
-    using NordeDor.Admin.Common;
     using NordeDor.ElviLio.Graphics;
     using NordeDor.ElviLio.Controls;
     using NordeDor.ElviLio.Client;
-    using NordeDor.Common.Security;
     using NordeDor.Common;
     using System.Runtime.Serialization.Formatters.Binary;
     using System;

@@ -12,7 +12,6 @@ using NordeDor.Common;
 using NordeDor.ElviLio.Controls;
 
 using NordeDor.ElviLio.Graphics;
-using NordeDor.ElviLio.Utils;
 
 namespace NordeDor.ElviLio
 {

@@ -1,7 +1,6 @@
 using System;
 using System.Runtime.InteropServices;
 using System.Xml.Serialization;
-using NordeDor.ElviLio.Queues;
 using NordeDor.ElviLio.Controls;
 
 namespace NordeDor.ElviLio.Client

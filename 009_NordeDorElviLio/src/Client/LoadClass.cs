@@ -5,7 +5,6 @@ using System.IO;
 using NordeDor.Common;
 using NordeDor.ElviLio;
 using NordeDor.ElviLio.Controls;
-using NordeDor.Common.XML;
 using Microsoft.Win32;
 
 namespace NordeDor.ElviLio.Client

@@ -1,12 +1,10 @@
 using System;
-using NordeDor.Common.XML;
 using NordeDor.Common;
 using System.Xml.Serialization;
 using System.IO;
 
 using NordeDor.ElviLio;
 using NordeDor.ElviLio.Controls;
-using NordeDor.ElviLio.Actions;
 
 namespace NordeDor.ElviLio.Client
 {

@@ -4,14 +4,8 @@ namespace NordeDor.ElviLio.Commands
     using System.IO.Pipes;
     using System.Windows.Forms;
 
-    using NordeDor.Admin.Common;
-    using NordeDor.Admin.Common.Security;
-    using NordeDor.Admin.Common.Sessions;
-    using NordeDor.Common.Security;
     using NordeDor.Common;
     using NordeDor.ElviLio.Client;
-    using NordeDor.Common.Chat;
-    using NordeDor.Common.Controls;
 
     using DScrollType = NordeDor.ElviLio.Client.DScrollType;
     using NordeDor.ElviLio.Controls;

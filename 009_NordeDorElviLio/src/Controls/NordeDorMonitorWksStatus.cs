@@ -8,7 +8,6 @@ using System.Collections.Generic;
 using Microsoft.Win32;
 using System.Data;
 using System.Text;
-using NordeDor.ElviLio.Util;
 using NordeDor.Common;
 
 namespace NordeDor.ElviLio.Controls

@@ -1,5 +1,4 @@
 using System;
-using NordeDor.Common4;
 
 namespace NordeDor.ElviLio.Enums
 {

@@ -1,6 +1,5 @@
 using System;
 using System.Xml.Serialization;
-using NordeDor.Common4;
 using System.Windows.Forms;
 namespace NordeDor.ElviLio.Graphics
 {

@@ -4,12 +4,8 @@ namespace NordeDor.ElviLio.Media
     using System.Net.Sockets;
     using System.Runtime.InteropServices;
     using System.Windows.Forms;
-    using NordeDor.Admin.Common;
 
     using NordeDor.Common;
-    using NordeDor.Common.Security;
-    using Oddball.Async;
-    using WinShare;
     public delegate void IMediaEvent(bool Running);
     /// <summary>
     /// Starts and stops media listening and sending for a session. Advise and UnAdvise attach and
