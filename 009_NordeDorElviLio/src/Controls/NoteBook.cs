@@ -628,7 +628,7 @@ namespace NordeDor.ElviLio.Controls
                     gzipStream = new GZipStream(fs, CompressionMode.Decompress, true);
                     return gzipStream;
                 }
-                catch (InvalidDataException ex) //  File isn't compressed
+                catch (Exception ex) when (ex is InvalidDataException || ex is IOException) //  File isn't compressed (Mono reports IOException)
                 {
                     Log.WriteException(ex);
                     fs.Position = 0;
