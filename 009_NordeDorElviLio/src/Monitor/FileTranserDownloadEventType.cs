@@ -15,6 +15,13 @@ namespace NordeDor.ElviLio.Monitor
 
         FILE_DOWNLOAD_STARTED,
         FILE_CHUNK_DOWNLOAD,
-        FILE_DOWNLOAD_COMPLETED
+        FILE_DOWNLOAD_COMPLETED,
+        // The names the instructor's file receive window reads.
+        DownloadStarted = FILEGROUP_DOWNLOAD_STARTED,
+        DownloadCompleted_Partial = FILEGROUP_DOWNLOAD_COMPLETED,
+        DownloadCancelled = FILEGROUP_DOWNLOAD_CANCELLED,
+        FileCreate = FILE_DOWNLOAD_STARTED,
+        FileChunk = FILE_CHUNK_DOWNLOAD,
+        FileClose = FILE_DOWNLOAD_COMPLETED
     }
 }

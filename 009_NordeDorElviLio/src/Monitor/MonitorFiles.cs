@@ -217,8 +217,11 @@ namespace NordeDor.ElviLio.Monitor
         public object data;
     }
 
+    /// <summary>
+    /// What every download notice tells: the file group and the workstation it comes from.
+    /// </summary>
     [Serializable]
-    public class FileTransferDownloadFileGroup
+    public abstract class FileTransferDownloadEventAbstract
     {
         public Guid gFileGroupID;
         public Guid gWksID;
@@ -226,7 +229,12 @@ namespace NordeDor.ElviLio.Monitor
     }
 
     [Serializable]
-    public class FileTransferDownloadFile : FileTransferDownloadFileGroup
+    public class FileTransferDownloadFileGroup : FileTransferDownloadEventAbstract
+    {
+    }
+
+    [Serializable]
+    public class FileTransferDownloadFile : FileTransferDownloadEventAbstract
     {
         public string sDUserID;
         public Guid gFILEID;
