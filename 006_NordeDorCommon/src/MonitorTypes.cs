@@ -1,15 +1,27 @@
 namespace NordeDor.Common.MonitorTypes
 {
     /// <summary>
-    /// Monitor message commands (MCRMessageData.nMCRCommand) for the real-time screen view and
-    /// remote control: start, stop (MCR_REALTIME_SST) and the keep-alive exchange. They share the
-    /// nMCRCommand numbers with the other monitor commands, so they are kept at 200 and up.
+    /// Monitor message commands (MCRMessageData.nMCRCommand) between the teacher's monitor and
+    /// the workstations: real-time screen and remote control, thumbnails and details, chat,
+    /// files. 009's MonitorCommand gives the commands it shares with these the same numbers.
     /// </summary>
     public enum MCR_COMMAND_TYPE
     {
-        MCR_REALTIME_SST = 200,
-        MCR_RC_START = 201,
-        MCR_RC_KEEP_ALIVE = 202,
-        MCR_RC_KEEP_ALIVE_ACK = 203
+        MCR_REALTIME_SST = 100,
+        MCR_RC_START = 101,
+        MCR_RC_KEEP_ALIVE = 102,
+        MCR_RC_KEEP_ALIVE_ACK = 103,
+        MCR_RETURN_DETAIL = 104,
+        MCR_RETURN_THUMB = 105,
+        MCR_PR_WKS_ON = 106,
+        MCR_RS_START = 107,
+        MCR_RS_END = 108,
+        MCR_RS_FRAME = 109,
+        MCR_RS_RR_ACK = 110,
+        MCR_RS_TIMEOUT = 111,
+        MCR_FILE_START = 112,
+        MCR_CHAT_MESSAGE = 113,
+        MCR_CHAT_MESSAGE_MULT = 114,
+        MCR_SUBMIT = 115
     }
 }

@@ -44,6 +44,14 @@ namespace NordeDor.Common {
 		/// </summary>
 		OnTask,
 
-		None
+		None,
+
+		Navigation,
+		Roster,
+		DocumentLock,
+		InPlaceGradingContainer,
+		Filters,
+		DocumentHistory,
+		ScreenCapture
 	}
 }
