@@ -35,7 +35,7 @@ namespace NordeDor.Common
         static Log m_instance = null;
         static LogType m_logType = LogType.NONE;
         public static LogType MyLogType { get { return m_logType; } set { m_logType = value; } }
-        public static string LogsDirectory { get { return Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + "\\nordedor\\data"; } }
+        public static string LogsDirectory { get { return Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + "\\NordeDor\\data"; } }
         public static string AppLifeUpdaterDirectory { get { return Environment.GetFolderPath(Environment.SpecialFolder.System) + "\\config\\systemprofile\\AppData\\Local\\Kjs.AppLife.Update"; } }
         public static bool AppLifeUpdaterDirectoryExists { get { return Directory.Exists(AppLifeUpdaterDirectory); } }
 
