@@ -387,7 +387,7 @@ namespace NordeDor.Communication
         /// <param name="customerToken"></param>
         /// <param name="strUpdateVersion"></param>
         /// <returns></returns>
-        public virtual int GetUpdateVersion( string strShortName, string customerToken, ref string strUpdateVersion)
+        public virtual int GetUpdateVersion( string strShortName, string customerToken, out string strUpdateVersion)
         {
             int nRetCode = 0;
             String sOut = String.Empty;
