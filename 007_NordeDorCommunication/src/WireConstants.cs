@@ -111,7 +111,8 @@ namespace NordeDor.Communication
     }
 
     /// <summary>
-    /// Audio, image upload and monitor start/stop transactions.
+    /// Audio, image upload and monitor start/stop transactions. FIND_SET_WKS_4_DEMO_MODE (4523)
+    /// and MCR_GET_TAKEN_USER_WKS (4505) are the numbers MessageClass.4.cs notes beside them.
     /// </summary>
     public enum MsgId
     {
@@ -127,7 +128,7 @@ namespace NordeDor.Communication
         MCR_GET_ACTIVE_WKS = 4504,
         MCR_GET_TAKEN_USER_WKS = 4505,
         MCR_GET_EXPECTED_WKS = 4506,
-        FIND_SET_WKS_4_DEMO_MODE = 4507
+        FIND_SET_WKS_4_DEMO_MODE = 4523
     }
 
     /// <summary>
@@ -146,7 +147,7 @@ namespace NordeDor.Communication
         MCR_ANSWERTAKEN = 4520,
         MCR_GETDYKNOWLABS = 4521,
         MCR_GETDCLASSES = 4522,
-        MCR_GETGLOBALBLOCKINGRULES = 4523,
+        MCR_GETGLOBALBLOCKINGRULES = 4507,
         MCR_GETGLOBALURLBLOCKINGRULES = 4525,
         MCR_GETMODCOMBCLASSES = 4526,
         MCR_SETCHATSTATE = 4532,
