@@ -23,8 +23,8 @@ namespace NordeDor.Common
         
         /// <remarks/>
         public NordeDorLogServer() {
-            this.Url = "https://diagnostics.example/dylogservice/NordeDorLogger.asmx";
             NordeDorSettings settings = NordeDorSettings.Load();
+            this.Url = settings.LogServiceUrl;
             if ( settings.ProxySetting == NordeDorSettings.PROXY_CONFIG.NORDEDOR_PROXY )
             {
                 this.Proxy = new System.Net.WebProxy(settings.ProxyAddress);

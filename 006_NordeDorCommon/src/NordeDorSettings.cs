@@ -43,6 +43,8 @@ namespace NordeDor.Common
             LogRetentionDays = 30;
             AudioCacheSize = 100;
             Message = "";
+            LogServiceUrl = "https://diagnostics.example/dylogservice/NordeDorLogger.asmx";
+            AppCatalogUrl = "https://desktopupdate.example/v1/";
         }
 
         #region Load, LoadJustLog, Save
@@ -200,6 +202,14 @@ namespace NordeDor.Common
 
         [XmlAttribute("LOGDAYS")]
         public int LogRetentionDays { get; set; }
+        #endregion
+
+        #region Service addresses: LogServiceUrl (diagnostics SOAP log service), AppCatalogUrl (cloud app catalogue)
+        [XmlAttribute("LOGSERVICE")]
+        public string LogServiceUrl { get; set; }
+
+        [XmlAttribute("APPCATALOG")]
+        public string AppCatalogUrl { get; set; }
         #endregion
 
         #region Other values: AudioCacheSize, CommLocked, CommTampered

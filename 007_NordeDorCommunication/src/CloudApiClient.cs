@@ -6,7 +6,7 @@ namespace NordeDor.Communication
 {
     public class CloudApiClient
     {
-        private string ApiServer = "https://desktopupdate.example/v1/";
+        private string ApiServer = NordeDor.Common.NordeDorSettings.Load().AppCatalogUrl;
         private string authKey = "YOUR_AUTH_KEY";
         public virtual string GetApplicationsFromCloud(String searchTerm, String server, String shortname)
         {
