@@ -12,8 +12,8 @@ namespace NordeDor.Common
 	public class NordeDorCompression
 	{
 		private string m_tmpDirectory = string.Empty;
-		private static string m_IV = "REPLACE_WITH_BASE64_IV";
-		private static string m_KEY = "REPLACE_WITH_BASE64_KEY";
+		private static string m_IV = "1ZVSVViHHCD60Ibvsdltqg=="; // this build's own key pair (AES-256) for .lyz files
+		private static string m_KEY = "WB4zzfG/J8VADPd/XzBDLKe/ZwgKl/ML9mY7ihJ2VGk=";
 
 		public NordeDorCompression()
 		{

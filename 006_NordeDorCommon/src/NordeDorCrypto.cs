@@ -14,9 +14,9 @@ namespace NordeDor.Common
 		public const string PASSWORD_PROMPT_PWD = "REPLACE_WITH_PASSWORD_PROMPT_PWD";
 		// This is the initialization vector which is needed for decryption
 		// set to a static string to eliminate one more piece of I/O and for netork comm's
-        public const string DefaultIV = "REPLACE_WITH_BASE64_IV";
+        public const string DefaultIV = "0JR+jc7eSiurh408lYi9xA=="; // this build's own key pair (AES-256), shared with the server through this class
 
-        public const string DefaultKey = "REPLACE_WITH_BASE64_KEY";
+        public const string DefaultKey = "g6g0CKl+SItzWek94JOuTZMGo8QsXdZ8XC1OTMYpH/E=";
 
         private static AesCryptoServiceProvider provider;
 		private static ICryptoTransform encryptor = null;
