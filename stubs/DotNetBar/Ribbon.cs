@@ -162,10 +162,19 @@ namespace DevComponents.DotNetBar
             if (selected == tab) return;
             selected = tab;
             foreach (var t in Tabs.Where(t => t != tab)) t.Checked = false;
-            if (!expanded) { popupMode = true; Height = Math.Max(expandedHeight, strip.Height + 60); BringToFront(); }
+            if (!expanded) OpenPopup();
             ShowPanels();
             strip.Invalidate();
             SelectedRibbonTabChanged?.Invoke(this, EventArgs.Empty);
+        }
+
+        /// <summary>Collapsed ribbon: shows the selected tab's panel until CloseRibbonMenu.</summary>
+        internal void OpenPopup()
+        {
+            popupMode = true;
+            Height = Math.Max(expandedHeight, strip.Height + 60);
+            BringToFront();
+            ShowPanels();
         }
 
         internal void ShowPanels()
@@ -265,7 +274,7 @@ namespace DevComponents.DotNetBar
         {
             var e = new QatCustomizeDialogEventArgs();
             BeforeQatCustomizeDialog?.Invoke(this, e);
-            if (e.Dialog != null) { e.Dialog.ShowDialog(FindForm()); return; }
+            if (e.Dialog != null) { using (e.Dialog) e.Dialog.ShowDialog(FindForm()); return; }
             using (var f = new Form { Text = SystemText.QatDialogCaption, Size = new Size(520, 380), StartPosition = FormStartPosition.CenterParent, FormBorderStyle = FormBorderStyle.FixedDialog, MinimizeBox = false, MaximizeBox = false })
             {
                 var panel = new QatCustomizePanel { Dock = DockStyle.Fill };
@@ -457,9 +466,7 @@ namespace DevComponents.DotNetBar
         {
             if (!Enabled) return;
             var r = Ribbon;
-            if (Checked && r != null && !r.Expanded && !r.IsPopupMode) r.Select(null);
-            Checked = true;
-            if (r != null && !r.Expanded) r.Select(this);
+            if (Checked && r != null && !r.Expanded) r.OpenPopup(); else Checked = true;
             RaiseClick();
         }
     }
