@@ -6,7 +6,7 @@ using DevComponents.DotNetBar;
 using System.Media;
 using DevComponents.DotNetBar.Controls;
 
-namespace ZalvaTro
+namespace NordeDor.ZalvaTro
 {
     // Everything that is needed to handle button states
     // while tabs are switch back and forth and for tab
