@@ -2,6 +2,7 @@ namespace NordeDor.ElviLio.Monitor
 {
     using System;
     using NordeDor.Common;
+    using NordeDor.Common.MonitorTypes;
 
     /// <summary>
     /// Return codes of the monitor (MCR) calls. OK is 0, as the server's RET for success. Codes the
@@ -49,17 +50,18 @@ namespace NordeDor.ElviLio.Monitor
 
     /// <summary>
     /// Monitor command numbers carried in MCRMessageData.nMCRCommand and returned by MCRControl,
-    /// plus the server's file and workstation return codes. 1 is the state update the MCR calls
-    /// send as a literal; 9, 10 and 15 are fixed by the note in MCRClass.
+    /// plus the server's file and workstation return codes. A command the instructor's window
+    /// also knows as an MCR_COMMAND_TYPE takes that number (the state update is 1, as the MCR
+    /// calls send it literally; keepalive 15, as MCRClass notes); the others stay below 100.
     /// </summary>
     public static class MonitorCommand
     {
         public const int SAFE = 0;
-        public const int WKS_UPDATE_STATE = 1;
+        public const int WKS_UPDATE_STATE = (int)MCR_COMMAND_TYPE.MCR_PR_WKS_ON;
         public const int WKS_ATTACH = 2;
         public const int WKS_DETACH = 3;
         public const int WKS_PENDING = 4;
-        public const int SEND_FILEGROUP = 5;
+        public const int SEND_FILEGROUP = (int)MCR_COMMAND_TYPE.MCR_SUBMIT;
         public const int REC_FILEGROUP = 6;
         public const int SEND_SHUTDOWN = 7;
         public const int SEND_OPENAPP = 8;
@@ -67,9 +69,9 @@ namespace NordeDor.ElviLio.Monitor
         public const int STOP_REMOTE_DESKTOP = 10;
         public const int SEND_CLOSEAPP = 11;
         public const int SEND_OPENURL = 12;
-        public const int WKS_CHAT = 13;
-        public const int WKS_CHATMULTI = 14;
-        public const int WKS_KEEPALIVE = 15;
+        public const int WKS_CHAT = (int)MCR_COMMAND_TYPE.MCR_CHAT_MESSAGE;
+        public const int WKS_CHATMULTI = (int)MCR_COMMAND_TYPE.MCR_CHAT_MESSAGE_MULT;
+        public const int WKS_KEEPALIVE = (int)MCR_COMMAND_TYPE.MCR_RC_KEEP_ALIVE;
         public const int WKS_CHATINVITE = 16;
 
         // server return codes
