@@ -8,7 +8,6 @@ using System.Collections.Generic;
 using Microsoft.Win32;
 using System.Data;
 using System.Text;
-using NordeDor.ElviLio.Util;
 using NordeDor.Common;
 
 namespace NordeDor.ElviLio.Controls
@@ -804,7 +803,7 @@ namespace NordeDor.ElviLio.Controls
             float scale = 1f;
             try
             {
-                Graphics g = Graphics.FromHwnd(this.Handle);
+                System.Drawing.Graphics g = System.Drawing.Graphics.FromHwnd(this.Handle);
                 dpi = (int)g.DpiX;
                 if (dpi > 96)
                 {
