@@ -27,6 +27,8 @@ namespace NordeDor.ServerStandIn
             public int Lab;
             public bool Active = true;
             public int Mid;
+            /// <summary>The who-type (WTP) the teacher's pump uses; -1 until it first pumps.</summary>
+            public int TeacherType = -1;
             public string Poll = "";
             public int Chat;
             /// <summary>The state set for all workstations, which a workstation gets on attaching.</summary>
@@ -128,7 +130,7 @@ namespace NordeDor.ServerStandIn
         {
             string host = Str(t, "HOS");
             if (LabOf(host) == 0)
-                return Code(0).Dat("MTI", MonitorType.SET_IT, "WAU", false, "DUS", "");
+                return Code(0).Dat("MTI", (int)MonitorType.SET_IT, "WAU", false, "DUS", "");
             Wks w = WksByHost(host, "");
             w.Type = (int)MonitorType.FLIP_LAB_MACHINE;
             w.Ip = Str(t, "IPA");
@@ -472,19 +474,19 @@ namespace NordeDor.ServerStandIn
         #region Monitor pump and file transfer
         /// <summary>
         /// MCR TRN 101 from the teacher or an attached workstation (WID): keeps the OBJ items it
-        /// sends (to one TOWHOID, to every member of type TOWHOTYPE, or to all others) and answers
-        /// with the items after its MID meant for it; STS False once the session is over.
+        /// sends (to one TOWHOID; by TOWHOTYPE to the teacher when it is the teacher's who-type,
+        /// else to the workstations; or to all others) and answers with the items after its MID
+        /// meant for it; STS False once the session is over.
         /// </summary>
         Reply MonitorData(XElement t)
         {
             Monitor m = ActiveMonitor(Id(t, "MCR"));
             Guid who = Id(t, "WID");
-            Wks w = null;
-            if (m == null || (who != m.Who && !m.Members.TryGetValue(who, out w)))
+            bool teacher = m != null && who == m.Who;
+            if (m == null || (!teacher && !m.Members.ContainsKey(who)))
                 return Pump(Int(t, Config.MID_STR), false);
-            int type = Int(t, "WTP");
-            if (w != null)
-                w.Type = type;
+            if (teacher)
+                m.TeacherType = Int(t, "WTP");
             foreach (XElement obj in t.Elements(Config.OBJ_STR))
             {
                 XElement data = obj.Elements().FirstOrDefault();
@@ -498,7 +500,7 @@ namespace NordeDor.ServerStandIn
             int seen = Int(t, Config.MID_STR);
             Reply r = Pump(m.Mid, true);
             foreach (Item item in m.Items.Where(i => i.Mid > seen && i.From != who &&
-                (string.IsNullOrEmpty(i.ToId) ? i.ToType == 0 || i.ToType == type : Same(i.ToId, who.ToString()))))
+                (string.IsNullOrEmpty(i.ToId) ? i.ToType == 0 || (i.ToType == m.TeacherType) == teacher : Same(i.ToId, who.ToString()))))
             {
                 r.W.WriteStartElement(Config.OBJ_STR);
                 r.W.WriteAttributeString(Config.MID_STR, item.Mid.ToString());

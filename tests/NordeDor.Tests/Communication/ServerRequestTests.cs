@@ -1,6 +1,5 @@
 using System;
 using System.Collections;
-using System.Collections.Generic;
 using System.Data;
 using System.Diagnostics;
 using System.IO;
@@ -16,13 +15,16 @@ using Xunit;
 namespace NordeDor.Tests.Communication
 {
     /// <summary>
-    /// Runs the central server stand-in (NordeDorServerStandIn.exe, copied next to the tests) on a
-    /// free port of 127.0.0.1 with a fresh data folder, for as long as the tests of a class need it.
+    /// Runs the central server stand-in (NordeDorServerStandIn.exe from the build's bin folder) on
+    /// a free port of 127.0.0.1 with a fresh data folder, for as long as the tests of a class need
+    /// it, and points the clients' settings file at it.
     /// </summary>
     public sealed class StandInServer : IDisposable
     {
         public readonly int Port;
         public readonly string DataDir = Path.Combine(Path.GetTempPath(), "ndsrv-tests-" + Guid.NewGuid().ToString("N"));
+        public readonly string SettingsFile;
+        readonly string otherSettingsFile = NordeDorSettings.FileName;
         readonly Process process;
 
         public StandInServer()
@@ -31,7 +33,14 @@ namespace NordeDor.Tests.Communication
             probe.Start();
             Port = ((IPEndPoint)probe.LocalEndpoint).Port;
             probe.Stop();
-            string exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NordeDorServerStandIn.exe");
+            Directory.CreateDirectory(DataDir);
+            SettingsFile = Path.Combine(DataDir, "dexter.dat");
+            NordeDorSettings.FileName = SettingsFile;
+            string address = "http://127.0.0.1:" + Port;
+            new NordeDorSettings { Server = "127.0.0.1", Port = Port, ShortName = "demo",
+                LogServiceUrl = address + "/dylogservice/NordeDorLogger.asmx", AppCatalogUrl = address + "/v1/" }.Save();
+
+            string exe = Built("NordeDorServerStandIn.exe");
             string args = Port + " \"" + DataDir + "\"";
             bool mono = Type.GetType("Mono.Runtime") != null;
             process = Process.Start(new ProcessStartInfo(mono ? "mono" : exe, mono ? "\"" + exe + "\" " + args : args)
@@ -56,17 +65,33 @@ namespace NordeDor.Tests.Communication
         }
 
         /// <summary>
-        /// A client whose settings point at the stand-in, as the client's own settings would.
+        /// The program of that name in the bin folder of the nearest folder above the tests.
+        /// </summary>
+        static string Built(string name)
+        {
+            for (DirectoryInfo d = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory); d != null; d = d.Parent)
+            {
+                string path = Path.Combine(Path.Combine(d.FullName, "bin"), name);
+                if (File.Exists(path))
+                    return path;
+            }
+            throw new FileNotFoundException("not built", name);
+        }
+
+        /// <summary>
+        /// A client with the settings that point at the stand-in.
         /// </summary>
         public MessageClass Client()
         {
-            return new MessageClass(new NordeDorSettings { Server = "127.0.0.1", Port = Port, ShortName = "demo" });
+            NordeDorSettings.FileName = SettingsFile;
+            return new MessageClass(NordeDorSettings.Load());
         }
 
         public void Dispose()
         {
             process.Kill();
             process.WaitForExit();
+            NordeDorSettings.FileName = otherSettingsFile;
             Directory.Delete(DataDir, true);
         }
     }
@@ -81,7 +106,7 @@ namespace NordeDor.Tests.Communication
         public ServerRequestTests(StandInServer server)
         {
             this.server = server;
-            NordeDorSettings.FileName = Path.Combine(server.DataDir, "dexter.dat");
+            NordeDorSettings.FileName = server.SettingsFile;
         }
 
         MessageClass SignOn(string user, string password, out UserInfo info)
@@ -121,6 +146,17 @@ namespace NordeDor.Tests.Communication
             UserPreferences prefs = null;
             string motd = "";
             Assert.Equal(Errors.WARN_INVALID_PASSWORD, server.Client().SignOn("demo", "student1", "wrong", ref info, true, ref prefs, ref motd));
+        }
+
+        [Fact]
+        public void SignedUpUserSignsOnAndChangesThePassword()
+        {
+            Assert.Equal(0, server.Client().SignUpUser("demo", "newkid", "Kid", "New", "", "first1", "kid@school.example", "77", 0));
+            UserInfo info;
+            MessageClass srv = SignOn("newkid", "first1", out info);
+            Assert.Equal(Errors.ERR_INVALID_OLD_ZFIELD, srv.ChangePassword(info.gNodeID, "wrong", "second2"));
+            Assert.Equal(0, srv.ChangePassword(info.gNodeID, "first1", "second2"));
+            SignOn("newkid", "second2", out info);
         }
 
         [Fact]
@@ -242,7 +278,7 @@ namespace NordeDor.Tests.Communication
         [Fact]
         public void LogServiceStoresTheChunksInTheOrderTheyCame()
         {
-            NordeDorLogServer log = new NordeDorLogServer { Url = "http://127.0.0.1:" + server.Port + "/dylogservice/NordeDorLogger.asmx" };
+            NordeDorLogServer log = new NordeDorLogServer();
             foreach (string chunk in new[] { "first ", "second" })
             {
                 string b64 = Convert.ToBase64String(Encoding.ASCII.GetBytes(chunk));
@@ -251,6 +287,14 @@ namespace NordeDor.Tests.Communication
                 Assert.Contains("<retCode>0</retCode>", reply);
             }
             Assert.Equal("first second", File.ReadAllText(Path.Combine(server.DataDir, "logs", "srv__demo__1", "a.lyz")));
+        }
+
+        [Fact]
+        public void AppCatalogueListsTheBundlesMatchingTheTerm()
+        {
+            string json = new CloudApiClient().GetApplicationsFromCloud("calc", "127.0.0.1", "demo");
+            Assert.Contains("\"calc.exe\"", json);
+            Assert.DoesNotContain("writer.exe", json);
         }
     }
 }
