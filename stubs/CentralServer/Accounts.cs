@@ -54,6 +54,7 @@ namespace NordeDor.ServerStandIn
                 if (Bool(t, "OVR") != true)
                     return Code(Errors.WARN_ALREADY_SIGNED_IN);
                 nodes.Remove(old.Id);
+                EndMemberships(old);
             }
             Node node = new Node { User = user };
             nodes[node.Id] = node;

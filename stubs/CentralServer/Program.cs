@@ -10,7 +10,9 @@ namespace NordeDor.ServerStandIn
 {
     /// <summary>
     /// NordeDorServerStandIn.exe port [data folder] [data file]. The data folder keeps what the
-    /// clients store; the data file (users, classes, labs) defaults to the one next to the program.
+    /// clients store (state.xml and blobs/, logs/, messages/); the data file (institution, users,
+    /// classes, labs) defaults to the one next to the program and is read only while the data
+    /// folder holds no state.xml yet.
     /// </summary>
     public static class Program
     {
