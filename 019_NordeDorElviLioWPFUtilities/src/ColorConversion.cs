@@ -4,14 +4,14 @@ using System.Windows.Media;
 
 namespace NordeDor.ElviLio.WPFUtilities
 {
-    public class ColorConversion
+    public static class ColorConversion
     {
 
         /// <summary>
         /// Known colours go by name so the named WPF colour comes back; any other colour is copied
         /// channel by channel, alpha included.
         /// </summary>
-        public static global::System.Windows.Media.Color ConvertFromDrawingColor(global::System.Drawing.Color colorIn)
+        public static global::System.Windows.Media.Color ConvertFromDrawingColor(this global::System.Drawing.Color colorIn)
         {
 
             if (colorIn.IsKnownColor)
@@ -30,7 +30,7 @@ namespace NordeDor.ElviLio.WPFUtilities
         /// The twenty listed colours come back as named System.Drawing colours, so IsKnownColor
         /// holds for them; every other value is rebuilt from its ARGB channels.
         /// </summary>
-        public static global::System.Drawing.Color ConvertFromMediaColor(global::System.Windows.Media.Color colorIn)
+        public static global::System.Drawing.Color ConvertFromMediaColor(this global::System.Windows.Media.Color colorIn)
         {
             global::System.Drawing.Color realColor;
             global::System.Windows.Media.Color colorcheck = colorIn;
