@@ -136,7 +136,7 @@ namespace NordeDor.ElviLio.Controls
         public bool DispPart = true;
         public bool DispBack = true;
 
-        public enum ObjectType { InkStroke, Control, Table, WebPanel, AnswerBox };
+        public enum ObjectType { InkStroke, Control, Table, WebPanel, AnswerBox, HIDDEN_OBJECT, WINDOW, GROUP };
 
         public BaseBox(BoxType theType)
         {

@@ -8,7 +8,6 @@ using System.Windows.Controls;
 using System.Windows.Documents;
 using Ink = System.Windows.Ink;
 using NordeDor.Common;
-using NordeDor.Common4;
 using NordeDor.ElviLio.WPFUtilities;
 using System.Xml.Serialization;
 using NordeDor.ElviLio.Enums;

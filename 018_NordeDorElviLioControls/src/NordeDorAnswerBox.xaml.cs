@@ -4,7 +4,6 @@ using System.Windows.Controls;
 using System.Windows.Media;
 using System.Windows.Shapes;
 using NordeDor.ElviLio.Enums;
-using IntPresentationProxy;
 
 namespace NordeDor.ElviLio.Controls
 {

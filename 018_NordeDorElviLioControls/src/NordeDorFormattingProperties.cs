@@ -19,7 +19,7 @@ namespace NordeDor.ElviLio.Controls
          FontFace = new System.Windows.Media.FontFamily("Arial");
          FontSize = 29;
          Color = new System.Windows.Media.SolidColorBrush(Colors.Black);
-         LineSpacings = NordeDor.ElviLio.WPFUtilities.LineSpacing.Minimum;
+         LineSpacings = NordeDor.ElviLio.WPFUtilities.LineSpacing.One;
       }
 
       public bool Bold { get; set; }

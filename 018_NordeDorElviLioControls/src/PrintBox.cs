@@ -13,9 +13,6 @@ using NordeDor.ElviLio;
 using NordeDor.ElviLio.Enums;
 using NordeDor.ElviLio.Graphics;
 using NordeDor.ElviLio.WPFUtilities;
-using NordeDor.ElviLio.Interop.LiveDocs;
-using NordeDor.ElviLio.Interop.LiveDocsProvider;
-using NordeDor.ElviLio.Controls.EditBoxes;
 using NordeDor.Common;
 
 namespace NordeDor.ElviLio.Controls
@@ -190,7 +187,7 @@ namespace NordeDor.ElviLio.Controls
                 #region Text Rectangle Stuff
 
                 RenderTargetBitmap TextBmp = null;
-                Image TextImg = null;
+                System.Windows.Controls.Image TextImg = null;
 
                 if (TextRects.Count > 0)
                 {
@@ -272,7 +269,7 @@ namespace NordeDor.ElviLio.Controls
                     {
                         TextBmp.Freeze();
                     }
-                    TextImg = new Image();
+                    TextImg = new System.Windows.Controls.Image();
                     TextImg.Source = TextBmp;
 
                     MyCanvas.Children.Add(TextImg);
@@ -687,9 +684,9 @@ namespace NordeDor.ElviLio.Controls
                     GraphicsObject current = objects[i];
                     // An object is drawn only if the display flag for its user type is set.
                     // Objects of any other user type are never drawn here.
-                    if ((current.theUserType == UserType.Moderator && DispMod)
-                       || (current.theUserType == UserType.Participant && DispPart)
-                       || (current.theUserType == UserType.Background && DispBack))
+                    if ((current.theUserType == (int)ObjectUserType.Moderator && DispMod)
+                       || (current.theUserType == (int)ObjectUserType.Participant && DispPart)
+                       || (current.theUserType == (int)ObjectUserType.Background && DispBack))
                     {
                         DrawObject(current);
                     }

@@ -31,6 +31,7 @@ using NordeDor.ElviLio.WPFUtilities;
 using NordeDor.ElviLio.Media;
 
 
+using Pointer = NordeDor.ElviLio.Commands.Pointer;
 namespace NordeDor.ElviLio.Controls
 {
     public partial class WPFInbox : BaseBox

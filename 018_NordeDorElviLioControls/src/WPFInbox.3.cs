@@ -18,13 +18,8 @@ using System.Windows.Threading;
 using Microsoft.Win32;
 using System.Linq;
 using NordeDor.Common;
-using NordeDor.Common.DTUAbstractions;
-using NordeDor.Common.DTU;
 using NordeDor.ElviLio.Enums;
-using NordeDor.ElviLio.Classes;
 
-using NordeDor.ElviLio.Interaction;
-using NordeDor.ElviLio.Interop;
 using NordeDor.ElviLio.WPFUtilities;
 
 
@@ -92,13 +87,13 @@ namespace NordeDor.ElviLio.Controls
 
                 //here we are setting the value of the animatable true if there is one animatable in the list and false if
                 //  there are more than one animatables or if there are none.
-                if (SelectionChange != null)
+                if (dh != null)
                 {
                     // First argument is true only when exactly one item is selected in total,
                     // counting elements and strokes together, that item is animatable, and it is
                     // not a transparent text box. Example: one text box plus one stroke gives a
                     // count of 2, so false.
-                    SelectionChange(foundAnim
+                    dh(foundAnim
                             && MyCanvas.GetSelectedElements().Count + MyCanvas.GetSelectedStrokes().Count == 1
                             && !drawObject, cont2, firstIndex);
                 }
@@ -170,11 +165,11 @@ namespace NordeDor.ElviLio.Controls
                 // element 0.
                 EmbeddedPoll p = (EmbeddedPoll)MyCanvas.GetSelectedElements()[0];
                 if
-                    (updateColorTextBar != null)
+                    (cx != null)
                 {
                     // The text bar takes the poll's colour, converted from a WPF media colour, and
                     // the poll's font size.
-                    updateColorTextBar(true, ColorConversion.ConvertFromMediaColor(p.Color), p.TextFontSize);
+                    cx(true, ColorConversion.ConvertFromMediaColor(p.Color), p.TextFontSize);
                 }
 
                 //make all adorners invisible
@@ -198,9 +193,9 @@ namespace NordeDor.ElviLio.Controls
                 // hide the text bar and reset it to the drawing colour at size 20.
                 callSetTextBarVisible(false, false);
 
-                if (updateColorTextBar != null)
+                if (cx != null)
                 {
-                    updateColorTextBar(false, localTool.drawingColor, 20);
+                    cx(false, localTool.drawingColor, 20);
                 }
 
                 // The flag makes the SelectionChanged raised by Select(null, null) return at the
@@ -344,9 +339,9 @@ namespace NordeDor.ElviLio.Controls
 
         private void dScroll_Modified()
         {
-            if (Modified != null)
+            if (cg != null)
             {
-                Modified();
+                cg();
             }
         }
 
@@ -459,13 +454,13 @@ namespace NordeDor.ElviLio.Controls
                 Commit();
 
                 // Deactivating while in text mode switches the tool to the pen and raises
-                // textModeCancelled with the new tool.
+                // ch with the new tool.
                 if (localTool.currentTool == toolType.TextModeTool && !value)
                 {
                     localTool.currentTool = toolType.PenTool;
-                    if (textModeCancelled != null)
+                    if (ch != null)
                     {
-                        textModeCancelled(toolType.PenTool, true);
+                        ch(toolType.PenTool, true);
                     }
                 }
                 else if (localTool.currentTool == toolType.TextModeTool)
@@ -708,8 +703,8 @@ namespace NordeDor.ElviLio.Controls
                 // These three settings are static, so changing one affects every inbox and raises
                 // its static toggle event once.
                 _bIgnorePressure = value;
-                if (ignorePressureToggled != null)
-                    ignorePressureToggled(value);
+                if (cy != null)
+                    cy(value);
             }
         }
 
@@ -719,8 +714,8 @@ namespace NordeDor.ElviLio.Controls
             set
             {
                 _bRealTimeSmoothing = value;
-                if (realTimeSmoothingToggled != null)
-                    realTimeSmoothingToggled(value);
+                if (cz != null)
+                    cz(value);
             }
         }
         public static bool CheckSpelling
@@ -729,8 +724,8 @@ namespace NordeDor.ElviLio.Controls
             set
             {
                 _bCheckSpelling = value;
-                if (checkSpellingToggled != null)
-                    checkSpellingToggled(value);
+                if (da != null)
+                    da(value);
             }
         }
         /// <summary>

@@ -86,7 +86,7 @@ namespace NordeDor.ElviLio.Controls
             cmItemInsertBack.Visibility = pageReadOnly ? Visibility.Visible : Visibility.Collapsed;
 
             cmItemOtherBack.Visibility =
-                (MyBoxType == BoxType.Normal && pageReadOnly) ||
+                (MyBoxType == BoxType.Document && pageReadOnly) ||
                 MyBoxType == BoxType.ProjectorMode && pageReadOnly
                 ? Visibility.Visible
                 : Visibility.Collapsed;
@@ -109,7 +109,7 @@ namespace NordeDor.ElviLio.Controls
                     {
                         case "cmFPSeparator3":
                             ((Separator)item).Visibility = MyBoxType == BoxType.PrivateNotes ||
-                               (MyBoxType == BoxType.Normal && pageReadOnly) ||
+                               (MyBoxType == BoxType.Document && pageReadOnly) ||
                             MyBoxType == BoxType.ProjectorMode && pageReadOnly
                             ? Visibility.Visible
                             : Visibility.Collapsed;
@@ -122,28 +122,28 @@ namespace NordeDor.ElviLio.Controls
                     {
                         case "cmFPItemLined":
                             ((MenuItem)item).Visibility = MyBoxType == BoxType.PrivateNotes ||
-                               (MyBoxType == BoxType.Normal && pageReadOnly) ||
+                               (MyBoxType == BoxType.Document && pageReadOnly) ||
                             MyBoxType == BoxType.ProjectorMode && pageReadOnly
                             ? Visibility.Visible
                             : Visibility.Collapsed;
                             break;
                         case "cmFPItemGraph":
                             ((MenuItem)item).Visibility = MyBoxType == BoxType.PrivateNotes ||
-                               (MyBoxType == BoxType.Normal && pageReadOnly) ||
+                               (MyBoxType == BoxType.Document && pageReadOnly) ||
                             MyBoxType == BoxType.ProjectorMode && pageReadOnly
                             ? Visibility.Visible
                             : Visibility.Collapsed;
                             break;
                         case "cmFPItemBlank":
                             ((MenuItem)item).Visibility = MyBoxType == BoxType.PrivateNotes ||
-                                                          (MyBoxType == BoxType.Normal && pageReadOnly) ||
+                                                          (MyBoxType == BoxType.Document && pageReadOnly) ||
                                                           MyBoxType == BoxType.ProjectorMode && pageReadOnly
                                                               ? Visibility.Visible
                                                               : Visibility.Collapsed;
                             break;
                         case "cmFPItemOther":
                             ((MenuItem)item).Visibility = MyBoxType != BoxType.PrivateNotes &&
-                                                          (MyBoxType == BoxType.Normal && pageReadOnly) ||
+                                                          (MyBoxType == BoxType.Document && pageReadOnly) ||
                                                           MyBoxType == BoxType.ProjectorMode && pageReadOnly
                                                               ? Visibility.Visible
                                                               : Visibility.Collapsed;
@@ -180,7 +180,7 @@ namespace NordeDor.ElviLio.Controls
             contextMenuPaste = pt;
 
             //If the point where the user right clicked is not on the selection
-            if (MyCanvas.HitTestSelection(pt) == SelectionHitResult.None)
+            if (MyCanvas.HitTestSelection(pt) == InkCanvasSelectionHitResult.None)
             {
                 if (!MyCanvas.GetSelectionBounds().Contains(pt)) //The point isnt within the bounds
                 {   //Default

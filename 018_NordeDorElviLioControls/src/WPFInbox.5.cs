@@ -10,14 +10,10 @@ using System.Windows;
 using System.Windows.Input;
 using NordeDor.Common;
 using NordeDor.ElviLio.Graphics;
-using NordeDor.ElviLio.Inking;
 using NordeDor.ElviLio.Commands;
 using NordeDor.ElviLio.Enums;
-using NordeDor.ElviLio.Events;
 using Microsoft.Win32;
 using System.Windows.Documents;
-using NordeDor.ElviLio.GUI;
-using NordeDor.ElviLio.Util;
 using NordeDor.ElviLio.WPFUtilities;
 using System.Windows.Annotations;
 using System.Text.RegularExpressions;
@@ -114,7 +110,7 @@ namespace NordeDor.ElviLio.Controls
                 {
                     // Picking any stroke of a hold pulls in every stroke stored for that hold's
                     // unique ID, so a hold is always selected as a whole.
-                    if (getObjectTypeFromStroke(strokeChanged) == (int)ObjectCreated.Hold)
+                    if (getObjectTypeFromStroke(strokeChanged) == (int)ObjectType.Table)
                     {
                         // The hold's unique ID must be a key in customStrokes, or the indexer
                         // throws and the catch below abandons the rest of this handler.
@@ -293,7 +289,7 @@ namespace NordeDor.ElviLio.Controls
                     {
                         EditDet det = new EditDet();
                         det.ObjectID_String = getUniqueIDFromStroke(stroke);
-                        if (getObjectTypeFromStroke(stroke) == (int)ObjectCreated.Hold)
+                        if (getObjectTypeFromStroke(stroke) == (int)ObjectType.Table)
                         {
                             if (!masterGroupStrokeList.Contains(new System.Guid(det.ObjectID_String)))
                             {
@@ -537,7 +533,7 @@ namespace NordeDor.ElviLio.Controls
                     }
                     //If our selection is nonempty and we are not situated over the selection, we would like to clear out our previous selction
                     //eg: we want to initiate rubber banding.
-                    else if (!(MyCanvas.GetSelectionBounds().Contains(pt) || (MyCanvas.HitTestSelection(pt) != SelectionResizeHandle.None)))
+                    else if (!(MyCanvas.GetSelectionBounds().Contains(pt) || (MyCanvas.HitTestSelection(pt) != InkCanvasSelectionHitResult.None)))
                     {
                         this.CaptureMouse();// Capture the mouse.
                         Commit();// Clear our selection.

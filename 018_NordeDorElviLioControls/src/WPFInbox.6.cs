@@ -572,7 +572,7 @@ namespace NordeDor.ElviLio.Controls
             dyTextBox.RichTextBoxSelectionChanged += RichTextBox_RichTextFontChanged;
         }
 
-        public void SetTextModeContents(NordeDor.ElviLio.DomainData.Page page)
+        public void SetTextModeContents(Page page)
         {
             if (String.IsNullOrEmpty(page.TextModeContentsModXaml))
             {

@@ -12,14 +12,15 @@ using System.Windows.Forms;
 using NordeDor.Common;
 using System.Security.Cryptography;
 using NordeDor.ElviLio.Enums;
+using NordeDor.ElviLio.Controls.Properties;
 using PColor = NordeDor.ElviLio.WPFUtilities.ColorConversion;
 using Color = System.Drawing.Color;
 using BColor = System.Windows.Media.Color;
-using NordeDor.ElviLio.Controls.Properties;
 using NordeDor.ElviLio.WPFUtilities;
 using NordeDor.ElviLio.Graphics;
 using System.Collections.Generic;
 
+using Convert = System.Convert;
 namespace NordeDor.ElviLio.Controls {
     public partial class WPFInbox : BaseBox
     {
@@ -73,7 +74,7 @@ namespace NordeDor.ElviLio.Controls {
                                 Log.WriteException(new Exception("There was an error while serializing the ink stroke"));
                                 break;
                             }
-                            theStroke.AddPropertyData(g_OTypeID, (int)inkType.Pen);
+                            theStroke.AddPropertyData(g_OTypeID, (int)ObjectType.InkStroke);
                             theStroke.AddPropertyData(g_UTypeID, userTypePen);
                             theStroke.AddPropertyData(g_UniqueID, penID.ToString());
 							// The last flag is true only when the stroke colour is exactly purple.
@@ -214,11 +215,11 @@ namespace NordeDor.ElviLio.Controls {
                         // sanitizeString returns true when it changed the text. The user is told,
                         // and the cleaned text is what gets stored.
                         if (NoteBook.sanitizeString(ref sText)) {
-                            System.Windows.Forms.MessageBox.Show(Resources.IllegalCharRemoved, Resources.NordeDor, System.Windows.Forms.MessageBoxButtons.OK);
+                            System.Windows.Forms.MessageBox.Show(Properties.Resources.IllegalCharRemoved, Properties.Resources.NordeDor, System.Windows.Forms.MessageBoxButtons.OK);
                         }
                         String sLocation = lbl.URI;
                         if (NoteBook.sanitizeString(ref sLocation)) {
-                            System.Windows.Forms.MessageBox.Show(Resources.IllegalCharRemoved, Resources.NordeDor, System.Windows.Forms.MessageBoxButtons.OK);
+                            System.Windows.Forms.MessageBox.Show(Properties.Resources.IllegalCharRemoved, Properties.Resources.NordeDor, System.Windows.Forms.MessageBoxButtons.OK);
                         }
                         Link temp = new Link(lbl.UniqueID, (int)lbl.UserType, DEFAULT_WIDTH, DEFAULT_HEIGHT,
                                         Convert.ToInt32((lbl.FontSize*3/4)), //font
@@ -243,7 +244,7 @@ namespace NordeDor.ElviLio.Controls {
 							temp = new NordeDor.ElviLio.Graphics.Image(wImage.UniqueID, (int)wImage.UserType, DEFAULT_WIDTH, DEFAULT_HEIGHT, new DPoint((int)topLeft.X, (int)topLeft.Y), wImage.imgPath, (int)imageSize.Width, (int)imageSize.Height, ((float)(int)dpi.X));
 							if (Errors.IsCommunicationError(temp.RetCode))
 							{
-								result = System.Windows.Forms.MessageBox.Show(Errors.getMessage(temp.RetCode), Resources.NordeDor, MessageBoxButtons.RetryCancel);
+								result = System.Windows.Forms.MessageBox.Show(Errors.getMessage(temp.RetCode), Properties.Resources.NordeDor, MessageBoxButtons.RetryCancel);
 							}
 							else if (temp.RetCode == 900000102)
 							{
@@ -256,7 +257,7 @@ namespace NordeDor.ElviLio.Controls {
 							}
 							else if (temp.RetCode != 0)
 							{
-								System.Windows.MessageBox.Show(Errors.getMessage(temp.RetCode), Resources.NordeDor, System.Windows.MessageBoxButton.OK);
+								System.Windows.MessageBox.Show(Errors.getMessage(temp.RetCode), Properties.Resources.NordeDor, System.Windows.MessageBoxButton.OK);
 							}
 						} while (result == DialogResult.Retry);
 						// The image is stored only when it loaded with code 0, so a failed image
@@ -325,9 +326,9 @@ namespace NordeDor.ElviLio.Controls {
                     i--;
                 // Each item is drawn only when the display flag for its owner type is on. Items of
                 // other user types are never drawn.
-                if ((obj.theUserType == (int)UserType.MODERATOR && DispMod) ||
-                (obj.theUserType == (int)UserType.PARTICIPANT && DispPart) ||
-                (obj.theUserType == (int)UserType.BACKGROUND && DispBack))
+                if ((obj.theUserType == (int)ObjectUserType.Moderator && DispMod) ||
+                (obj.theUserType == (int)ObjectUserType.Participant && DispPart) ||
+                (obj.theUserType == (int)ObjectUserType.Background && DispBack))
                     DrawObject(obj, true);
             }
             PageNo = pNum;
@@ -601,7 +602,7 @@ namespace NordeDor.ElviLio.Controls {
 										getUserTypeFromStroke(s) == (int)m_UserType)
 									{
 										if (DoesPropertyExist(s, g_OTypeID) &&
-											getObjectTypeFromStroke(s) == (int)inkType.Table &&
+											getObjectTypeFromStroke(s) == (int)ObjectType.Table &&
 											DoesPropertyExist(s, g_UTypeID) &&
 											getUserTypeFromStroke(s) == (int)m_UserType)
 										{
@@ -693,7 +694,7 @@ namespace NordeDor.ElviLio.Controls {
 			catch (Exception ex)
 			{
 				Log.WriteException(ex);
-				System.Windows.MessageBox.Show(Resources.ErrTryingToUndo, Resources.NordeDor, MessageBoxButton.OK);
+				System.Windows.MessageBox.Show(Properties.Resources.ErrTryingToUndo, Properties.Resources.NordeDor, MessageBoxButton.OK);
 			}
 			finally
 			{

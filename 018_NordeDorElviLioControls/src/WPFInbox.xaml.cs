@@ -16,14 +16,11 @@ using System.ComponentModel;
 using System.Windows.Media.Imaging;
 using NordeDor.ElviLio.Enums;
 using NordeDor.ElviLio.Graphics;
-using NordeDor.ElviLio.Presentations;
-using NordeDor.ElviLio.Utilities;
-using NordeDor.ElviLio.Parsing;
-using WPFUtilities;
 using NordeDor.Common;
 using System.Xml.Serialization;
 using System.Xml.Schema;
 
+using Convert = System.Convert;
 namespace NordeDor.ElviLio.Controls
 {
     public partial class WPFInbox : BaseBox
@@ -34,7 +31,7 @@ namespace NordeDor.ElviLio.Controls
         /// goes out as a GraphicsObject list, and an empty selection on a selected inbox copies the
         /// whole page. Any exception is logged and whatever was set before it is still returned.
         /// </summary>
-        private DataObject createDataObjectFromSelection(bool isDragDrop, MemoryStream dragStream)
+        private DataObject createDataObjectFromSelection(bool isDragDrop, MemoryStream dragStream = null)
         {
             DataObject data = new DataObject();
 
@@ -358,7 +355,7 @@ namespace NordeDor.ElviLio.Controls
                         {
                             s.AddPropertyData(g_UniqueID, Guid.NewGuid().ToString());
                             s.AddPropertyData(g_UTypeID, (int)this.m_UserType);
-                            s.AddPropertyData(g_OTypeID, (int)ObjectType.PEN);
+                            s.AddPropertyData(g_OTypeID, (int)ObjectType.InkStroke);
                             MyCanvas.Strokes.Add(s);
                             addStrokeToList(s);
                             createPenObject(s);
@@ -473,7 +470,7 @@ namespace NordeDor.ElviLio.Controls
                 return;
             }
 
-            s.AddPropertyData(g_OTypeID, (int)ObjectType.PEN);
+            s.AddPropertyData(g_OTypeID, (int)ObjectType.InkStroke);
             s.AddPropertyData(g_UniqueID, Guid.NewGuid().ToString());
             s.AddPropertyData(g_UTypeID, (int)this.m_UserType);
             addStrokeToList(s);
@@ -541,7 +538,7 @@ namespace NordeDor.ElviLio.Controls
                 // its margins taken off; e.g. margins of 5 on each side give 1014x758.
                 newBox.Height = 768 - (newBox.Margin.Top + newBox.Margin.Bottom);
                 newBox.Width = 1024 - (newBox.Margin.Left + newBox.Margin.Right);
-                Panel.SetZIndex(newBox, isMod ? (int)ZIndex.FULLPAGE_MOD_TEXTBOX : (int)ZIndex.FULLPAGE_TEXTBOX);
+                Panel.SetZIndex(newBox, isMod ? (int)ZOrder.TextModeMod : (int)ZOrder.TextModePart);
                 BrushConverter convert = new BrushConverter();
                 // Only named drawing colours can be turned into a brush by name, so other colours
                 // leave the default foreground.

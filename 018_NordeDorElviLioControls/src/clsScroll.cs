@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using NordeDor.ElviLio;
 using NordeDor.ElviLio.Graphics;
-using NordeDor.ElviLio.Graphics.Utilities;
 using System.Windows.Controls;
 using NordeDor.ElviLio.Commands;
 

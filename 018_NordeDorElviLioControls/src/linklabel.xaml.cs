@@ -11,6 +11,7 @@ using NordeDor.ElviLio.Enums;
 using NordeDor.Common;
 using System.Globalization;
 
+using Convert = System.Convert;
 namespace NordeDor.ElviLio.Controls
 {
     /// <summary>

@@ -14,6 +14,7 @@ using NordeDor.ElviLio.Graphics;
 using NordeDor.Common;
 using System.Runtime.Versioning;
 
+using Convert = System.Convert;
 namespace NordeDor.ElviLio.Controls
 {
     public partial class WPFInbox : BaseBox
@@ -128,7 +129,7 @@ namespace NordeDor.ElviLio.Controls
                     ck(iList, dScroll.activePage);
                 }
 
-                localTool.currentTool = clsDrawingTool.toolType.SelectionTool;
+                localTool.currentTool = toolType.SelectionTool;
                 List<UIElement> l = new List<UIElement>();
                 StrokeCollection sc = new StrokeCollection();
 
@@ -527,7 +528,7 @@ namespace NordeDor.ElviLio.Controls
                 {
                     if (clsDrawingTool.activePalette)
                     {
-                        localTool.currentTool = clsDrawingTool.toolType.PaletteTool;
+                        localTool.currentTool = toolType.PaletteTool;
                     }
                     else
                     {
@@ -854,7 +855,7 @@ namespace NordeDor.ElviLio.Controls
                         newText.Document.Foreground = b;
                     }
 
-                    localTool.currentTool = clsDrawingTool.toolType.SelectionTool;
+                    localTool.currentTool = toolType.SelectionTool;
 
                     _bOpenControls = true;
 

@@ -1,0 +1,9 @@
+using System;
+using System.Windows.Controls;
+
+namespace NordeDor.ElviLio.Controls
+{
+    public class NordeDorRichTextBox : RichTextBox
+    {
+    }
+}
