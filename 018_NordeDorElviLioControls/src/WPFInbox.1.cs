@@ -180,7 +180,13 @@ namespace NordeDor.ElviLio.Controls
                     bandAdorner = new RubberBandAdorner(RubberBand, localTool.DrawingThickness);
                     AdornerLayer layer = AdornerLayer.GetAdornerLayer(RubberBand);
                     if (layer != null)
-                        layer.Add(bandAdorner);
+                    {
+                        // The pieces drop the band by removing it from the canvas; its adorner
+                        // leaves the layer with it.
+                        RubberBandAdorner adorner = bandAdorner;
+                        layer.Add(adorner);
+                        RubberBand.Unloaded += (s, e) => layer.Remove(adorner);
+                    }
                 }
 
                 if (RubberBand is Line)
