@@ -89,7 +89,6 @@ namespace NordeDor.ElviLio.Controls
                         break;
 
                     case BrowserPos.FullScreen:
-                    case BrowserPos.Full:
                         if (!clsDrawingTool.activePalette && localTool.activeWebPanel)
                         {
                             loc = new Point(462, 334);
