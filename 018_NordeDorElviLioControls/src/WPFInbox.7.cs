@@ -2,10 +2,8 @@ using NordeDor.Common;
 using NordeDor.ElviLio;
 using NordeDor.ElviLio.Commands;
 using NordeDor.ElviLio.Controls;
-using NordeDor.ElviLio.Delegates;
 using NordeDor.ElviLio.Enums;
 using NordeDor.ElviLio.Graphics;
-using NordeDor.ElviLio.Utils;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -91,7 +89,6 @@ namespace NordeDor.ElviLio.Controls
                         break;
 
                     case BrowserPos.FullScreen:
-                    case BrowserPos.Full:
                         if (!clsDrawingTool.activePalette && localTool.activeWebPanel)
                         {
                             loc = new Point(462, 334);
