@@ -123,7 +123,7 @@ Partial Public Class NordeDorControls
                     SelectWorkstationList()
                 Case NordeDorControlType.AnimationTimeline
                     SelectAnimationTimeline()
-                Case NordeDorControlType.OnTaskControls
+                Case NordeDorControlType.OnTask
                     SelectOnTask()
                 Case NordeDorControlType.None
                     Throw New Exception("Set ActiveControl failed: ActiveControl should never be set to None")
@@ -684,9 +684,9 @@ Partial Public Class NordeDorControls
             pnlOnTask.BringToFront()
             UncheckAllButtons()
             btnOnTask.Checked = True
-            If Not m_openControl = NordeDorControlType.OnTaskControls Then
-                m_openControl = NordeDorControlType.OnTaskControls
-                RaiseEvent ControlChanged(NordeDorControlType.OnTaskControls)
+            If Not m_openControl = NordeDorControlType.OnTask Then
+                m_openControl = NordeDorControlType.OnTask
+                RaiseEvent ControlChanged(NordeDorControlType.OnTask)
             End If
         Else : SelectNextTaskPane()
         End If
@@ -738,7 +738,7 @@ Partial Public Class NordeDorControls
                 ActivateMonitorList()
             Case NordeDorControlType.AnimationTimeline
                 ActivateAnimationTimeline()
-            Case NordeDorControlType.OnTaskControls
+            Case NordeDorControlType.OnTask
                 ActivateOnTask()
             Case Else
                 ' Unknown types, None included, are logged with the stack trace, and the first
@@ -919,7 +919,7 @@ Partial Public Class NordeDorControls
                 Return Not CanSelectMonitorList()
             Case NordeDorControlType.AnimationTimeline
                 Return Not CanSelectAnimationTimeline()
-            Case NordeDorControlType.OnTaskControls
+            Case NordeDorControlType.OnTask
                 Return Not CanSelectOnTask()
             Case NordeDorControlType.None
                 Return True

@@ -57,7 +57,7 @@ Public Class audioManager
         End If
       End If
 
-      Dim devices As List(Of AudioDevice)
+      Dim devices As List(Of String)
 
       devices = AudioCapture.RecordingDevices()
 

@@ -182,8 +182,8 @@ Partial Public Class frmDocument
          If mdiNORDEDOR.Instance.RibbonControl1.SelectedRibbonTabItem Is mdiNORDEDOR.Instance.rtabMonitor Then
             mdiNORDEDOR.Instance.RibbonControl1.SelectFirstVisibleRibbonTab()
          End If
-         If Moderator AndAlso Inboxes.dScroll.InSession And mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ActiveControl = NordeDorControlType.NSMonitor Then
-            mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ActivateControl(NordeDorControlType.QuestionsTab)
+         If Moderator AndAlso Inboxes.dScroll.InSession And mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ActiveControl = NordeDorControlType.WorkstationList Then
+            mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ActivateControl(NordeDorControlType.ParticipantList)
          End If
 
          ' The timeline must be assigned before the refresh, because UpdateAnimationTimeline does

@@ -124,27 +124,27 @@ Partial Public Class frmMonitor2
 
             Select Case data.EventType
 
-                Case MonitorEventTypes.WORKSTATIONS_UPDATE
+                Case MonitorEventType.WKS_UPDATE_ALL
 
                     Dim ds As DataSet = data.data
                     nRet = handleWksUpdate(ds)
 
-                Case MonitorEventTypes.MCR_STOPPED
+                Case MonitorEventType.SAFE_STOP_SVC
                     handleMcrStopped()
 
-                Case MonitorEventTypes.MCR_MESSAGE
+                Case MonitorEventType.MESSAGE_FROM_SERVER
                     Dim msg As MCRMessageData = data.data
                     handleMCRMessage(msg)
 
-                Case MonitorEventTypes.FILE_TRANSFER_DOWNLOAD_NOTICE
+                Case MonitorEventType.FILE_TRANSFER_DOWNLOAD
                     Dim fileNotice As FileTransferDownloadData = data.data
                     processFileTransferDownloadNotice(fileNotice)
 
-                Case MonitorEventTypes.FILE_CHUNK
+                Case MonitorEventType.FILE_TRANSFER_WKS_FILE
                     Dim fileData As MonitorEventFile = data.data
                     processFileChunk(fileData)
 
-                Case MonitorEventTypes.EXPECTED_WORKSTATIONS_UPDATE
+                Case MonitorEventType.EXPECTEDWKSDATA
 
                     Dim ds As DataSet = data.data
                     nRet = handleExpectedWksUpdate(ds)
@@ -267,31 +267,31 @@ Partial Public Class frmMonitor2
         Try
             ' Commands not listed here are ignored.
             Select Case Msg.nMCRCommand
-                Case MCRCommands.mcr_returndetail
+                Case MonitorTypes.MCR_COMMAND_TYPE.MCR_RETURN_DETAIL
                     processReturnedDetail(Msg)
-                Case MCRCommands.mcr_returnthumb
+                Case MonitorTypes.MCR_COMMAND_TYPE.MCR_RETURN_THUMB
                     processReturnedThumbnail(Msg)
-                Case MCRCommands.mcr_prwkson
+                Case MonitorTypes.MCR_COMMAND_TYPE.MCR_PR_WKS_ON
                     AddWks(Msg)
-                Case MCRCommands.mcr_rsstart
+                Case MonitorTypes.MCR_COMMAND_TYPE.MCR_RS_START
                     processRSStart(Msg)
-                Case MCRCommands.mcr_rsend
+                Case MonitorTypes.MCR_COMMAND_TYPE.MCR_RS_END
                     processRSEnd(Msg)
-                Case MCRCommands.mcr_rsframe
+                Case MonitorTypes.MCR_COMMAND_TYPE.MCR_RS_FRAME
                     processRSFrame(Msg)
-                Case MCRCommands.mcr_rskeepAlive
+                Case MonitorTypes.MCR_COMMAND_TYPE.MCR_RC_KEEP_ALIVE_ACK
                     processRSKeepAlive(Msg)
-                Case MCRCommands.mcr_rsRRack
+                Case MonitorTypes.MCR_COMMAND_TYPE.MCR_RS_RR_ACK
                     processRSRRAck(Msg)
-                Case MCRCommands.mcr_rstimeout
+                Case MonitorTypes.MCR_COMMAND_TYPE.MCR_RS_TIMEOUT
                     processRSTimeout(Msg)
-                Case MCRCommands.mcr_fileStart
+                Case MonitorTypes.MCR_COMMAND_TYPE.MCR_FILE_START
                     processFileDownloadAck(Msg)
-                Case MCRCommands.mcr_ChatMessage
+                Case MonitorTypes.MCR_COMMAND_TYPE.MCR_CHAT_MESSAGE
                     ProcessChatMessage(Msg)
-                Case MCRCommands.mcr_ChatMessageMult
+                Case MonitorTypes.MCR_COMMAND_TYPE.MCR_CHAT_MESSAGE_MULT
                     ProcessChatMessageMult(Msg)
-                Case MCRCommands.mcr_submit
+                Case MonitorTypes.MCR_COMMAND_TYPE.MCR_SUBMIT
                     processParticipantFileSubmission(Msg)
             End Select
         Catch ex As Exception

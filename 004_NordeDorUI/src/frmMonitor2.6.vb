@@ -221,7 +221,7 @@ Partial Public Class frmMonitor2
         Dim VarRetArr As New ArrayList
         '32208 check mdi control first for current tab.  Some dialogs are modal and will fail the test. If the CET is active return. If not
         'check if mdi is active current tab then run active child test.
-        If mdiNORDEDOR.Instance.ActiveMdiChild Is Me Or My.Forms.mdiNORDEDOR.ExpandableNordeDorControls1.ActiveControl = NordeDorControlType.CET Then
+        If mdiNORDEDOR.Instance.ActiveMdiChild Is Me Or My.Forms.mdiNORDEDOR.ExpandableNordeDorControls1.ActiveControl = NordeDorControlType.WorkstationList Then
             retCode = getSelectedUsers(VarRetArr)
         Else
             VarRetArr = Nothing
@@ -235,7 +235,7 @@ Partial Public Class frmMonitor2
         Dim VarRetArr As New ArrayList
         '32208 check mdi control first for current tab.  Some dialogs are modal and will fail the test. If the CET is active return. If not
         'check if mdi is active current tab then run active child test.
-        If mdiNORDEDOR.Instance.ActiveMdiChild Is Me Or My.Forms.mdiNORDEDOR.ExpandableNordeDorControls1.ActiveControl = NordeDorControlType.CET Then
+        If mdiNORDEDOR.Instance.ActiveMdiChild Is Me Or My.Forms.mdiNORDEDOR.ExpandableNordeDorControls1.ActiveControl = NordeDorControlType.WorkstationList Then
             retCode = getSelectedUsersDetail(VarRetArr)
         Else
             VarRetArr = Nothing

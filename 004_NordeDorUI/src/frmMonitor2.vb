@@ -477,6 +477,26 @@ Partial Public Class frmMonitor2
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The workstation has started sending its screen: the pending request becomes the active one,
+    ''' the init timeout and notice are cleared on the UI thread and the keep-alive loop starts.
+    ''' </summary>
+    Private Sub processRSStart(ByVal Msg As MCRMessageData)
+        Try
+            Me.ConvertRSPending()
+            Me.bRSRestartSignaled = False
+            Me.Invoke(New System.Threading.ThreadStart(Sub()
+                                                           Me.timerInitTimeout.Stop()
+                                                           Me.ClearRSInitializeNotice()
+                                                       End Sub))
+            Dim keepAlive As New System.Threading.Thread(AddressOf KeepAliveThread)
+            keepAlive.IsBackground = True
+            keepAlive.Start()
+        Catch ex As Exception
+            Log.WriteException(ex)
+        End Try
+    End Sub
+
     Private Sub processRSEnd(ByVal Msg As MCRMessageData)
         Try
         Catch ex As Exception

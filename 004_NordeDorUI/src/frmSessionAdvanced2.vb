@@ -475,7 +475,7 @@ Public Class frmSessionAdvanced2
                     ServerCon.SessionDoc.Text = String.Format(My.Resources.eldemex.SessionFileNameFormat, sdi.DefaultName)
                 End If
                 ' The chat type is pushed only when a default other than none is set.
-                If (ServerCon.Preferences.VisionChatDefault <> ChatTypeEnum.none) Then
+                If (ServerCon.Preferences.VisionChatDefault <> ElviLio.Commands.SCode.None) Then
                     Dim CT As New ElviLio.Commands.ChatTypeUpdate(ServerCon.Preferences.VisionChatDefault, False)
                     ServerCon.SessionDoc.ChatControl.UpdateChatType(CT)
                     CT = Nothing

@@ -439,7 +439,7 @@ Partial Public Class mdiNORDEDOR
 
     Public Property UserStatusVisible() As Boolean
         Get
-            Return ExpandableNordeDorControls1.ActiveControl = NordeDorControlType.UserStatus
+            Return ExpandableNordeDorControls1.ActiveControl = NordeDorControlType.ParticipantList
         End Get
         Set(ByVal value As Boolean)
             Try

@@ -1077,13 +1077,13 @@ Partial Public Class mdiNORDEDOR
                             ' notification or toast.
                             If info.MyMID < ServerCon.SessionX.MIDAtJoin Then
                                 ServerCon.SessionDoc.ChatControl.QuietUpdateChatType(CType(p, ChatTypeUpdate))
-                                If CType(p, ChatTypeUpdate).ChatType = ChatStatus.ToAll Then
+                                If CType(p, ChatTypeUpdate).ChatType = SCode.All Then
                                     If ServerCon.SessionDoc.Moderator Then
                                         ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatPartToAll
                                     Else
                                         ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatToAll
                                     End If
-                                ElseIf CType(p, ChatTypeUpdate).ChatType = ChatStatus.ToModerator Then
+                                ElseIf CType(p, ChatTypeUpdate).ChatType = SCode.Mods Then
                                     If ServerCon.SessionDoc.Moderator Then
                                         ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatPartToMod
                                     Else
@@ -1116,13 +1116,13 @@ Partial Public Class mdiNORDEDOR
                                 End If
                             End If
                             sessDoc.ChatControl.UpdateChatType(CType(p, ChatTypeUpdate))
-                            If CType(p, ChatTypeUpdate).ChatType = ChatStatus.ToAll Then
+                            If CType(p, ChatTypeUpdate).ChatType = SCode.All Then
                                 If sessDoc.Moderator Then
                                     ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatPartToAll
                                 Else
                                     ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatToAll
                                 End If
-                            ElseIf CType(p, ChatTypeUpdate).ChatType = ChatStatus.ToModerator Then
+                            ElseIf CType(p, ChatTypeUpdate).ChatType = SCode.Mods Then
                                 If ServerCon.SessionDoc.Moderator Then
                                     ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatPartToMod
                                 Else

@@ -46,7 +46,7 @@ Partial Public Class mdiNORDEDOR
 
             ' When the student list is expanded with students selected, control changes for those
             ' students only, and no participant control window opens.
-            If ExpandableNordeDorControls1.Expanded AndAlso ExpandableNordeDorControls1.ActiveControl = NordeDorControlType.StudentControl _
+            If ExpandableNordeDorControls1.Expanded AndAlso ExpandableNordeDorControls1.ActiveControl = NordeDorControlType.ParticipantList _
                     AndAlso StatusWindow.SelectedItemsCount > 0 Then
                 StatusWindow.ChangeControl()
             Else
@@ -102,7 +102,7 @@ Partial Public Class mdiNORDEDOR
             If ServerCon.SessionDoc.Moderator Then
                 ' A moderator with students selected in the student list requests panels from
                 ' those students instead of opening the management window.
-                If ExpandableNordeDorControls1.Expanded AndAlso ExpandableNordeDorControls1.ActiveControl = NordeDorControlType.StudentControl _
+                If ExpandableNordeDorControls1.Expanded AndAlso ExpandableNordeDorControls1.ActiveControl = NordeDorControlType.ParticipantList _
                     AndAlso StatusWindow.SelectedItemsCount > 0 Then
                     StatusWindow.RequestGetPanels()
                 Else
