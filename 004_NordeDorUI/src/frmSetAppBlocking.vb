@@ -117,8 +117,8 @@ Public Class frmSetAppBlocking
         defaultPlan.ReadOnly = True
         lbPlans.Items.Add(defaultPlan)
         Dim plans As New List(Of ProgramBlockPolicy)(ServerCon.Preferences.AppBlockPlans)
-        Dim shared As List(Of ProgramBlockPolicy) = CommServ.GetSharedAppBlockPlans()
-        If shared IsNot Nothing Then plans.AddRange(shared)
+        Dim sharedPlans As List(Of ProgramBlockPolicy) = CommServ.GetSharedAppBlockPlans()
+        If sharedPlans IsNot Nothing Then plans.AddRange(sharedPlans)
         For Each plan As ProgramBlockPolicy In plans
             lbPlans.Items.Add(plan)
             If plan.NAME = selectionName Then lbPlans.SelectedItem = plan
