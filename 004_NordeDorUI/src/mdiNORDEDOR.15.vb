@@ -88,7 +88,7 @@ Partial Public Class mdiNORDEDOR
     Private Sub StatusWindow_DirectChat(ByVal userID As String) Handles StatusWindow.DirectChat
         If ExpandableNordeDorControls1.ChatVisible = False Then
             ' The chat panel is shown first if hidden, then the recipient is set.
-            Me.ExpandableNordeDorControls1.ActivateControl(Common.NordeDorControlType.ChatWindow)
+            Me.ExpandableNordeDorControls1.ActivateControl(Common.NordeDorControlType.Chat)
         End If
         SessionDoc.ChatControl.SetRecipient(userID)
     End Sub
