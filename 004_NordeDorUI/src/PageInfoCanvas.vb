@@ -103,11 +103,11 @@ Public Class imageCachingAppContext
 
     Private Delegate Sub AddOrUpdateFilmstripDelegate(imagePath As String, fsGUID As Guid, pID As String, pNum As Integer)
 
-    Private Sub thePrintBox_PageComplete(ByVal theFSID As System.Guid, ByVal thePID As Guid, ByVal theAutoSaveName As String, ByVal pageNumber As Integer, sourceID As Guid)
+    Private Sub thePrintBox_PageComplete(ByVal theAutoSaveName As String, ByVal theFSID As System.Guid, ByVal thePID As Guid, ByVal pageNumber As Integer)
         If theAutoSaveName <> String.Empty Then
             ' An empty autosave name means no image was saved, so nothing is added.
-            ' BeginInvoke queues the update on the PrintBox thread without waiting for it.
-            thePrintBox.BeginInvoke(New AddOrUpdateFilmstripDelegate(AddressOf ScreenCapture.AddOrUpdateFilmstrip), theAutoSaveName, theFSID, thePID, pageNumber)
+            ' BeginInvoke queues the filmstrip update on the main window's thread without waiting for it.
+            mdiNORDEDOR.Instance.BeginInvoke(New AddOrUpdateFilmstripDelegate(AddressOf mdiNORDEDOR.Instance.AddOrUpdateFilmstripImage), theAutoSaveName, theFSID, thePID.ToString(), pageNumber)
         End If
 
     End Sub

@@ -192,7 +192,7 @@ Partial Public Class frmAdvPowerPoint
             importTool = New PowerPointImport.PowerPointImport(m_Filename, _
                                                         m_classID, _
                                                         intTeacherID, _
-                                                        PowerPointImportParentType.notebook, _
+                                                        PowerPointImportParentType.NordeDor, _
                                                         intfileType, _
                                                         Me.cbFitToPage.Checked, Me.cbAspect.Checked, hJustify, vJustify)
 
@@ -220,7 +220,7 @@ Partial Public Class frmAdvPowerPoint
 
     Private Sub HandleImportEvent(ByVal sender As Object, ByVal e As NordeDorPowerPointEventArgs) Handles importTool.ppImportEvent
         Select Case e.EventType
-            Case NordeDorPowerPointEventArgs.EventID.total_number_of_slides
+            Case NordeDorPowerPointEventArgs.EventID.PROGRESS_BAR_MAX
                 ' Import events can arrive off the UI thread, so progress updates are marshalled
                 ' before touching the bar.
                 If ProgressBar1.InvokeRequired Then
@@ -231,14 +231,14 @@ Partial Public Class frmAdvPowerPoint
                 Else
                     ProgressBar1.Maximum = CType(e.Args.Item(0), Integer)
                 End If
-            Case NordeDorPowerPointEventArgs.EventID.current_slide_number
+            Case NordeDorPowerPointEventArgs.EventID.PROGRESS_BAR_TICK
                 If ProgressBar1.InvokeRequired Then
                     Dim del As New UpdatePbValDel(AddressOf UpdatePbVal)
                     Invoke(del, New Object() {CType(e.Args.Item(0), Integer)})
                 Else
                     ProgressBar1.Value = CType(e.Args.Item(0), Integer)
                 End If
-            Case NordeDorPowerPointEventArgs.EventID.current_slide_text
+            Case NordeDorPowerPointEventArgs.EventID.STATUSUPDATE
                 Dim className As String = e.Args.Item(0).ToString
                 UpdateStatus(className)
         End Select

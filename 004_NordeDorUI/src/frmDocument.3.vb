@@ -188,7 +188,7 @@ Partial Public Class frmDocument
 
     Private Sub Inboxes_PenInversionChanged(ByVal sender As BaseBox.BoxType, ByVal wasInverted As Boolean)
         bPenWasInverted = wasInverted
-        If TypeOf mdiNORDEDOR.Instance.ActiveMdiChild Is frmDocument AndAlso sender = BaseBox.BoxType.WPFInBox Then
+        If TypeOf mdiNORDEDOR.Instance.ActiveMdiChild Is frmDocument AndAlso sender = BaseBox.BoxType.Document Then
             If wasInverted Then
                 mdiNORDEDOR.Instance.StudentMargin.OldTool = DirectCast(mdiNORDEDOR.Instance.ActiveMdiChild, frmDocument).Inboxes.OldTool
             End If

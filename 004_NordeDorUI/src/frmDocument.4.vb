@@ -591,7 +591,7 @@ Partial Public Class frmDocument
             Else
                 Inboxes.Focus()
             End If
-        ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.StudentDoc Then
+        ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.PrivateNotes Then
             With mdiNORDEDOR.Instance.StudentMargin
                 If .activeRichTextBox IsNot Nothing Then
                     .activeRichTextBox.Focus()
@@ -599,7 +599,7 @@ Partial Public Class frmDocument
                     .Focus()
                 End If
             End With
-        ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.Projector Then
+        ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.ProjectorMode Then
             If frmProjectorMode.Instance IsNot Nothing AndAlso frmProjectorMode.Instance.Inboxes IsNot Nothing Then
                 With frmProjectorMode.Instance.Inboxes
                     If .activeRichTextBox IsNot Nothing Then

@@ -111,11 +111,11 @@ Public Sub UpdateLineSpacingUI()
     ' is read.
     If Inboxes.PreviewAnimations Then Inboxes.PreviewAnimations = False
     If Not mdiNORDEDOR.Instance.StudentMargin Is Nothing AndAlso mdiNORDEDOR.Instance.StudentMargin.PreviewAnimations Then mdiNORDEDOR.Instance.StudentMargin.PreviewAnimations = False
-    If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.teacher AndAlso Not Inboxes.activeRichTextBox Is Nothing Then
+    If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.Document AndAlso Not Inboxes.activeRichTextBox Is Nothing Then
         Inboxes.activeRichTextBox.UpdateLineSpacingUI()
-    ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.margin AndAlso Not mdiNORDEDOR.Instance.StudentMargin.activeRichTextBox Is Nothing Then
+    ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.PrivateNotes AndAlso Not mdiNORDEDOR.Instance.StudentMargin.activeRichTextBox Is Nothing Then
         mdiNORDEDOR.Instance.StudentMargin.activeRichTextBox.UpdateLineSpacingUI()
-    ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.projector AndAlso Not frmProjectorMode.Instance.Inboxes.activeRichTextBox Is Nothing Then
+    ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.ProjectorMode AndAlso Not frmProjectorMode.Instance.Inboxes.activeRichTextBox Is Nothing Then
         frmProjectorMode.Instance.Inboxes.activeRichTextBox.UpdateLineSpacingUI()
     End If
 End Sub
@@ -133,7 +133,7 @@ Public Sub ExecuteCommand(ByVal command As String)
         Dim enabledInbox As WPFInbox = Nothing
 
         ' The following need the current rich textbox
-        If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.margin Then
+        If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.PrivateNotes Then
             ' The margin is focused before its active text box is read.
             If Not mainForm.StudentMargin.IsFocused Then
                 Dim res As Boolean = mainForm.StudentMargin.Focus
@@ -142,11 +142,11 @@ Public Sub ExecuteCommand(ByVal command As String)
             If Not mainForm.StudentMargin.activeRichTextBox Is Nothing Then
                 rtb = mainForm.StudentMargin.activeRichTextBox
             End If
-        ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.teacher Then
+        ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.Document Then
             If Not Inboxes.IsFocused Then Inboxes.Focus()
             enabledInbox = Inboxes
             If Not Inboxes.activeRichTextBox Is Nothing Then rtb = Inboxes.activeRichTextBox
-        ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.projector Then
+        ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.ProjectorMode Then
             Dim projectorMode As frmProjectorMode = frmProjectorMode.Instance
             enabledInbox = My.Forms.frmProjectorMode.Inboxes
             If Not projectorMode.Inboxes.activeRichTextBox Is Nothing Then rtb = projectorMode.Inboxes.activeRichTextBox
@@ -268,13 +268,13 @@ Public Sub ExecuteCommand(ByVal command As String)
                     Inboxes.Focus()
                 End If
                 CommitInboxChanges()
-                If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.teacher Then
+                If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.Document Then
                     Inboxes.clearSelection()
                     Inboxes.Selected = True
-                ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.margin Then
+                ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.PrivateNotes Then
                     mainForm.StudentMargin.clearSelection()
                     mainForm.StudentMargin.Selected = True
-                ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.projector Then
+                ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.ProjectorMode Then
                     Dim projectorMode As frmProjectorMode = frmProjectorMode.Instance
                     If Not projectorMode Is Nothing Then
                         projectorMode.Inboxes.clearSelection()
@@ -288,13 +288,13 @@ Public Sub ExecuteCommand(ByVal command As String)
                 If CancelFromExistingAudio() Then
                     Exit Sub
                 End If
-                If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.teacher Then
+                If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.Document Then
                     Inboxes.Focus()
                     Inboxes.Clear()
                     ' Only the teacher panel's thumbnail is queued again; clearing the margin
                     ' leaves the film strip untouched.
                     mainForm.imageCache.AddPageToQueue(Inboxes.dScroll.Book.GetPages(Inboxes.ActivePage), Inboxes.ActivePage, MyFilmStrip.ID, Tag, Not Inboxes.dScroll.InSession)
-                ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.margin Then
+                ElseIf WPFInbox.ActiveInboxOwner = BaseBox.BoxType.PrivateNotes Then
                     mainForm.StudentMargin.Focus()
                     mainForm.StudentMargin.Clear()
                 End If

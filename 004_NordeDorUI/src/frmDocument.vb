@@ -82,7 +82,7 @@ Partial Public Class frmDocument
 
             Log.WriteFormatted("Opening notebook", pFilename)
 
-            Inboxes = New WPFInbox(NordeDor.ElviLio.Controls.BaseBox.BoxType.Inboxes)
+            Inboxes = New WPFInbox(NordeDor.ElviLio.Controls.BaseBox.BoxType.Document)
             Inboxes.TabIndex = 3
 
             pnlInboxContainer.Controls.Add(wpfHost)
@@ -231,7 +231,7 @@ Partial Public Class frmDocument
 
             ' Student user IDs are shown on panels only for non-session notebooks, and only
             ' when the main window option is on.
-            Inboxes = New WPFInbox(NordeDor.ElviLio.Controls.BaseBox.BoxType.Inboxes, Not isSession AndAlso My.Forms.mdiNORDEDOR.ViewUserIDOnPanel)
+            Inboxes = New WPFInbox(NordeDor.ElviLio.Controls.BaseBox.BoxType.Document, Not isSession AndAlso My.Forms.mdiNORDEDOR.ViewUserIDOnPanel)
             Inboxes.TabIndex = 3
 
             pnlInboxContainer.Controls.Add(wpfHost)

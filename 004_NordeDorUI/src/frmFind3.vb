@@ -229,7 +229,7 @@ Partial Public Class frmFind3
             rtbfSearchOptions = RichTextBoxFinds.None
             If cbWholeWord.Checked = True Then
                 rtbfSearchOptions = rtbfSearchOptions Or RichTextBoxFinds.WholeWord
-                rtbFindOptions = rtbFindOptions Or FindOptions.WholeWord
+                rtbFindOptions = rtbFindOptions Or FindOptions.MatchWholeWord
             End If
             If cbCase.Checked = True Then
                 rtbfSearchOptions = rtbfSearchOptions Or RichTextBoxFinds.MatchCase
@@ -338,7 +338,7 @@ Partial Public Class frmFind3
                     ' and without case.
                     Dim i As Integer = remainingText.IndexOf(searchText, index, CType(IIf((options And FindOptions.MatchCase) = FindOptions.MatchCase, StringComparison.CurrentCulture, StringComparison.CurrentCultureIgnoreCase), StringComparison))
                     If i > -1 Then
-                        If (options And FindOptions.WholeWord) = FindOptions.WholeWord Then
+                        If (options And FindOptions.MatchWholeWord) = FindOptions.MatchWholeWord Then
                             Dim tr As TextRange = New TextRange(runVerifier.ContentStart.GetPositionAtOffset(i, LogicalDirection.Forward), runVerifier.ContentStart.GetPositionAtOffset(i + searchText.Length, LogicalDirection.Backward))
                             If SearchBox.IsWholeWord(tr, runVerifier) Then
                                 ContainedInObj = True

@@ -18,7 +18,7 @@ Imports DevComponents.DotNetBar
 
 Imports System.Collections.Generic
 Imports NordeDor.ElviLio.Monitor.Policy
-Imports NordeDor.PowerPointImport.PresentationConverter
+Imports NordeDor.PowerPointImport
 
 Imports NordeDor.ZalvaTro.Monitor.Thumbnails
 

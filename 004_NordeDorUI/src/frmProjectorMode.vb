@@ -30,7 +30,7 @@ Public Class frmProjectorMode
 
       ' Add any initialization after the InitializeComponent() call.
       SetAutoScaleDimensions()
-      Me.Inboxes = New ElviLio.Controls.WPFInbox(ElviLio.Controls.BaseBox.BoxType.PM, False)
+      Me.Inboxes = New ElviLio.Controls.WPFInbox(ElviLio.Controls.BaseBox.BoxType.ProjectorMode, False)
       Me.wpfHost.Child = Me.Inboxes
 
       Me.wpfHost.Size = Me.Size
@@ -163,7 +163,7 @@ Public Class frmProjectorMode
 
          ' Active ownership is released only if this window holds it, so another inbox keeps its
          ' ownership.
-         If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.PM Then WPFInbox.ResetActiveInboxOwner()
+         If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.ProjectorMode Then WPFInbox.ResetActiveInboxOwner()
          Try
             If returnNordeDor Then
                Dim dykscreen As Integer = 0
@@ -421,7 +421,7 @@ Public Class frmProjectorMode
    End Sub
 
    Private Sub MDIColorChanged(ByVal theColor As System.Drawing.Color)
-      If Inboxes.localTool.currentTool = toolType.HighLighter And WPFInbox.ActiveInboxOwner = BaseBox.BoxType.PM Then
+      If Inboxes.localTool.currentTool = toolType.HighLighter And WPFInbox.ActiveInboxOwner = BaseBox.BoxType.ProjectorMode Then
          Inboxes.Focus()
       End If
       Inboxes.localTool.drawingColor = theColor

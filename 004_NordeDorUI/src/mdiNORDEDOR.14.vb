@@ -293,7 +293,7 @@ Partial Public Class mdiNORDEDOR
 
         ' Edits in the teacher margin go through the projector-mode form. All other owners run the
         ' ribbon command.
-        If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.TeacherMargin Then
+        If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.ProjectorMode Then
             frmProjectorMode.Inboxes.editSelectedPoll()
         Else
 
@@ -313,7 +313,7 @@ Partial Public Class mdiNORDEDOR
         btnPollFontSize.Enabled = showBar
 
         If showBar Then
-            If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.StudentMargin Then
+            If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.PrivateNotes Then
                 ' This handler is attached on show and detached on hide, each only while the
                 ' student margin owns the active inbox. The two calls must stay paired so the edit
                 ' dialog is not opened more than once per request.
@@ -335,7 +335,7 @@ Partial Public Class mdiNORDEDOR
         Else
             Me.HideContextualTab(rtabEmbeddedPollEditing)
 
-            If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.StudentMargin Then
+            If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.PrivateNotes Then
                 RemoveHandler StudentMargin.EditPollRequested, AddressOf StudentMarginEmbeddedPoll_Edit
             End If
 
@@ -409,7 +409,7 @@ Partial Public Class mdiNORDEDOR
 
                 ' Embedded polls can be inserted from the margin only when the Notes inbox is
                 ' active.
-                btnInsertEmbeddedPoll.Enabled = (WPFInbox.ActiveInboxOwner = BaseBox.BoxType.Notes)
+                btnInsertEmbeddedPoll.Enabled = (WPFInbox.ActiveInboxOwner = BaseBox.BoxType.PrivateNotes)
 
             End If
 

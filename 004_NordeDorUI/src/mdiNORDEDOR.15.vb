@@ -129,10 +129,8 @@ Partial Public Class mdiNORDEDOR
     End Sub
 
     Public Sub ActiveInboxOwnerChanged()
-        ' The preview is refreshed only while some inbox owns the view.
-        If WPFInbox.ActiveInboxOwner <> BaseBox.BoxType.None Then
-            UpdatePreviewAnimation()
-        End If
+        ' Some inbox always owns the view (ResetActiveInboxOwner falls back to the notebook).
+        UpdatePreviewAnimation()
     End Sub
 
     Private Sub checkStatusPopup(sender As Object, e As EventArgs)

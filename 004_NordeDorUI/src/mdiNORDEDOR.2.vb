@@ -34,6 +34,7 @@ Partial Public Class mdiNORDEDOR
         MyBase.New()
         'This call is required by the Windows Form Designer.
         InitializeComponent()
+        AddHandler ElviLio.Controls.WPFInbox.ActiveInboxOwnerChanged, AddressOf ActiveInboxOwnerChanged
     End Sub
     'Form overrides dispose to clean up the component list.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)

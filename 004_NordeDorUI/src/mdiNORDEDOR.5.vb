@@ -541,7 +541,7 @@ Partial Public Class mdiNORDEDOR
             'Setting focus rules
             If theTool = toolType.textMode Then
                 Select Case lastFocusBoxType
-                    Case BaseBox.BoxType.DocView
+                    Case BaseBox.BoxType.Document
                         doc.ActiveControl = doc.wpfHost
                         doc.Inboxes.Focus()
                         doc.Inboxes.setTextModeFocus()
@@ -551,7 +551,7 @@ Partial Public Class mdiNORDEDOR
                         ExpandableNordeDorControls1.ActivateControl(NordeDorControlType.PrivateNotes)
                         StudentMargin.Focus()
 
-                    Case BaseBox.BoxType.Projector
+                    Case BaseBox.BoxType.ProjectorMode
                         If frmProjectorMode.Instance IsNot Nothing Then
                             frmProjectorMode.Instance.ActiveControl = frmProjectorMode.Instance.wpfHost
                             frmProjectorMode.Instance.Inboxes.Focus()

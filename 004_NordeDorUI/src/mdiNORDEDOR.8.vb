@@ -483,7 +483,7 @@ Partial Public Class mdiNORDEDOR
     Private Sub ExpandableNordeDorControls1_ExpandedChanging(ByVal sender As Object, ByVal e As DevComponents.DotNetBar.ExpandedChangeEventArgs) Handles ExpandableNordeDorControls1.ExpandedChanging
         If TypeOf Me.ActiveMdiChild Is frmDocument Then
             Dim activeDoc As frmDocument = CType(Me.ActiveMdiChild, frmDocument)
-            If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.CBox Then
+            If WPFInbox.ActiveInboxOwner = BaseBox.BoxType.PrivateNotes Then
                 ' rejecting pending changes; hide pending changes and restore active inbox owner to the notebook.
                 If Not ExpandableNordeDorControls1.PrivateNotesIsUndocked OrElse ExpandableNordeDorControls1.PrivateNotesIsMinimized Then
                     WPFInbox.ResetActiveInboxOwner()

@@ -768,7 +768,7 @@ Partial Public Class mdiNORDEDOR
                 frmColorPicker.ShowDialog()
                 ' After the picker closes, undocked private notes are reactivated and the margin
                 ' is focused again.
-                If highlighterColor = BaseBox.BoxType.PrivateBox AndAlso ExpandableNordeDorControls1 IsNot Nothing AndAlso ExpandableNordeDorControls1.PrivateNotesIsUndocked Then
+                If highlighterColor = BaseBox.BoxType.PrivateNotes AndAlso ExpandableNordeDorControls1 IsNot Nothing AndAlso ExpandableNordeDorControls1.PrivateNotesIsUndocked Then
                     ExpandableNordeDorControls1.ActivateControl(NordeDor.Common.NordeDorControlType.PrivateNotes)
                     If StudentMargin IsNot Nothing AndAlso Not StudentMargin.IsFocused Then
                         StudentMargin.Focus()
