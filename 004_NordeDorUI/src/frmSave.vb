@@ -718,13 +718,13 @@ Public Class frmSave
             Me.DialogResult = Windows.Forms.DialogResult.Cancel
             MessageBox.Show(Me, My.Resources.eldemex.UnableToLoadFileSpecified, My.Resources.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
-            ' The script host shell and shortcut are COM objects and are released on every exit
-            ' path.
-            If Not wshell Is Nothing Then
+            ' The script host shell and shortcut are released on every exit path when they are COM
+            ' objects.
+            If Not wshell Is Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(wshell) Then
                 Runtime.InteropServices.Marshal.ReleaseComObject(wshell)
             End If
 
-            If Not shortCut Is Nothing Then
+            If Not shortCut Is Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(shortCut) Then
                 Runtime.InteropServices.Marshal.ReleaseComObject(shortCut)
             End If
         End Try

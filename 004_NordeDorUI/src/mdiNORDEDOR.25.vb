@@ -656,12 +656,12 @@ Partial Public Class mdiNORDEDOR
         End Sub
     End Class
 
-    Friend Delegate Sub CloseSessionWindowsEventHandler()
-    Friend Delegate Sub ColorChangedEventHandler(ByVal theColor As System.Drawing.Color)
+    Public Delegate Sub CloseSessionWindowsEventHandler()
+    Public Delegate Sub ColorChangedEventHandler(ByVal theColor As System.Drawing.Color)
     Public Delegate Sub ProcessHTTPErrorEvents(ByVal errorCode As Integer, ByVal msg As String)
     Public Delegate Sub ProcessHTTPEvents(ByVal info As ElviLio.SessionDataInfo)
-    Friend Delegate Sub UserNamePreferenceChangedEventHandler(ByVal useName As Boolean)
-    Friend Delegate Sub WindowsNeedClosingEventHandler()
+    Public Delegate Sub UserNamePreferenceChangedEventHandler(ByVal useName As Boolean)
+    Public Delegate Sub WindowsNeedClosingEventHandler()
     Public Delegate Sub WorkGroupsChangedEventHandler()
 
 End Class
