@@ -297,4 +297,98 @@ Partial Public Class SessionHandlers
         ServerCon.SessionX.oSessionMedia.BringToFront()
     End Sub
 
+    ''' <summary>
+    ''' Starts the class session on the server as moderator: the session notebook is built first
+    ''' (ProcessClassData needs it for the first items), then the session loop starts. On failure
+    ''' the notebook is closed, the error shown and False returned.
+    ''' </summary>
+    Public Shared Function Session_Start(ByVal mClassID As Guid, ByVal mClassName As String, ByVal mUserType As CUserType, ByVal isSession As Boolean, ByVal useMedia As Boolean) As Boolean
+        Dim session As SessionClass = NewSession(mClassID)
+        session.UseMedia = useMedia
+        Return OpenSession(session, mClassName, mClassID, mUserType, isSession, False)
+    End Function
+
+    ''' <summary>
+    ''' Joins the running session of the class; as Session_Start, with the server's join.
+    ''' </summary>
+    Public Shared Function Session_Join(ByVal mClassID As Guid, ByVal mClassName As String, ByVal mUserType As CUserType) As Boolean
+        Return OpenSession(NewSession(mClassID), mClassName, mClassID, mUserType, True, True)
+    End Function
+
+    ''' <summary>
+    ''' Ends this client's session: the moderator stops it for everyone (after switching follow-me
+    ''' off), a participant leaves it. Recording, the demonstration and OnTask reporting stop, the
+    ''' session windows close and the notebook keeps its pages without the session mark. With no
+    ''' session of its own and a class given, the class's session is stopped on the server.
+    ''' closingDocument: the session notebook is closing, so its title is left alone.
+    ''' </summary>
+    Public Shared Sub Session_End(ByVal mClassID As Guid, ByVal closingDocument As Boolean)
+        Dim main As mdiNORDEDOR = CType(mdiNORDEDOR.Instance, mdiNORDEDOR)
+        Try
+            If ServerCon.InSession AndAlso ServerCon.SessionX IsNot Nothing Then
+                Dim doc As frmDocument = ServerCon.SessionDoc
+                clsDemonstrationMode.CloseDemonstration()
+                If main.audioController IsNot Nothing AndAlso main.audioController.isRecording Then main.audioController.StopRecording()
+                OnTaskListener.StopListening()
+                Dim ret As Integer
+                If doc.Moderator Then
+                    main.EndSessionSync()
+                    ret = ServerCon.SessionX.Stop()
+                Else
+                    main.SetSynchronization(False)
+                    ret = ServerCon.SessionX.Detach()
+                    ServerCon.InControl = False
+                End If
+                If ret <> 0 Then Log.WriteError(ret, "Ending the session")
+                mdiNORDEDOR.MySynchState = SynchState.synchOff
+                If Not closingDocument Then doc.Text = doc.Text.Replace(My.Resources.Resources.SessionWithParens, "")
+                main.SetTabColor()
+                ServerCon.InSession = False
+                ServerCon.SessionX = Nothing
+                main.SetMenusAndToolbarState()
+                main.ExpandableNordeDorControls1.UpdateButtonsAndText()
+            ElseIf Not mClassID.Equals(Guid.Empty) Then
+                Dim ret As Integer = NewSession(mClassID).Stop()
+                If ret <> 0 Then ErrorHandling(ret)
+            End If
+        Catch ex As Exception
+            Log.WriteException(ex)
+        End Try
+    End Sub
+
+    Private Shared Function NewSession(ByVal mClassID As Guid) As SessionClass
+        Return New SessionClass(ServerCon.Srv, ServerCon.User.gNodeID, mClassID)
+    End Function
+
+    ''' <summary>
+    ''' Hands the session's items, errors and answers to the main window, builds the session
+    ''' notebook and starts (or joins) the session loop.
+    ''' </summary>
+    Private Shared Function OpenSession(ByVal session As SessionClass, ByVal mClassName As String, ByVal mClassID As Guid, ByVal mUserType As CUserType, ByVal isSession As Boolean, ByVal join As Boolean) As Boolean
+        Dim main As mdiNORDEDOR = CType(mdiNORDEDOR.Instance, mdiNORDEDOR)
+        Try
+            session.Advise(AddressOf main.ProcessEvent)
+            session.AdviseErrorEvent(AddressOf main.ProcessErrorEvent)
+            session.AdviseAsyncReturn(AddressOf main.ProcessAsyncReturn)
+            ServerCon.SessionX = session
+            BuildDocument(mClassName, mClassID, mUserType, isSession)
+            Dim ret As Integer = If(join, session.Join(), session.Start())
+            If ret = 0 Then
+                main.SetMenusAndToolbarState()
+                main.ExpandableNordeDorControls1.UpdateButtonsAndText()
+                Return True
+            End If
+            Dim doc As frmDocument = ServerCon.SessionDoc
+            If doc IsNot Nothing Then doc.Inboxes.dScroll.InSession = False
+            ServerCon.SessionX = Nothing
+            If doc IsNot Nothing Then doc.Close()
+            ErrorHandling(ret)
+        Catch ex As Exception
+            Log.WriteException(ex)
+            ServerCon.SessionX = Nothing
+            MessageBox.Show(main, My.Resources.ErrorOccuredJoingSession & ex.Message, My.Resources.Session)
+        End Try
+        Return False
+    End Function
+
 End Class
