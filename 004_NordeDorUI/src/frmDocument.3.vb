@@ -249,11 +249,11 @@ Partial Public Class frmDocument
         mdiNORDEDOR.Instance.UpdatePreviewAnimation()
     End Sub
 
-    Public Sub SetAnimationButtons(ByVal ani As AnimationType?)
+    Public Sub SetAnimationButtons(ByVal ani As ElviLio.Enums.AnimationType?)
         SetAnimationButtons(ani, False)
     End Sub
 
-    Private Sub SetAnimationButtons(ByVal ani As AnimationType?, ByVal DontSelectButton As Boolean)
+    Private Sub SetAnimationButtons(ByVal ani As ElviLio.Enums.AnimationType?, ByVal DontSelectButton As Boolean)
         With mdiNORDEDOR.Instance
             .btnAnimationNone.Checked = False
             .btnAnimationAppearByParagraph.Checked = False

@@ -140,7 +140,6 @@ Partial Public Class frmMonitor2
         Return iRet
     End Function
 
-    Delegate Function _RSRCPackDel(pack As List(Of NordeDor.Interop.RCINPUT)) As Integer
     <CLSCompliant(False)>
     Public Function SendRCPacketAsync(ByVal pack As List(Of NordeDor.Interop.RCINPUT)) As Integer
         Dim thdel As _RSRCPackDel

@@ -27,25 +27,8 @@ Imports NordeDor.ZalvaTro
 Partial Public Class frmMonitor2
     Inherits System.Windows.Forms.Form
 
-    Private Delegate Sub _NotifyIcon(ByVal message As String)
 
 
-    'Helper invokes that access NordeDorMonitorWksStatus while running on the UI thread
-    Private Delegate Sub _ClearWksListDelegate()
-    Private Delegate Sub _ClearWksViewerDelegate()
-    Private Delegate Sub _ResetWksListDelegate()
-    Private Delegate Sub _ShowWorkstationName()
-    Private Delegate Sub _ShowTakenUsersDelegate(ByVal myData As DataSet)
-    Private Delegate Function _GetWksSelectionArrDelegate() As ArrayList
-    Private Delegate Function _ConnectedWksCount() As Integer
-    Private Delegate Function _GetWksSelectionsDelegate() As ArrayList
-    Private Delegate Function _GetWksListWks() As List(Of WksStatus)
-    Private Delegate Function _GetWksDetailDelegate(ByVal arrWho As ArrayList) As List(Of WksStatus)
-    Private Delegate Sub _SetWksSelectionDelegate(ByVal arr As List(Of Guid))
-    Private Delegate Sub _ShowMessageBox(ByRef owner As IWin32Window, ByVal sMessage As String, ByVal sCaption As String, ByVal icon As MessageBoxIcon)
-    Private Delegate Sub _DetailReturnedMdi()
-    Private Delegate Sub _ThumbnailReturned(ByVal gwho As Guid, ByRef img As MonitorEventImage)
-    Private Delegate Sub _UpdateImageViewerItemCaptionDelgate(ByRef vi As ImageViewerItem, ByVal cap As String)
 
     ''' <summary>
     ''' Runs evaluateSelectedUsers on this form's thread. An empty list is returned if the call
