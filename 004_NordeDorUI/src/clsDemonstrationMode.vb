@@ -321,7 +321,7 @@ Public Class clsDemonstrationMode
         End If
     End Sub
 
-    Public Sub DisplaySettingsChanged(newBounds As Rectangle)
+    Public Sub DisplaySettingsChanged(newBounds As System.Drawing.Rectangle)
         If IsRunning AndAlso demoType = dType.Broadcaster Then
             If Demonstration.DisplaySettingsChanged(newBounds) Then
                 ' This two-argument DemoMode is the resize command. It is sent only when the

@@ -8,7 +8,7 @@ Public Class frmConfigProjector
     Private Shared oldSwitchValue As Boolean = True
     Private varChanged As Boolean = False
     Private primaryChanged As Boolean = False
-    Private resources As ComponentModel.ComponentResourceManager = New ComponentModel.ComponentResourceManager(GetType(frmConfigProjector))
+    Private resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmConfigProjector))
     Private screenImage As Image = CType(resources.GetObject("projector"), Image)
     Private projImage As Image = CType(resources.GetObject("screen"), Image)
     ''' <summary>
