@@ -304,8 +304,18 @@ Partial Public Class frmMonitor2
 
 #Region " Construction "
 
+    ''' <summary>
+    ''' The open monitor window, Nothing once it has closed.
+    ''' </summary>
+    Public Shared ReadOnly Property Instance As frmMonitor2
+        Get
+            Return mInstance
+        End Get
+    End Property
+
     Public Sub New(ByVal dLabID As Integer, ByVal dClassID As Guid)
         InitializeComponent()
+        mInstance = Me
         ' Kept off until a live-view request starts it, so the timeout cannot fire during
         ' construction.
         timerInitTimeout.Enabled = False
@@ -334,6 +344,17 @@ Partial Public Class frmMonitor2
         Catch ex As Exception
             Log.WriteException(ex)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Closing asks whether monitoring stops (EndMCR); cancelling that keeps the window open.
+    ''' </summary>
+    Private Sub frmMonitor2_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        e.Cancel = EndMCR()
+    End Sub
+
+    Private Sub frmMonitor2_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        If mInstance Is Me Then mInstance = Nothing
     End Sub
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
