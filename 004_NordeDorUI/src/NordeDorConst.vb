@@ -5,6 +5,11 @@
 Public Module NordeDorConst
 
     ''' <summary>
+    ''' The return code of a monitor command that went through.
+    ''' </summary>
+    Public Const errNONE As Integer = 0
+
+    ''' <summary>
     ''' Return code of audioManager.SupportsRecording and StartRecording: 0 means it worked,
     ''' anything else is an error number.
     ''' </summary>
