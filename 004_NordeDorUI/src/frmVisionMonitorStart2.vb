@@ -464,7 +464,7 @@ Public Class frmVisionMonitorStart2
                         bResult = DialogResult.Yes
                     End If
                     Cursor.Current = Cursors.WaitCursor
-                    If bResult = DialogResult.Yes AndAlso Session_Join(DirectCast(cboClasses.SelectedItem, ListItem).ClassID,
+                    If bResult = DialogResult.Yes AndAlso SessionHandlers.Session_Join(DirectCast(cboClasses.SelectedItem, ListItem).ClassID,
                         DirectCast(cboClasses.SelectedItem, ListItem).ToString, CUserType.USER_MODERATOR) Then
                         Me.DialogResult = DialogResult.OK
                         If cbUseMedia.Enabled AndAlso cbUseMedia.Checked AndAlso Not bUsingMedia Then
@@ -479,7 +479,7 @@ Public Class frmVisionMonitorStart2
                     End If
                 Else
                     ' Preferences are saved only when the session actually starts.
-                    If Session_Start(DirectCast(cboClasses.SelectedItem, ListItem).ClassID, DirectCast(cboClasses.SelectedItem, ListItem).ToString,
+                    If SessionHandlers.Session_Start(DirectCast(cboClasses.SelectedItem, ListItem).ClassID, DirectCast(cboClasses.SelectedItem, ListItem).ToString,
                          CUserType.USER_MODERATOR, True, cbUseMedia.Checked) Then
                         ServerCon.Preferences.UseMediaInSession = cbUseMedia.Checked
                         ServerCon.Preferences.VisionSessionMonitorWks = cbMonitor.Checked

@@ -242,15 +242,15 @@ Partial Public Class mdiNORDEDOR
             ' A moderator sends SharedControl with its own user ID. A participant sends it only
             ' when in a non-zero group, with that group as receivers. Participants in group 0 send
             ' nothing.
-            If NordeDor.ElviLio.Comm.ServerCon.InSession() Then
-                If NordeDor.ElviLio.Comm.ServerCon.SessionDoc.ObjectUserType = Enums.ObjectUserType.Moderator Then
-                    Dim sc As New SharedControl(Comm.ServerCon.User.strUserID)
-                    Comm.ServerCon.SessionDoc.transmitCmd(sc)
-                ElseIf Not Comm.ServerCon.SessionX.Group = 0 Then
+            If ServerCon.InSession() Then
+                If ServerCon.SessionDoc.ObjectUserType = Enums.ObjectUserType.Moderator Then
+                    Dim sc As New SharedControl(ServerCon.User.strUserID)
+                    ServerCon.SessionDoc.transmitCmd(sc)
+                ElseIf Not ServerCon.SessionX.Group = 0 Then
                     Try
                         'Send group receivers to the command
-                        Dim clnt = New SharedControl(ElviLio.Comm.ServerCon.User.strUserID, Comm.ServerCon.SessionX.Group)
-                        ElviLio.Comm.ServerCon.SessionDoc.transmitCmd(clnt)
+                        Dim clnt = New SharedControl(ServerCon.User.strUserID, ServerCon.SessionX.Group)
+                        ServerCon.SessionDoc.transmitCmd(clnt)
                     Catch ex As Exception
                         Log.WriteException(ex)
                     End Try
