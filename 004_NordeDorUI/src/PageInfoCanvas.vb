@@ -12,6 +12,7 @@ Public Class imageCaching
 
     Private updateThread As System.Threading.Thread
     Private queueDic As New Dictionary(Of String, Boolean)
+    Private ReadOnly contextReady As New System.Threading.ManualResetEvent(False)
 
     Private Delegate Function delDrawPage(ByRef p As Page, pnum As Integer, fsID As Guid, docID As Guid, drawAllAnimations As Boolean) As String
 
@@ -42,6 +43,7 @@ Public Class imageCaching
         ' The context is created on the worker thread, so it stays Nothing until that thread
         ' has run this line; CountOfPages and IgnoreFilmstrip depend on it.
         imageCacheContext = New imageCachingAppContext()
+        contextReady.Set()
         ' Blocks and pumps messages for this thread until the context exits, which is what
         ' lets BeginInvoke on thePrintBox reach it.
         System.Windows.Forms.Application.Run(imageCacheContext)
@@ -62,9 +64,32 @@ Public Class imageCaching
     End Sub
 
     Public Sub ClearPageFromImageQueue(pageQueueKey As String)
-        queueDic.Remove(pageQueueKey)
-
+        SyncLock queueDic
+            queueDic.Remove(pageQueueKey)
+        End SyncLock
     End Sub
+
+    ''' <summary>
+    ''' Queues a page to be drawn into a filmstrip thumbnail on the rendering thread. A page already
+    ''' waiting (same document and page) is not queued twice; the key is the document id followed
+    ''' by the page id, the key AddOrUpdateFilmstripImage clears when the image is done.
+    ''' </summary>
+    Public Sub AddPageToQueue(ByVal p As Page, ByVal pnum As Integer, ByVal fsID As Guid, ByVal docID As Guid, ByVal drawAllAnimations As Boolean)
+        Try
+            If p Is Nothing OrElse queueDic Is Nothing OrElse Not contextReady.WaitOne(5000) Then Return
+            Dim key As String = docID.ToString() & p.UniqueID.ToString()
+            SyncLock queueDic
+                If queueDic.ContainsKey(key) Then Return
+                queueDic(key) = True
+            End SyncLock
+            Dim box As PrintBox = imageCacheContext.thePrintBox
+            box.pageCount += 1
+            box.Dispatcher.BeginInvoke(New delDrawPage(AddressOf box.createImageFromPage), p, pnum, fsID, docID, drawAllAnimations)
+        Catch ex As Exception
+            Log.WriteException(ex)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Copies into a new 32bpp ARGB bitmap at full size so the source bitmap can be disposed
     ''' and its file released. Returns Nothing if loading fails.

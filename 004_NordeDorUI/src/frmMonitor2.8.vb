@@ -174,7 +174,7 @@ Partial Public Class frmMonitor2
             ' With a global plan, the local level and plan name returned above are not consulted.
             If Me.AppBlockIsGlobal = True Then
 
-                Dim browsersBlocked As BrowersBlocked = BrowersBlocked.IE Or BrowersBlocked.FF Or BrowersBlocked.CHR Or BrowersBlocked.SAF Or BrowersBlocked.OP
+                Dim browsersBlocked As BrowersBlocked = BrowersBlocked.INTERNETEXPLORER Or BrowersBlocked.FIREFOX Or BrowersBlocked.CHROME Or BrowersBlocked.SAFARI Or BrowersBlocked.OPERA
 
 
                 'Theres only to possibilities with a Global App Block.
@@ -188,15 +188,15 @@ Partial Public Class frmMonitor2
                     For Each prog As ProgramListing In Me.GlobalAppBlockPlan.exceptionList.programs
 
                         If prog.InternalName.Equals(ie, comp) Then
-                            browsersBlocked = browsersBlocked - BrowersBlocked.IE
+                            browsersBlocked = browsersBlocked - BrowersBlocked.INTERNETEXPLORER
                         ElseIf prog.InternalName.Equals(fx, comp) Then
-                            browsersBlocked = browsersBlocked - BrowersBlocked.FF
+                            browsersBlocked = browsersBlocked - BrowersBlocked.FIREFOX
                         ElseIf prog.InternalName.Equals(ch, comp) Then
-                            browsersBlocked = browsersBlocked - BrowersBlocked.CHR
+                            browsersBlocked = browsersBlocked - BrowersBlocked.CHROME
                         ElseIf prog.InternalName.Equals(sa, comp) Then
-                            browsersBlocked = browsersBlocked - BrowersBlocked.SAF
+                            browsersBlocked = browsersBlocked - BrowersBlocked.SAFARI
                         ElseIf prog.InternalName.Equals(op, comp) Then
-                            browsersBlocked = browsersBlocked - BrowersBlocked.OP
+                            browsersBlocked = browsersBlocked - BrowersBlocked.OPERA
                         End If
 
                     Next
@@ -209,15 +209,15 @@ Partial Public Class frmMonitor2
                     For Each prog As ProgramListing In Me.GlobalAppBlockPlan.exceptionList.programs
 
                         If prog.InternalName.Equals(ie, comp) Then
-                            browsersBlocked = browsersBlocked + BrowersBlocked.IE
+                            browsersBlocked = browsersBlocked + BrowersBlocked.INTERNETEXPLORER
                         ElseIf prog.InternalName.Equals(fx, comp) Then
-                            browsersBlocked = browsersBlocked + BrowersBlocked.FF
+                            browsersBlocked = browsersBlocked + BrowersBlocked.FIREFOX
                         ElseIf prog.InternalName.Equals(ch, comp) Then
-                            browsersBlocked = browsersBlocked + BrowersBlocked.CHR
+                            browsersBlocked = browsersBlocked + BrowersBlocked.CHROME
                         ElseIf prog.InternalName.Equals(sa, comp) Then
-                            browsersBlocked = browsersBlocked + BrowersBlocked.SAF
+                            browsersBlocked = browsersBlocked + BrowersBlocked.SAFARI
                         ElseIf prog.InternalName.Equals(op, comp) Then
-                            browsersBlocked = browsersBlocked + BrowersBlocked.OP
+                            browsersBlocked = browsersBlocked + BrowersBlocked.OPERA
                         End If
 
                     Next
@@ -266,22 +266,22 @@ Partial Public Class frmMonitor2
                             ' Starts from all five browsers flagged. State 2 clears the ones
                             ' listed as exceptions, and state 1 rebuilds the set from the
                             ' exception list alone.
-                            Dim browsersBlocked As BrowersBlocked = BrowersBlocked.IE Or BrowersBlocked.FF Or BrowersBlocked.CHR Or BrowersBlocked.SAF Or BrowersBlocked.OP
+                            Dim browsersBlocked As BrowersBlocked = BrowersBlocked.INTERNETEXPLORER Or BrowersBlocked.FIREFOX Or BrowersBlocked.CHROME Or BrowersBlocked.SAFARI Or BrowersBlocked.OPERA
 
                             If plany.state = 2 Then
 
                                 For Each prog As ProgramListing In plany.exceptionList.programs
 
                                     If prog.InternalName.Equals(ie, comp) Then
-                                        browsersBlocked = browsersBlocked - BrowersBlocked.IE
+                                        browsersBlocked = browsersBlocked - BrowersBlocked.INTERNETEXPLORER
                                     ElseIf prog.InternalName.Equals(fx, comp) Then
-                                        browsersBlocked = browsersBlocked - BrowersBlocked.FF
+                                        browsersBlocked = browsersBlocked - BrowersBlocked.FIREFOX
                                     ElseIf prog.InternalName.Equals(ch, comp) Then
-                                        browsersBlocked = browsersBlocked - BrowersBlocked.CHR
+                                        browsersBlocked = browsersBlocked - BrowersBlocked.CHROME
                                     ElseIf prog.InternalName.Equals(sa, comp) Then
-                                        browsersBlocked = browsersBlocked - BrowersBlocked.SAF
+                                        browsersBlocked = browsersBlocked - BrowersBlocked.SAFARI
                                     ElseIf prog.InternalName.Equals(op, comp) Then
-                                        browsersBlocked = browsersBlocked - BrowersBlocked.OP
+                                        browsersBlocked = browsersBlocked - BrowersBlocked.OPERA
                                     End If
 
                                 Next
@@ -293,15 +293,15 @@ Partial Public Class frmMonitor2
                                 For Each prog As ProgramListing In plany.exceptionList.programs
 
                                     If prog.InternalName.Equals(ie, comp) Then
-                                        browsersBlocked = browsersBlocked + BrowersBlocked.IE
+                                        browsersBlocked = browsersBlocked + BrowersBlocked.INTERNETEXPLORER
                                     ElseIf prog.InternalName.Equals(fx, comp) Then
-                                        browsersBlocked = browsersBlocked + BrowersBlocked.FF
+                                        browsersBlocked = browsersBlocked + BrowersBlocked.FIREFOX
                                     ElseIf prog.InternalName.Equals(ch, comp) Then
-                                        browsersBlocked = browsersBlocked + BrowersBlocked.CHR
+                                        browsersBlocked = browsersBlocked + BrowersBlocked.CHROME
                                     ElseIf prog.InternalName.Equals(sa, comp) Then
-                                        browsersBlocked = browsersBlocked + BrowersBlocked.SAF
+                                        browsersBlocked = browsersBlocked + BrowersBlocked.SAFARI
                                     ElseIf prog.InternalName.Equals(op, comp) Then
-                                        browsersBlocked = browsersBlocked + BrowersBlocked.OP
+                                        browsersBlocked = browsersBlocked + BrowersBlocked.OPERA
                                     End If
 
                                 Next
