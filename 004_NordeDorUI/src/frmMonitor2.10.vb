@@ -229,13 +229,13 @@ Partial Public Class frmMonitor2
             Else
                 'Send to a specific workstation.
                 Dim gWho As New Guid(mc.ReceiverID)
-                msgData = New MCRMessageData(gWho, MonitorMessageTypes.CHATMESSAGE, mc)
+                msgData = New MCRMessageData(gWho, MonitorTypes.MCR_COMMAND_TYPE.MCR_CHAT_MESSAGE, mc)
                 _MCR2.SendMessage(msgData)
                 Exit Sub
             End If
         End If
 
-        msgData = New MCRMessageData(MonitorMessageTypes.CHATMESSAGE, mc)
+        msgData = New MCRMessageData(MonitorTypes.MCR_COMMAND_TYPE.MCR_CHAT_MESSAGE, mc)
         _MCR2.SendMessage(msgData)
     End Sub
 

@@ -371,6 +371,32 @@ Partial Public Class frmMonitor2
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Progress of a file collection from the workstations, for the open receive window.
+    ''' </summary>
+    Private Sub processFileTransferDownloadNotice(ByVal fileNotice As FileTransferDownloadData)
+        Try
+            If Not frmFileReceive.instance Is Nothing Then
+                frmFileReceive.instance.processFileDownloadEvent(fileNotice)
+            End If
+        Catch ex As Exception
+            Log.WriteException(ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Files a participant handed in, for the open receive window.
+    ''' </summary>
+    Private Sub processParticipantFileSubmission(ByVal msg As MCRMessageData)
+        Try
+            If Not frmFileReceive.instance Is Nothing Then
+                frmFileReceive.instance.processParticipantFileGroup(msg)
+            End If
+        Catch ex As Exception
+            Log.WriteException(ex)
+        End Try
+    End Sub
+
 
 #End Region
 

@@ -238,7 +238,7 @@ Partial Public Class frmMonitor2
             ' True when the form was inactive for more than 15 s. It is passed as
             ' ByPassRefreshThreshold, so a longer absence skips the 60 s throttle and refreshes
             ' every image.
-            Dim ForceFull As Boolean = FormDeActivatedDateTime < DateTime.Now.AddMilliseconds(-15000)
+            Dim ForceFull As Boolean = _dteFormDeActivated < DateTime.Now.AddMilliseconds(-15000)
             AutoRefresh(True, ForceFull)
 
             tmrAutoRefresh.Enabled = True
@@ -249,7 +249,7 @@ Partial Public Class frmMonitor2
         ' Stops auto refresh while the form is inactive. The timestamp feeds the 15 s check on the
         ' next activation.
         tmrAutoRefresh.Enabled = False
-        FormDeActivatedDateTime = DateTime.Now
+        _dteFormDeActivated = DateTime.Now
     End Sub
 
     Private Sub EnableMonitorButtons()

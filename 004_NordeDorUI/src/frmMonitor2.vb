@@ -78,6 +78,53 @@ Partial Public Class frmMonitor2
     Private AttentionIsGlobal As Boolean
     Private AppBlockIsGlobal As Boolean
     Private URLPlanIsGlobal As Boolean
+
+    ''' <summary>
+    ''' Where this monitor session's poll results are saved (empty until the first save).
+    ''' </summary>
+    Public SavePollLocation As String = String.Empty
+    Private ReturnThumbnailErrorReceived As Boolean = False
+
+    Public ReadOnly Property CLASSNAME As String
+        Get
+            Return If(_dClassName, String.Empty)
+        End Get
+    End Property
+
+    Public ReadOnly Property LABNAME As String
+        Get
+            Return If(_dLabName, String.Empty)
+        End Get
+    End Property
+
+    Public ReadOnly Property DCLASSID As Guid
+        Get
+            Return _dClassID
+        End Get
+    End Property
+
+    Public ReadOnly Property MCRID As Guid
+        Get
+            Return If(_MCR2 Is Nothing, Guid.Empty, _MCR2.MCRID)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Workstations are named by their description when the teacher does not show user names.
+    ''' </summary>
+    Public ReadOnly Property ShowWorkstationDescription As Boolean
+        Get
+            Return Not ServerCon.Preferences.StatusUseNames
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Lays the thumbnails out again and redraws them (and their progress marks).
+    ''' </summary>
+    Public Sub ManualResize()
+        pnlThumbnailViewer.PerformLayout()
+        viewer.Refresh()
+    End Sub
     Public SharedAppBlockPlans As List(Of ProgramBlockPolicy)
     Public SharedUrlPlans As List(Of UrlWhitelistPolicy)
     Private bWksListisActive As Boolean
