@@ -27,12 +27,17 @@ Partial Public Class frmMonitor2
         If recent.Count > MaxRecentItems Then recent.RemoveRange(MaxRecentItems, recent.Count - MaxRecentItems)
     End Sub
 
-    Private Sub AddRecentOpenApplication(ByVal app As ApplicationInfo)
-        If app Is Nothing Then Return
+    ''' <summary>
+    ''' Puts the applications just opened at the top of the recent applications.
+    ''' </summary>
+    Private Sub AddRecentOpenApplication(ByVal pkg As ElviLio.Monitor.MonitorEventAppPackage)
+        If pkg Is Nothing OrElse pkg.Apps Is Nothing Then Return
         If ServerCon.Preferences.RecentOpenApplications Is Nothing Then ServerCon.Preferences.RecentOpenApplications = New List(Of ApplicationInfo)
         Dim recent As List(Of ApplicationInfo) = ServerCon.Preferences.RecentOpenApplications
-        recent.Remove(app)
-        recent.Insert(0, app)
+        For i As Integer = pkg.Apps.Count - 1 To 0 Step -1
+            recent.Remove(pkg.Apps(i))
+            recent.Insert(0, pkg.Apps(i))
+        Next
         If recent.Count > MaxRecentItems Then recent.RemoveRange(MaxRecentItems, recent.Count - MaxRecentItems)
     End Sub
 
