@@ -749,7 +749,7 @@ Public Class frmBasicPartPanelManagement
                     If headerregex.IsMatch(groupcheckstr) Then
                         Dim groupnum As String = headerregex.Match(groupcheckstr).Result("${num}")
                         Try
-                            Dim index As Integer = Convert.ToInt32(groupnum) - 1
+                            Dim index As Integer = System.Convert.ToInt32(groupnum) - 1
                             If index < 0 OrElse ServerCon.groupList.Count <= index Then
                                 Log.WriteError(String.Format("Index: {0} was outside the bounds of the grouplist where count is {1}", index, ServerCon.groupList.Count))
                             Else
@@ -1380,7 +1380,7 @@ Public Class frmBasicPartPanelManagement
             Dim shouldHideToolTip As Boolean = True
             Try
                 If Not selectedItem.Item Is Nothing Then
-                    itemNum = Convert.ToInt32(selectedItem.Item.SubItems(3).Text)
+                    itemNum = System.Convert.ToInt32(selectedItem.Item.SubItems(3).Text)
 
                 End If
 
@@ -1621,7 +1621,7 @@ Public Class frmBasicPartPanelManagement
                     Dim groupregex As New Regex("^Group (?<num>\d+) \(")
                     Dim groupnum As String = groupregex.Match(CType(connParts.Items(selectedItem), String)).Result("${num}")
                     Try
-                        Dim index As Integer = Convert.ToInt32(groupnum) - 1
+                        Dim index As Integer = System.Convert.ToInt32(groupnum) - 1
                         If index >= 0 AndAlso ServerCon.groupList.Count > index Then
                             Dim toolTipString As String = String.Format(My.Resources.velravex.GroupName, groupnum)
                             Dim theList As List(Of String)

@@ -819,12 +819,12 @@ Partial Public Class frmFind3
                     ' user.
                     If ServerCon.Srv.ServerVersionNumber >= 5040000 Then
                         Dim dsTmp As New Data.DataSet
-                        retCode = ServerCon.Srv.GetNoteBookHasText54(ServerCon.User.gNodeID, New Guid(dr("DCLASSID").ToString), dr("NOTEBOOKNAME").ToString, searchText, Convert.ToBoolean(dr("SHARED")) AndAlso dr("DUSERID").ToString <> ServerCon.User.strUserID, dsTmp)
+                        retCode = ServerCon.Srv.GetNoteBookHasText54(ServerCon.User.gNodeID, New Guid(dr("DCLASSID").ToString), dr("NOTEBOOKNAME").ToString, searchText, System.Convert.ToBoolean(dr("SHARED")) AndAlso dr("DUSERID").ToString <> ServerCon.User.strUserID, dsTmp)
                         Dim dt As Data.DataTable
                         If retCode = 0 AndAlso dsTmp.Tables.Count > 0 Then
                             dt = dsTmp.Tables("DEX")
                             If dt.Rows.Count > 0 Then
-                                tempBook = New NoteBook(False, False, dr("NOTEBOOKNAME").ToString, ServerCon.Settings.Version, New Guid(dr("DCLASSID").ToString), Convert.ToBoolean(dr("SHARED")) AndAlso dr("DUSERID").ToString <> ServerCon.User.strUserID)
+                                tempBook = New NoteBook(False, False, dr("NOTEBOOKNAME").ToString, ServerCon.Settings.Version, New Guid(dr("DCLASSID").ToString), System.Convert.ToBoolean(dr("SHARED")) AndAlso dr("DUSERID").ToString <> ServerCon.User.strUserID)
                                 searchSingleNotebook(searchText, tempBook, rtb, draw, False, dt.Rows(0))
                             End If
                         End If

@@ -83,7 +83,7 @@ Partial Public Class frmNordeDorOptions
         'If we have the status control visible and they are a moderator
         If ServerCon.InSession Then
             If ServerCon.SessionDoc.ClassUserType = CUserType.MODERATOR Then
-                NordeDorClassStatus2.setOptions(cbPartListLetters.Checked, cbViewUsersBy.SelectedIndex = 1, cbPartListStatus.Checked, cbPartListName.Checked, cbPartListSubmitted.Checked, cbPartListControl.Checked, cbAlertUser.Checked, Convert.ToInt32(nudAlertCountLimit.Value))
+                NordeDorClassStatus2.setOptions(cbPartListLetters.Checked, cbViewUsersBy.SelectedIndex = 1, cbPartListStatus.Checked, cbPartListName.Checked, cbPartListSubmitted.Checked, cbPartListControl.Checked, cbAlertUser.Checked, System.Convert.ToInt32(nudAlertCountLimit.Value))
                 NordeDorOnTaskStatus.setOptions(ServerCon.Preferences.StatusUseNames)
             End If
         End If
@@ -378,10 +378,10 @@ Partial Public Class frmNordeDorOptions
             ' If the port is not a non-negative number that fits a UInt32, the conversion
             ' throws and the port is stored as 0. For example, "8080" gives 8080, while "-1"
             ' or "abc" gives 0.
-            intPort = Convert.ToUInt32(dykCommSettings.Port)
+            intPort = System.Convert.ToUInt32(dykCommSettings.Port)
             ServerCon.Settings.Port = intPort
         Catch
-            intPort = Convert.ToUInt32(0)
+            intPort = System.Convert.ToUInt32(0)
             ServerCon.Settings.Port = intPort
         End Try
 

@@ -172,7 +172,7 @@ Public Class frmReplay2
         End While
         i = i + 1
         Dim strByteStream As String
-        strByteStream = Convert.ToBase64String(buff)
+        strByteStream = System.Convert.ToBase64String(buff)
         strRet = "base64:" & strByteStream
         buff = Nothing
         Return strRet

@@ -13,7 +13,7 @@ Partial Public Class frmSelectScreenShot
         End Get
     End Property
     Public screenshot As System.Drawing.Bitmap
-    Private rect As Rectangle
+    Private rect As System.Drawing.Rectangle
     Private calling_Doc As frmDocument
     Private Shared m_Instance As frmSelectScreenShot = Nothing
     Public Property CallingDoc() As frmDocument
@@ -162,7 +162,7 @@ Partial Public Class frmSelectScreenShot
 
                 ' Find the screen (if there are more than one) so that we get 
                 ' the shadows (if such exists) on the active screen
-                Dim screenShotBounds As Rectangle
+                Dim screenShotBounds As System.Drawing.Rectangle
                 For Each screen As Screen In System.Windows.Forms.Screen.AllScreens
                     If screen.Bounds.Contains(PointToScreen(e.Location)) Then
                         screenShotBounds = screen.Bounds

@@ -741,12 +741,12 @@ Public Class frmVisionMonitorStart2
         If RetCode = 0 Then
             If myDS.Tables.Count <> 0 AndAlso myDS.Tables(0).Rows.Count <> 0 Then
                 For Each myDR As DataRow In myDS.Tables(0).Rows
-                    cboLab.Items.Add(New ListItem(myDR("DESCRIPTION").ToString, Convert.ToInt32(myDR("LABID"))))
+                    cboLab.Items.Add(New ListItem(myDR("DESCRIPTION").ToString, System.Convert.ToInt32(myDR("LABID"))))
                     bHasLabs = True
                 Next
 
                 For index As Integer = 0 To cboLab.Items.Count - 1
-                    If Convert.ToInt32(CType(cboLab.Items(index), ListItem).LabID) = mTemp Then
+                    If System.Convert.ToInt32(CType(cboLab.Items(index), ListItem).LabID) = mTemp Then
                         cboLab.SelectedIndex = index
                         Exit For
                     End If

@@ -1007,7 +1007,7 @@ Partial Public Class mdiNORDEDOR
                                                 statusBalloon.Size = New Size(380, 65)
                                                 statusBalloon.Text = My.Resources.eldemex.ReturnToSessionNotebookStatus
                                                 statusBalloon.Show(TabStrip1, False)
-                                                Dim rect As Rectangle
+                                                Dim rect As System.Drawing.Rectangle
                                                 Dim locationInTabSpace As Integer
                                                 For Each TAB As TabItem In TabStrip1.Tabs
                                                     If TAB.Text.Contains(My.Resources.Resources.SessionWithParens) Then
@@ -1547,15 +1547,15 @@ Partial Public Class mdiNORDEDOR
                                 ' part. TimeSpan folds negative parts together: 00:12:10 minus
                                 ' 00:10:50 gives 2 minutes and -40 seconds, which is 80 seconds.
                                 Dim session() As String = result.Split(":"c)
-                                Dim hour As Integer = Convert.ToInt32(session(0))
-                                Dim min As Integer = Convert.ToInt32(session(1))
-                                Dim sec As Integer = Convert.ToInt32(session(2))
+                                Dim hour As Integer = System.Convert.ToInt32(session(0))
+                                Dim min As Integer = System.Convert.ToInt32(session(1))
+                                Dim sec As Integer = System.Convert.ToInt32(session(2))
 
                                 Dim sessionDuration As String = ServerCon.ShowTimerAtJoin.SessionDuration
                                 Dim sessionDurationSplit() As String = sessionDuration.Split(":"c)
-                                Dim hour2 As Integer = Convert.ToInt32(sessionDurationSplit(0))
-                                Dim min2 As Integer = Convert.ToInt32(sessionDurationSplit(1))
-                                Dim sec2 As Integer = Convert.ToInt32(sessionDurationSplit(2))
+                                Dim hour2 As Integer = System.Convert.ToInt32(sessionDurationSplit(0))
+                                Dim min2 As Integer = System.Convert.ToInt32(sessionDurationSplit(1))
+                                Dim sec2 As Integer = System.Convert.ToInt32(sessionDurationSplit(2))
 
 
                                 hour = hour - hour2

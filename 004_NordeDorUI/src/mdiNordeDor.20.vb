@@ -61,7 +61,7 @@ Partial Public Class mdiNORDEDOR
             End If
 
             ' Set size and location of full screen mode
-            Dim bounds As Rectangle = Screen.GetBounds(Me)
+            Dim bounds As System.Drawing.Rectangle = Screen.GetBounds(Me)
             Dim isPortrait As Boolean = False
 
             ' Determine orientation of screen
