@@ -165,7 +165,7 @@ Partial Public Class SessionHandlers
         Dim retValue As Boolean = False
         Try
             If isBlocked Then
-                MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.AccessToClassBlocked, NordeDor.ElviLio.Controls.Properties.Resources.Warning)
+                MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.AccessToClassBlocked, My.Resources.Resources.Warning)
                 Cursor.Current = Cursors.WaitCursor
                 retValue = False
                 ' Exit Try jumps to the code after End Try, where retValue is still False.
@@ -189,7 +189,7 @@ Partial Public Class SessionHandlers
                 ' The caller's isUsingMedia is replaced by the server's value for the class.
                 isUsingMedia = av.GetClassUsingMedia(mClassID)
                 If confirmedSession = False Then
-                    MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.SorryClassNoLonger, NordeDor.ElviLio.Controls.Properties.Resources.Warning, MessageBoxButtons.OK)
+                    MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.SorryClassNoLonger, My.Resources.Resources.Warning, MessageBoxButtons.OK)
                     retValue = False
                 ' Do we have a moderator?
                 ElseIf Not (mModerator = CUserType.GUEST) Then

@@ -304,7 +304,7 @@ Public Class clsDemonstrationMode
                 Dim frame As New Frame
                 frame = frameQ.Dequeue
 
-                Dim oldImage As Image = Nothing
+                Dim oldImage As System.Drawing.Image = Nothing
 
                 If Not frmDMReceiver.Instance.theOnePic.Image Is Nothing Then
                     ' handleFrame gets a copy of the picture now on screen, so it can build on it
@@ -333,7 +333,7 @@ Public Class clsDemonstrationMode
     End Sub
 
     Public Sub CaptureCurrent()
-        Dim img As Image
+        Dim img As System.Drawing.Image
         If Instance.demoType = clsDemonstrationMode.dType.Broadcaster Then
             img = Demonstration.CaptureCurrentPrimaryScreen
         Else

@@ -1277,7 +1277,7 @@ Public Class frmBasicPartPanelManagement
             ' therefore copied into a new bitmap and the file-backed one is disposed at once.
             Dim bmp As Bitmap = Bitmap.FromFile(fPath)
             Dim newbmp As New Bitmap(bmp.Width, bmp.Height)
-            Dim g As Graphics = Graphics.FromImage(newbmp)
+            Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(newbmp)
             g.DrawImage(bmp, 0, 0)
             g.Dispose()
             g = Nothing

@@ -505,10 +505,10 @@ Partial Public Class frmDocument
             If mdiNORDEDOR.Instance.isProjectorMode Then
                 ' A pointer of type 2 is moved on the projector, and any other type hides it
                 ' there.
-                If (DirectCast(cmd, Pointer).theType <> 2) Then
+                If (DirectCast(cmd, ElviLio.Commands.Pointer).theType <> 2) Then
                     frmProjectorMode.Instance.Inboxes.hidePointer()
                 Else
-                    frmProjectorMode.Instance.Inboxes.movePointer(DirectCast(cmd, Pointer))
+                    frmProjectorMode.Instance.Inboxes.movePointer(DirectCast(cmd, ElviLio.Commands.Pointer))
                 End If
             End If
 

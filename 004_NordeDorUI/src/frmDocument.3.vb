@@ -116,7 +116,7 @@ Partial Public Class frmDocument
         If Inboxes.selectingAll Or setValues Then
 
             Dim MyMDINordedor As mdiNORDEDOR = DirectCast(Me.ParentForm, mdiNORDEDOR)
-            Log.WriteFormatted("Changing to tool from inversion", newTool.ToString)
+            NordeDor.Common.Log.WriteFormatted("Changing to tool from inversion", newTool.ToString)
             ' Leaving the pointer tool sends one more pointer command for the last pointered
             ' panel, then marks the pointer inactive.
             If Inboxes.localTool.currentTool = toolType.pointer Then
@@ -316,7 +316,7 @@ Partial Public Class frmDocument
 
                 End If
             Catch ex As Exception
-                Log.WriteException(ex)
+                NordeDor.Common.Log.WriteException(ex)
             End Try
 
 

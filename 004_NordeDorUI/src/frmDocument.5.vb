@@ -52,7 +52,7 @@ Public Sub CommitInboxChanges()
             End If
         End If
     Catch ex As Exception
-        Log.WriteException(ex)
+        NordeDor.Common.Log.WriteException(ex)
     End Try
 End Sub
 
@@ -339,7 +339,7 @@ Public Sub ExecuteCommand(ByVal command As String)
                 MeAsPreparedNotes()
         End Select
     Catch ex As Exception
-        Log.WriteException(ex)
+        NordeDor.Common.Log.WriteException(ex)
     End Try
 End Sub
 
@@ -487,7 +487,7 @@ Public Sub DoRealWorkObj(ByVal obj As NordeDorObject, ByVal pNum As Integer)
             ServerCon.SessionX.Transmit(sdiSM)
         End If
     Catch ex As Exception
-        Log.WriteException(ex)
+        NordeDor.Common.Log.WriteException(ex)
     End Try
 
 End Sub

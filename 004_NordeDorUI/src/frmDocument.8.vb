@@ -19,7 +19,7 @@ Partial Public Class frmDocument
     ' changes resolution and aspect ratio
     Private Sub updateCanvasVisibleArea()
 
-        Using imageClient As Graphics = Me.CreateGraphics()
+        Using imageClient As System.Drawing.Graphics = Me.CreateGraphics()
 
             Dim x As Integer
             Dim y As Integer

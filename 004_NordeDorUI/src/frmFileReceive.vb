@@ -22,7 +22,7 @@ Partial Public Class frmFileReceive
     Public bShowWorkstationName As Boolean
 
     Private NMAXLOCKWAIT As Integer
-    Private szReceivedFiles As Size
+    Private szReceivedFiles As System.Drawing.Size
     Private gFileRequestID As Guid
 
     Private WithEvents _MCR As MCRClass
@@ -370,7 +370,7 @@ Partial Public Class frmFileReceive
 
             Log.WriteFormatted("frmFileReceive", String.Format("SendRequest() - Successfully sent File Request to Workstations."))
 
-            Me.Size = New Size(Me.Size.Width, Me.Size.Height + szReceivedFiles.Height)
+            Me.Size = New System.Drawing.Size(Me.Size.Width, Me.Size.Height + szReceivedFiles.Height)
             Me.gbReceivedFiles.Size = szReceivedFiles
             Me.gbReceivedFiles.Visible = True
             Me.MaximizeBox = True

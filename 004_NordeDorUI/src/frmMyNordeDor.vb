@@ -674,7 +674,7 @@ Private Sub WebBrowser1_DocumentCompleted(ByVal sender As Object, ByVal e As Sys
             tmrError.Interval = 1000
             tmrError.Start()
 
-            Log.WriteError("Error in MyNordeDor: received title: " & doc.Title)
+            NordeDor.Common.Log.WriteError("Error in MyNordeDor: received title: " & doc.Title)
             Cursor.Current = Cursors.Default
             Return
 
@@ -812,7 +812,7 @@ Private Sub WebBrowser1_DocumentCompleted(ByVal sender As Object, ByVal e As Sys
                     End If
                 End If
             Catch ex As Exception
-                Log.WriteException(ex)
+                NordeDor.Common.Log.WriteException(ex)
             End Try
             ' Loading the class list enables the periodic refresh. The flag lets Activated
             ' restart the timer after the form regains focus.
@@ -935,7 +935,7 @@ Private Sub WebBrowser1_DocumentCompleted(ByVal sender As Object, ByVal e As Sys
 
 
     Catch ex As Exception
-        Log.WriteException(ex)
+        NordeDor.Common.Log.WriteException(ex)
     Finally
         Cursor.Current = Cursors.Default
     End Try
@@ -1137,7 +1137,7 @@ Private Sub HandlePostErrors(ByVal retCode As Int32, ByVal retMsg As String)
                 str_CurrentPage = "MyNordeDor_Classes.aspx"
                 Me.RefreshMyNordeDor()
             End If
-            Log.WriteError(Errors.getMessage(retCode))
+            NordeDor.Common.Log.WriteError(Errors.getMessage(retCode))
         End If
     Catch ex As Exception
     End Try
@@ -1279,7 +1279,7 @@ Private Sub DownloadRequestedAudio(ByVal classID As Guid, ByVal audioID As Guid,
         End Using
 
     Catch ex As Exception
-        Log.WriteException(ex)
+        NordeDor.Common.Log.WriteException(ex)
         MessageBox.Show(My.Resources.rallevel.AudioDownloadError, My.Resources.Resources.NordeDor, MessageBoxButtons.OK)
     Finally
         Cursor = Cursors.Default
@@ -1439,7 +1439,7 @@ Private Sub CopyClass(ByVal classid As Guid)
                                     & "&se=" & str_sortExp & "&so=" & str_sortOrd & "&v=" & Application.ProductVersion)
         End If
     Catch ex As Exception
-        Log.WriteException(ex)
+        NordeDor.Common.Log.WriteException(ex)
         MessageBox.Show(Me, My.Resources.rallevel.CopyNotebookErrorMsg & ex.Message, My.Resources.rallevel.CopyNotebookError, MessageBoxButtons.OK)
     End Try
 
@@ -1546,7 +1546,7 @@ Private Sub WebBrowser1_SizeChanged(ByVal sender As Object, ByVal e As System.Ev
             WebBrowser1.Document.InvokeScript("EventFromClient", New String() {"<event id='SizeUpdate'><params><param id='browserHeight' value='" + WebBrowser1.ClientRectangle.Height.ToString() + "' /><param id='browserWidth' value ='" + WebBrowser1.ClientRectangle.Width.ToString() + "' /></params></event>"})
         End If
     Catch ex As Exception
-        Log.WriteException(ex)
+        NordeDor.Common.Log.WriteException(ex)
     End Try
 End Sub
 
@@ -1582,7 +1582,7 @@ Private Function StartSession(ByVal gnodeid As System.Guid, ByVal dclassid As Sy
             End If
         End If
     Catch ex As Exception
-        Log.WriteException(ex)
+        NordeDor.Common.Log.WriteException(ex)
     End Try
     Return False
 End Function
@@ -1614,7 +1614,7 @@ Private Function JoinSession(ByVal gnodeid As System.Guid, ByVal dclassid As Sys
     Try
         retcode = SessionHandlers.JoinSession(classid1, className, type, sessionown, blocked, media)
     Catch ex As Exception
-        Log.WriteException(ex)
+        NordeDor.Common.Log.WriteException(ex)
         MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.rallevel.JoinSessionError & ex.Message, My.Resources.Resources.JoinSession)
         Return False
     End Try
@@ -1644,7 +1644,7 @@ Private Sub EndSession(ByVal nodeid As System.Guid, ByVal dclassid As System.Gui
         End If
 
     Catch ex As Exception
-        Log.WriteException(ex)
+        NordeDor.Common.Log.WriteException(ex)
     End Try
     Cursor.Current = Cursors.Default
 End Sub
@@ -1843,7 +1843,7 @@ Private Sub lnkNewUser_LinkClicked() Handles wso.NewUserClick
     Try
         ServerCon.Srv = New NordeDor.Communication.MessageClass(ServerCon.Settings)
     Catch ex As Exception
-        Log.WriteException(ex)
+        NordeDor.Common.Log.WriteException(ex)
     End Try
     ds = New DataSet
     xml = ""
@@ -1881,7 +1881,7 @@ Private Sub lnkNewUser_LinkClicked() Handles wso.NewUserClick
             WpfSignOn1.SetNewUserEnabled((retcode <> 800000011))
         End If
     Catch ex As Exception
-        Log.WriteException(ex)
+        NordeDor.Common.Log.WriteException(ex)
         MessageBox.Show(My.Resources.rallevel.RegisterError, My.Resources.rallevel.RegistrationError, MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Try
 End Sub
@@ -1895,7 +1895,7 @@ Private Sub CallHelp()
     Try
         Process.Start("https://support.vendor-help.example")
     Catch ex As Exception
-        Log.WriteException(ex)
+        NordeDor.Common.Log.WriteException(ex)
 
 
     End Try
@@ -1938,7 +1938,7 @@ Protected Overrides Sub OnPaintBackground(ByVal e As System.Windows.Forms.PaintE
             .FillPath(lGradientBrush, gPath)
         End With
     Catch ex As Exception
-        Log.WriteException(ex)
+        NordeDor.Common.Log.WriteException(ex)
     End Try
     Me.ResumeLayout(True)
 End Sub

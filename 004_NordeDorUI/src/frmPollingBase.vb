@@ -245,7 +245,7 @@ Public MustInherit Class frmPollingBase
     Private Function DrawGraph(ByVal counts As List(Of KeyValuePair(Of String, Integer)), ByVal total As Integer, ByVal pie As Boolean, ByVal size As Size) As Bitmap
         Dim bmp As New Bitmap(Math.Max(size.Width, 100), Math.Max(size.Height, 100))
         Dim colors As Color() = {Color.SteelBlue, Color.IndianRed, Color.SeaGreen, Color.Goldenrod, Color.MediumPurple, Color.DarkOrange, Color.Teal, Color.SlateGray}
-        Using g As Graphics = Graphics.FromImage(bmp), f As New Font(Me.Font.FontFamily, 9)
+        Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bmp), f As New Font(Me.Font.FontFamily, 9)
             g.Clear(Color.White)
             If counts.Count = 0 Then Return bmp
             If pie Then

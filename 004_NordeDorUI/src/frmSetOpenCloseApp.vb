@@ -126,15 +126,15 @@ Public Class frmSetOpenCloseApp
 #Region "form events and load"
 
     Private Sub frmSetOpenCloseApp_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim NewFormSize As New Size(Me.Size.Width, Me.Size.Height)
+        Dim NewFormSize As New System.Drawing.Size(Me.Size.Width, Me.Size.Height)
         If Not CloseForm Then
             ' Open mode hides the close-action group, so the form loses that height; for example
             ' 400 pixels tall becomes 300.
-            NewFormSize = New Size(NewFormSize.Width, NewFormSize.Height - GBCLOSEACTIONHEIGHT)
+            NewFormSize = New System.Drawing.Size(NewFormSize.Width, NewFormSize.Height - GBCLOSEACTIONHEIGHT)
         End If
         If mdiNORDEDOR.Instance IsNot Nothing AndAlso mdiNORDEDOR.Instance.ScaleFactor > 1 Then
             ' Above a scale factor of 1 the form is widened by a further 25 pixels.
-            NewFormSize = New Size(NewFormSize.Width + 25, NewFormSize.Height)
+            NewFormSize = New System.Drawing.Size(NewFormSize.Width + 25, NewFormSize.Height)
         End If
         Me.Size = NewFormSize
     End Sub

@@ -477,7 +477,7 @@ Partial Public Class mdiNORDEDOR : Inherits DevComponents.DotNetBar.Office2007Ri
                 ' One pointer command is consumed per tick. The pointer is moved only when its
                 ' panel is the active page, but it becomes the active pointer command either way.
                 cmd = qPointer.Dequeue
-                If currentDoc.Inboxes.dScroll.activePage Is cmd.Panel Then
+                If currentDoc.Inboxes.dScroll.activePage = cmd.Panel Then
                     currentDoc.Inboxes.movePointer(cmd)
                 End If
                 currentDoc.Inboxes.ActivePointerCMD = cmd

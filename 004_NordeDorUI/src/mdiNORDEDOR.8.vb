@@ -443,7 +443,7 @@ Partial Public Class mdiNORDEDOR
             dumForm.ControlBox = False
             dumForm.Location = New Point(-1000, -1000)
             dumForm.ShowInTaskbar = False
-            dumForm.Size = New Size(1, 1)
+            dumForm.Size = New System.Drawing.Size(1, 1)
             dumForm.Show()
             dumForm.Close()
         End If
