@@ -208,7 +208,7 @@ Partial Public Class frmDocument
 
 
                 ' Jumping to a panel is blocked while this client's sync state is synchLocked.
-                .mnuJumpToPanel.Enabled = mdiNORDEDOR.MySynchState <> Communication.Enums.SynchState.synchLocked
+                .mnuJumpToPanel.Enabled = mdiNORDEDOR.MySynchState <> SynchState.synchLocked
 
                 .btnShowTimeline.Enabled = Not Inboxes.dScroll.InSession OrElse Moderator
 

@@ -297,9 +297,9 @@ Partial Public Class frmDocument
             ' A student opening a session notebook gets the Replay panel. Otherwise, while a
             ' moderator holds the session document, the Prepared panel is activated.
             If isSession AndAlso pUserType = CUserType.Student Then
-                dyMainInstance.ExpandableNordeDorControls1.ActivateControl(NordeDor.Common.NordeDorControlType.Replay)
+                dyMainInstance.ExpandableNordeDorControls1.ActivateControl(NordeDor.Common.NordeDorControlType.Filmstrip)
             ElseIf SessionDoc IsNot Nothing AndAlso SessionDoc.Moderator Then
-                dyMainInstance.ExpandableNordeDorControls1.ActivateControl(NordeDor.Common.NordeDorControlType.Prepared)
+                dyMainInstance.ExpandableNordeDorControls1.ActivateControl(NordeDor.Common.NordeDorControlType.PreparedNotes)
 
             End If
 

@@ -110,7 +110,7 @@ Partial Public Class frmFind3
                         If Not mdiNORDEDOR.Instance.ExpandableNordeDorControls1.Expanded Then
                             mdiNORDEDOR.Instance.ExpandableNordeDorControls1.Expanded = True
                         End If
-                        mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ActivateControl(NordeDorControlType.StudentMargin)
+                        mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ActivateControl(NordeDorControlType.PrivateNotes)
                     End If
             End Select
             doc.jumpToPanel(pageno)

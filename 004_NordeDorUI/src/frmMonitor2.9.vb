@@ -287,7 +287,7 @@ Partial Public Class frmMonitor2
 
         parent.barStatus.RecalcSize()
         parent.barStatus.RecalcLayout()
-        parent.ExpandableNordeDorControls1.ActivateControl(NordeDorControlType.Sessions)
+        parent.ExpandableNordeDorControls1.ActivateControl(NordeDorControlType.WorkstationList)
         If Not parent.rtabMonitor.Checked Then
             parent.rtabMonitor.Checked = True
         End If

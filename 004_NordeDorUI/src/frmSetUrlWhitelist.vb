@@ -159,7 +159,7 @@ Public Class frmSetUrlWhitelist
             For i = 0 To ServerCon.Preferences.RecentUrlWhitelistPlans.Count - 1
                 ' The selection is unchanged until refreshPlans, so this still reads the deleted
                 ' plan's name. Only the first recent entry with that name is removed.
-                If NordeDor.Common.ServerCon.Preferences.RecentUrlWhitelistPlans(i) = DirectCast(Me.lbPlans.SelectedItem, UrlWhitelistPolicy).NAME Then
+                If ServerCon.Preferences.RecentUrlWhitelistPlans(i) = DirectCast(Me.lbPlans.SelectedItem, UrlWhitelistPolicy).NAME Then
                     NordeDor.Common.ServerCon.Preferences.RecentUrlWhitelistPlans.RemoveAt(i)
                     Exit For
                 End If

@@ -547,7 +547,7 @@ Partial Public Class mdiNORDEDOR
   ''' </summary>
   Public Sub AdvanceAndImport()
     Try
-      Windows.Forms.Cursor.Current = Cursors.WaitCursor
+      Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
       Dim doc = ServerCon.SessionDoc
 
       If Not doc Is Nothing Then
@@ -612,7 +612,7 @@ Partial Public Class mdiNORDEDOR
     Catch ex As Exception
       Log.WriteException(ex)
     Finally
-      Windows.Forms.Cursor.Current = Cursors.Default
+      Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Try
   End Sub
 

@@ -459,7 +459,7 @@ Partial Public Class mdiNORDEDOR
             frmMonitor2.Instance.Activate()
         End If
         If Not rtabMonitor.Checked Then rtabMonitor.Checked = True
-        ExpandableNordeDorControls1.ActivateControl(NordeDorControlType.MonitorPanel)
+        ExpandableNordeDorControls1.ActivateControl(NordeDorControlType.WorkstationList)
 
     End Sub
 
