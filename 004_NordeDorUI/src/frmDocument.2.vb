@@ -154,11 +154,11 @@ Partial Public Class frmDocument
     Private Property bSelectModeIsSelectionBox() As Boolean
         Get
             ' Reads true only for the selection box tool. Any other preferred tool reads as false.
-            Return Inboxes.localTool.PreferredSelectionTool = toolType.selectionBoxTool
+            Return Inboxes.localTool.PreferredSelectionTool = toolType.SelectionBox
         End Get
         Set(ByVal value As Boolean)
             If value = True Then
-                Inboxes.localTool.PreferredSelectionTool = toolType.selectionBoxTool
+                Inboxes.localTool.PreferredSelectionTool = toolType.SelectionBox
             Else
                 ' False always selects the lasso, whatever tool was preferred before.
                 Inboxes.localTool.PreferredSelectionTool = toolType.lassoTool

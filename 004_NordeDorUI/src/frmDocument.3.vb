@@ -119,7 +119,7 @@ Partial Public Class frmDocument
             NordeDor.Common.Log.WriteFormatted("Changing to tool from inversion", newTool.ToString)
             ' Leaving the pointer tool sends one more pointer command for the last pointered
             ' panel, then marks the pointer inactive.
-            If Inboxes.localTool.currentTool = toolType.pointer Then
+            If Inboxes.localTool.currentTool = toolType.PointerTool Then
                 Dim ptr = New Pointer(New DPoint, Inboxes.localTool.LastPanelPointered, 1, Inboxes.ActualWidth, Inboxes.ActualHeight)
                 transmitCmd(ptr)
                 Inboxes.localTool.activePointer = False
@@ -137,23 +137,23 @@ Partial Public Class frmDocument
                 ' pentrace and pointer both check bGPCircle, roundedRectangle checks
                 ' bStraightLine, and moveall checks bPalette.
                 Select Case newTool
-                    Case toolType.answerbox : MyMDINordedor.bAnswerBox.Checked = True
-                    Case toolType.arrow : MyMDINordedor.bArrow.Checked = True
-                    Case toolType.circle : MyMDINordedor.bCircle.Checked = True
-                    Case toolType.eraser : MyMDINordedor.bEraser.Checked = True
-                    Case toolType.highlighter : MyMDINordedor.bHighlighter.Checked = True
-                    Case toolType.line : MyMDINordedor.bLine.Checked = True
+                    Case toolType.AnswerBoxTool : MyMDINordedor.bAnswerBox.Checked = True
+                    Case toolType.ArrowTool : MyMDINordedor.bArrow.Checked = True
+                    Case toolType.CircleTool : MyMDINordedor.bCircle.Checked = True
+                    Case toolType.EraserTool : MyMDINordedor.bEraser.Checked = True
+                    Case toolType.HighlighterTool : MyMDINordedor.bHighlighter.Checked = True
+                    Case toolType.LineTool : MyMDINordedor.bLine.Checked = True
                     Case toolType.moveall : MyMDINordedor.bPalette.Checked = True
                     Case toolType.pentip : MyMDINordedor.bPen.Checked = True
                     Case toolType.pentrace : MyMDINordedor.bGPCircle.Checked = True
-                    Case toolType.rectangle : MyMDINordedor.bRectangle.Checked = True
-                    Case toolType.richtext : MyMDINordedor.bRichText.Checked = True
+                    Case toolType.RectangleTool : MyMDINordedor.bRectangle.Checked = True
+                    Case toolType.RichTextTool : MyMDINordedor.bRichText.Checked = True
                     Case toolType.roundedRectangle : MyMDINordedor.bStraightLine.Checked = True
-                    Case toolType.table : MyMDINordedor.bTable.Checked = True
-                    Case toolType.selector : MyMDINordedor.setSelectionMode(True) : MyMDINordedor.bSelection.Checked = True
+                    Case toolType.TableTool : MyMDINordedor.bTable.Checked = True
+                    Case toolType.SelectionTool : MyMDINordedor.setSelectionMode(True) : MyMDINordedor.bSelection.Checked = True
                     Case toolType.scrollerdrag : MyMDINordedor.setSelectionMode(False) : MyMDINordedor.bSelection.Checked = True
-                    Case toolType.pointer : MyMDINordedor.bGPCircle.Checked = True
-                    Case toolType.pointet : MyMDINordedor.bTextMode.Checked = True
+                    Case toolType.PointerTool : MyMDINordedor.bGPCircle.Checked = True
+                    Case toolType.PointerTool : MyMDINordedor.bTextMode.Checked = True
                 End Select
 
                 If mdiNORDEDOR.Instance.isProjectorMode Then
@@ -181,7 +181,7 @@ Partial Public Class frmDocument
     End Sub
 
     Private Sub Inboxes_RichTextBox_GotFocus()
-        If Inboxes.localTool.currentTool = toolType.selector Then
+        If Inboxes.localTool.currentTool = toolType.SelectionTool Then
             mdiNORDEDOR.Instance.rtabTextEditing.Checked = True
         End If
     End Sub

@@ -431,7 +431,7 @@ Partial Public Class frmDocument
                                                                 csCondition1)
                 If Not .bGPCircle.Enabled Then
                     If Inboxes.localTool.currentTool = 18 Then
-                        .SetCurrentTool(toolType.SELECT)
+                        .SetCurrentTool(toolType.SelectionTool)
                     End If
                 End If
 
@@ -490,7 +490,7 @@ Partial Public Class frmDocument
                     If mdiNORDEDOR.GroupNum.Text = "" OrElse mdiNORDEDOR.btnGroupNum.Text = "" Then
 
                         If ServerCon.SessionDoc.Inboxes.localTool.activeTextMode Then
-                            mdiNORDEDOR.Instance.SelectTool(toolType.SELECT)
+                            mdiNORDEDOR.Instance.SelectTool(toolType.SelectionTool)
                         End If
 
                     End If

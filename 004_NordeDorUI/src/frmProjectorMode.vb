@@ -421,7 +421,7 @@ Public Class frmProjectorMode
    End Sub
 
    Private Sub MDIColorChanged(ByVal theColor As System.Drawing.Color)
-      If Inboxes.localTool.currentTool = toolType.HighLighter And WPFInbox.ActiveInboxOwner = BaseBox.BoxType.ProjectorMode Then
+      If Inboxes.localTool.currentTool = toolType.HighlighterTool And WPFInbox.ActiveInboxOwner = BaseBox.BoxType.ProjectorMode Then
          Inboxes.Focus()
       End If
       Inboxes.localTool.drawingColor = theColor

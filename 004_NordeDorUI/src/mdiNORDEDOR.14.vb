@@ -474,7 +474,7 @@ Partial Public Class mdiNORDEDOR
         If StudentMargin.undoing Or StudentMargin.selectingAll Or setValues Then
 
             Log.WriteFormatted("Changing to tool from inversion", newTool.ToString())
-            If StudentMargin.localTool.currentTool = ElviLio.Controls.toolType.tPointer Then
+            If StudentMargin.localTool.currentTool = ElviLio.Controls.toolType.PointerTool Then
                 Dim p = New ElviLio.Commands.Pointer(New ElviLio.DPoint(), _
                                            StudentMargin.localTool.LastPanelPointered, 1, _
                                            CInt(StudentMargin.Width), _
@@ -487,31 +487,31 @@ Partial Public Class mdiNORDEDOR
             ResetSelectedToolsInRibbon()
 
             Select Case newTool
-                Case ElviLio.Controls.toolType.tAnswerBox
+                Case ElviLio.Controls.toolType.AnswerBoxTool
                     bAnswerBox.Checked = True
-                Case ElviLio.Controls.toolType.tArrow
+                Case ElviLio.Controls.toolType.ArrowTool
                     bArrow.Checked = True
-                Case ElviLio.Controls.toolType.tCircle
+                Case ElviLio.Controls.toolType.CircleTool
                     bCircle.Checked = True
-                Case ElviLio.Controls.toolType.tEraser
+                Case ElviLio.Controls.toolType.EraserTool
                     bEraser.Checked = True
-                Case ElviLio.Controls.toolType.tHighlighter
+                Case ElviLio.Controls.toolType.HighlighterTool
                     bHighlighter.Checked = True
-                Case ElviLio.Controls.toolType.tLine
+                Case ElviLio.Controls.toolType.LineTool
                     bLine.Checked = True
-                Case ElviLio.Controls.toolType.tPalette
+                Case ElviLio.Controls.toolType.PaletteTool
                     bPalette.Checked = True
-                Case ElviLio.Controls.toolType.tPen
+                Case ElviLio.Controls.toolType.PenTool
                     bPen.Checked = True
-                Case ElviLio.Controls.toolType.tRectangle
+                Case ElviLio.Controls.toolType.RectangleTool
                     bRectangle.Checked = True
-                Case ElviLio.Controls.toolType.tRichText
+                Case ElviLio.Controls.toolType.RichTextTool
                     bRichText.Checked = True
-                Case ElviLio.Controls.toolType.tStraightLine
+                Case ElviLio.Controls.toolType.StraightLineTool
                     bStraightLine.Checked = True
-                Case ElviLio.Controls.toolType.tTable
+                Case ElviLio.Controls.toolType.TableTool
                     bTable.Checked = True
-                Case ElviLio.Controls.toolType.tSelection
+                Case ElviLio.Controls.toolType.SelectionTool
                     bSelection.Checked = True
                 Case ElviLio.Controls.toolType.tSetText
                     bTextMode.Checked = True

@@ -125,7 +125,7 @@ Partial Public Class mdiNORDEDOR
     End Sub
 
     Private Sub SelectPenTool()
-        SetCurrentTool(toolType.Pen)
+        SetCurrentTool(toolType.PenTool)
         bPen.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Pen)
@@ -134,28 +134,28 @@ Partial Public Class mdiNORDEDOR
     Private Sub SelectHighlighterTool(ByVal c As Color)
         UpdatePreviewAnimation()
         setHighlightColor(c)
-        SetCurrentTool(toolType.Highlighter)
+        SetCurrentTool(toolType.HighlighterTool)
         bHighlighter.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Highlighter)
     End Sub
 
     Private Sub SelectCircleTool()
-        SetCurrentTool(toolType.Ellipse)
+        SetCurrentTool(toolType.CircleTool)
         bCircle.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Circle)
     End Sub
 
     Private Sub SelectLineTool()
-        SetCurrentTool(toolType.Line)
+        SetCurrentTool(toolType.LineTool)
         bLine.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Line)
     End Sub
 
     Private Sub SelectStraightLineTool()
-        SetCurrentTool(toolType.StraightLine)
+        SetCurrentTool(toolType.StraightLineTool)
         bStraightLine.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.StraightLine)
@@ -201,35 +201,35 @@ Partial Public Class mdiNORDEDOR
     End Sub
 
     Private Sub SelectRectangleTool()
-        SetCurrentTool(toolType.Rectangle)
+        SetCurrentTool(toolType.RectangleTool)
         bRectangle.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Rectangle)
     End Sub
 
     Private Sub SelectArrowTool()
-        SetCurrentTool(toolType.Arrow)
+        SetCurrentTool(toolType.ArrowTool)
         bArrow.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Arrow)
     End Sub
 
     Private Sub SelectAnswerBoxTool()
-        SetCurrentTool(toolType.AnswerBox)
+        SetCurrentTool(toolType.AnswerBoxTool)
         bAnswerBox.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.AnswerBox)
     End Sub
 
     Private Sub SelectTableTool()
-        SetCurrentTool(toolType.Table)
+        SetCurrentTool(toolType.TableTool)
         bTable.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Table)
     End Sub
 
     Private Sub SelectEraserTool()
-        SetCurrentTool(toolType.Eraser)
+        SetCurrentTool(toolType.EraserTool)
         bEraser.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Eraser)
@@ -262,7 +262,7 @@ Partial Public Class mdiNORDEDOR
 
         ' The tool switch runs even when the shared control command fails, since those failures
         ' are only logged.
-        SetCurrentTool(toolType.TextMode)
+        SetCurrentTool(toolType.TextModeTool)
         bTextMode.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.FullPanelText)
@@ -291,7 +291,7 @@ Partial Public Class mdiNORDEDOR
     End Sub
 
     Sub SelectRichTextTool()
-        SetCurrentTool(toolType.RichTextBox)
+        SetCurrentTool(toolType.RichTextTool)
         bRichText.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.TextBox)
@@ -347,7 +347,7 @@ Partial Public Class mdiNORDEDOR
 
     Private Sub SelectGPCircleTool()
         Try
-            SetCurrentTool(toolType.GPCircle)
+            SetCurrentTool(toolType.GPCircleTool)
             bGPCircle.Checked = True
 
             sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.eldemex.Pointer)

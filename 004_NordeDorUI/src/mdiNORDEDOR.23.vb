@@ -427,8 +427,8 @@ Partial Public Class mdiNORDEDOR
         ' Only for moderators. If gpCircle is the current tool, the pen is selected. If it is the
         ' stored non-palette tool, it is replaced by dselect, so gpCircle is left in neither
         ' place.
-        If ServerCon.SessionDoc.ClassUserType = cUserType.Moderator And ServerCon.SessionDoc.Inboxes.localTool.currentTool = toolType.gpCircle Then SelectPenTool()
-        If ServerCon.SessionDoc.ClassUserType = cUserType.Moderator And ServerCon.SessionDoc.Inboxes.localTool.nonPaletteTool = toolType.gpCircle Then
+        If ServerCon.SessionDoc.ClassUserType = cUserType.Moderator And ServerCon.SessionDoc.Inboxes.localTool.currentTool = toolType.GPCircleTool Then SelectPenTool()
+        If ServerCon.SessionDoc.ClassUserType = cUserType.Moderator And ServerCon.SessionDoc.Inboxes.localTool.nonPaletteTool = toolType.GPCircleTool Then
             ServerCon.SessionDoc.Inboxes.localTool.nonPaletteTool = toolType.dselect
         End If
     End Sub

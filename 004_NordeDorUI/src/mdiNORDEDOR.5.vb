@@ -81,7 +81,7 @@ Partial Public Class mdiNORDEDOR
 
                 'Saves the current tool that was being used before entering replay
                 Me._lastUsedTool = doc.Inboxes.localTool.currentTool
-                doc.Inboxes.localTool.currentTool = toolType.pen
+                doc.Inboxes.localTool.currentTool = toolType.PenTool
 
                 doc.Inboxes.localTool.activeReplay = True
                 doc.Inboxes.EnableInput = False
@@ -100,7 +100,7 @@ Partial Public Class mdiNORDEDOR
 
                 'Restores the tool that was being used before entering replay
                 doc.Inboxes.localTool.currentTool = Me._lastUsedTool
-                Me._lastUsedTool = toolType.pen
+                Me._lastUsedTool = toolType.PenTool
 
                 ' The Text Editing tab, hidden on entry, is shown again unless the restored
                 ' tool is none.
@@ -505,14 +505,14 @@ Partial Public Class mdiNORDEDOR
 
             ' The pre-palette tool is only saved on the first switch into paletteInsert, so
             ' choosing the palette again does not overwrite the saved tool with paletteInsert.
-            If theTool = toolType.paletteInsert And doc.Inboxes.localTool.currentTool <> toolType.paletteInsert Then
+            If theTool = toolType.PaletteTool And doc.Inboxes.localTool.currentTool <> toolType.PaletteTool Then
                 doc.Inboxes.localTool.nonPaletteTool = doc.Inboxes.localTool.currentTool
                 StudentMargin.localTool.nonPaletteTool = StudentMargin.localTool.currentTool
             End If
 
             ' This checks the tool being left, not theTool. Leaving GPCircle sends a pointer
             ' command to remove the pointer before the new tool is applied.
-            If doc.Inboxes.localTool.currentTool = toolType.GPCircle Then
+            If doc.Inboxes.localTool.currentTool = toolType.GPCircleTool Then
                 'DYKN-9985: When in GPCircle mode, you have to delete the pointer
                 Dim pointer As New Pointer(New DPoint(), doc.Inboxes.localTool.LastPanelPointered, 1, 1024, 768)
                 doc.transmitCmd(pointer)
@@ -539,7 +539,7 @@ Partial Public Class mdiNORDEDOR
 
             'DYKN-5133, DYKN-4608
             'Setting focus rules
-            If theTool = toolType.textMode Then
+            If theTool = toolType.TextModeTool Then
                 Select Case lastFocusBoxType
                     Case BaseBox.BoxType.Document
                         doc.ActiveControl = doc.wpfHost
@@ -584,36 +584,36 @@ Partial Public Class mdiNORDEDOR
         Log.WriteFormatted("Changing to tool", theTool.ToString())
 
         Select Case theTool
-            Case toolType.answerBox
+            Case toolType.AnswerBoxTool
                 SelectAnswerBoxTool()
-            Case toolType.arrow
+            Case toolType.ArrowTool
                 SelectArrowTool()
-            Case toolType.circle
+            Case toolType.CircleTool
                 SelectCircleTool()
-            Case toolType.eraser
+            Case toolType.EraserTool
                 SelectEraserTool()
-            Case toolType.line
+            Case toolType.LineTool
                 SelectLineTool()
-            Case toolType.pen
+            Case toolType.PenTool
                 SelectPenTool()
-            Case toolType.Highlighter
+            Case toolType.HighlighterTool
                 SelectHighlighterTool(doc.Inboxes.localTool.HighlightColor)
-            Case toolType.rectangle
+            Case toolType.RectangleTool
                 SelectRectangleTool()
-            Case toolType.straightLine
+            Case toolType.StraightLineTool
                 SelectStraightLineTool()
-            Case toolType.table
+            Case toolType.TableTool
                 SelectTableTool()
             Case toolType.textTool
                 SelectRichTextTool()
-            Case toolType.paletteInsert
+            Case toolType.PaletteTool
                 InsertPalette()
-            Case toolType.GPCircle
+            Case toolType.GPCircleTool
                 SelectGPCircleTool()
             ' Mouse and selection share the selection tool. Tools without a case are ignored.
-            Case toolType.mouse, toolType.selection
+            Case toolType.mouse, toolType.SelectionTool
                 SelectSelectionTool()
-            Case toolType.textMode
+            Case toolType.TextModeTool
                 SelectTextModeTool()
         End Select
     End Sub

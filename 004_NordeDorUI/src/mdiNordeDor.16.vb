@@ -533,7 +533,7 @@ Partial Public Class mdiNORDEDOR
                                 End If
 
                                 If ServerCon.SessionDoc.Inboxes.localTool.activeTextMode Then
-                                    SelectTool(toolType.pen)
+                                    SelectTool(toolType.PenTool)
                                 End If
 
                                 ' This node is in control only when its own node ID appears in the
@@ -597,7 +597,7 @@ Partial Public Class mdiNORDEDOR
                                     If sessDoc Is ActiveMdiChild Then
                                         SelectPenTool()
                                     Else
-                                        sessDoc.Inboxes.localTool.currentTool = toolType.pen
+                                        sessDoc.Inboxes.localTool.currentTool = toolType.PenTool
                                         sessDoc.Inboxes.localTool.activePointer = False
                                     End If
 
@@ -1241,7 +1241,7 @@ Partial Public Class mdiNORDEDOR
                                             End If
 
                                             If ServerCon.SessionDoc.Inboxes.localTool.activeTextMode Then
-                                                SelectTool(toolType.pen)
+                                                SelectTool(toolType.PenTool)
                                             End If
                                             ' Count - 1 leaves this participant out. In a
                                             ' four-member group at index 2, the message reads
@@ -1332,11 +1332,11 @@ Partial Public Class mdiNORDEDOR
                             ' communication by class, or full communication by object on group 0.
                             If ServerCon.SessionDoc.ClassUserType = CUserType.FullCommunication Or ServerCon.SessionDoc.ObjectUserType = ObjectUserType.FullCommunication And CType(p, SharedControl).GroupType = 0 Then
                                 If ServerCon.SessionDoc.Inboxes.localTool.activeTextMode Then
-                                    SelectTool(toolType.pen)
+                                    SelectTool(toolType.PenTool)
                                 End If
                             ElseIf (CType(p, SharedControl).GroupType = ServerCon.SessionX.Group AndAlso Not (CType(p, SharedControl).GroupType = 0 And Not ServerCon.SessionDoc.Moderator)) Then
                                 If ServerCon.SessionDoc.Inboxes.localTool.activeTextMode Then
-                                    SelectTool(toolType.pen)
+                                    SelectTool(toolType.PenTool)
                                 End If
 
                             End If

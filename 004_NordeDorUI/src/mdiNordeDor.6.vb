@@ -332,26 +332,26 @@ Partial Public Class mdiNORDEDOR
 
                 Select Case selectedTool
                     Case toolType.blackboard : Call SelectAnswerBoxTool()
-                    Case toolType.aArrow : Call SelectArrowTool()
-                    Case toolType.aCircle : Call SelectCircleTool()
-                    Case toolType.Erase : Call SelectEraserTool()
-                    Case toolType.aLine : Call SelectLineTool()
-                    Case toolType.aPen : Call SelectPenTool()
-                    Case toolType.Highlighter : Call SelectHighlighterTool(d.Inboxes.localTool.HighlightColor)
-                    Case toolType.aRectangle : Call SelectRectangleTool()
+                    Case toolType.ArrowTool : Call SelectArrowTool()
+                    Case toolType.CircleTool : Call SelectCircleTool()
+                    Case toolType.EraserTool : Call SelectEraserTool()
+                    Case toolType.LineTool : Call SelectLineTool()
+                    Case toolType.PenTool : Call SelectPenTool()
+                    Case toolType.HighlighterTool : Call SelectHighlighterTool(d.Inboxes.localTool.HighlightColor)
+                    Case toolType.RectangleTool : Call SelectRectangleTool()
                     Case toolType.Selection_Lasso : Call SelectSelectionLassoTool()
-                    Case toolType.Selection_Box : Call SelectSelectionBoxTool()
-                    Case toolType.StraightLine : Call SelectStraightLineTool()
-                    Case toolType.aTable : Call SelectTableTool()
-                    Case toolType.Text : Call SelectRichTextTool()
+                    Case toolType.SelectionBox : Call SelectSelectionBoxTool()
+                    Case toolType.StraightLineTool : Call SelectStraightLineTool()
+                    Case toolType.TableTool : Call SelectTableTool()
+                    Case toolType.TextTool : Call SelectRichTextTool()
                     ' The palette entry opens the palette instead of selecting a drawing tool.
-                    Case toolType.aPalette : Call InsertPalette()
+                    Case toolType.PaletteTool : Call InsertPalette()
                     Case toolType.primitive : Call SelectGPCircleTool()
-                    Case toolType.textMode : Call SelectTextModeTool()
+                    Case toolType.TextModeTool : Call SelectTextModeTool()
                 End Select
                 ' primitive is never kept as the remembered non-palette tool; it falls back to the
                 ' pen.
-                If d.Inboxes.localTool.nonPaletteTool = toolType.primitive Then d.Inboxes.localTool.nonPaletteTool = toolType.aPen
+                If d.Inboxes.localTool.nonPaletteTool = toolType.primitive Then d.Inboxes.localTool.nonPaletteTool = toolType.PenTool
 
                 Call SetColorButton(d.Inboxes.localTool.drawingColor)
 
