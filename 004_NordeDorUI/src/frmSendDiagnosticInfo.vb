@@ -9,6 +9,22 @@ Public Class frmSendDiagnosticInfo
         AddHandler btnSend.Click, AddressOf btnSend_Click
     End Sub
 
+    ''' <summary>
+    ''' Hands the contact details and the date range to the log sender and uploads the logs on a
+    ''' background thread; the sender reports progress and closes the window when done.
+    ''' </summary>
+    Private Sub btnSend_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        If SendThread IsNot Nothing AndAlso SendThread.IsAlive Then Return
+        LogSenderControl.CloseDialog = False
+        LogSenderControl.setValues(txtName.Text, txtUsername.Text, txtInstitution.Text, txtEmail.Text, txtNotes.Text,
+                                   String.Format("Diagnostic information from {0} ({1})", txtName.Text, txtInstitution.Text),
+                                   dtpStartDate.Value.Date, dtpEndDate.Value.Date)
+        btnSend.Enabled = False
+        SendThread = New Threading.Thread(AddressOf LogSenderControl.SendLogData)
+        SendThread.IsBackground = True
+        SendThread.Start()
+    End Sub
+
     Private Sub UploadComplete() Handles LogSenderControl.LogUploadComplete
         Me.Close()
     End Sub

@@ -160,7 +160,7 @@ Public Class frmSetUrlWhitelist
                 ' The selection is unchanged until refreshPlans, so this still reads the deleted
                 ' plan's name. Only the first recent entry with that name is removed.
                 If ServerCon.Preferences.RecentUrlWhitelistPlans(i) = DirectCast(Me.lbPlans.SelectedItem, UrlWhitelistPolicy).NAME Then
-                    NordeDor.Common.ServerCon.Preferences.RecentUrlWhitelistPlans.RemoveAt(i)
+                    ServerCon.Preferences.RecentUrlWhitelistPlans.RemoveAt(i)
                     Exit For
                 End If
             Next

@@ -129,6 +129,27 @@ Partial Public Class frmStartMCR2
     End Sub
 
 
+    ''' <summary>
+    ''' Hands the chosen lab and class to the caller (the placeholders give lab 0 and an empty
+    ''' class) and keeps the workstation-name choice as the preference when it was offered.
+    ''' </summary>
+    Private Sub cmdStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim lab As ListItem = CType(cboLab.SelectedItem, ListItem)
+        Dim cls As ListItem = CType(cboClass.SelectedItem, ListItem)
+        If cboLab.Enabled AndAlso cboLab.SelectedIndex > 0 AndAlso lab IsNot Nothing Then
+            dLabID = System.Convert.ToInt32(lab.o_Value)
+            dLabName = lab.Text
+        End If
+        If cboClass.Enabled AndAlso cboClass.SelectedIndex > 0 AndAlso cls IsNot Nothing Then
+            dClassID = New Guid(cls.o_Value.ToString())
+            dClassName = cls.Text
+        Else
+            dClassID = Guid.Empty
+        End If
+        If cbShowWorkstationName.Enabled Then Preferences.ShowWorkstationName = cbShowWorkstationName.Checked
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
+    End Sub
+
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
     End Sub
