@@ -110,7 +110,7 @@ Partial Public Class frmFind3
                         If Not mdiNORDEDOR.Instance.ExpandableNordeDorControls1.Expanded Then
                             mdiNORDEDOR.Instance.ExpandableNordeDorControls1.Expanded = True
                         End If
-                        mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ActivateControl(NordeDorControlType.StudentMargin)
+                        mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ActivateControl(NordeDorControlType.PrivateNotes)
                     End If
             End Select
             doc.jumpToPanel(pageno)
@@ -229,7 +229,7 @@ Partial Public Class frmFind3
             rtbfSearchOptions = RichTextBoxFinds.None
             If cbWholeWord.Checked = True Then
                 rtbfSearchOptions = rtbfSearchOptions Or RichTextBoxFinds.WholeWord
-                rtbFindOptions = rtbFindOptions Or FindOptions.WholeWord
+                rtbFindOptions = rtbFindOptions Or FindOptions.MatchWholeWord
             End If
             If cbCase.Checked = True Then
                 rtbfSearchOptions = rtbfSearchOptions Or RichTextBoxFinds.MatchCase
@@ -338,7 +338,7 @@ Partial Public Class frmFind3
                     ' and without case.
                     Dim i As Integer = remainingText.IndexOf(searchText, index, CType(IIf((options And FindOptions.MatchCase) = FindOptions.MatchCase, StringComparison.CurrentCulture, StringComparison.CurrentCultureIgnoreCase), StringComparison))
                     If i > -1 Then
-                        If (options And FindOptions.WholeWord) = FindOptions.WholeWord Then
+                        If (options And FindOptions.MatchWholeWord) = FindOptions.MatchWholeWord Then
                             Dim tr As TextRange = New TextRange(runVerifier.ContentStart.GetPositionAtOffset(i, LogicalDirection.Forward), runVerifier.ContentStart.GetPositionAtOffset(i + searchText.Length, LogicalDirection.Backward))
                             If SearchBox.IsWholeWord(tr, runVerifier) Then
                                 ContainedInObj = True
@@ -819,12 +819,12 @@ Partial Public Class frmFind3
                     ' user.
                     If ServerCon.Srv.ServerVersionNumber >= 5040000 Then
                         Dim dsTmp As New Data.DataSet
-                        retCode = ServerCon.Srv.GetNoteBookHasText54(ServerCon.User.gNodeID, New Guid(dr("DCLASSID").ToString), dr("NOTEBOOKNAME").ToString, searchText, Convert.ToBoolean(dr("SHARED")) AndAlso dr("DUSERID").ToString <> ServerCon.User.strUserID, dsTmp)
+                        retCode = ServerCon.Srv.GetNoteBookHasText54(ServerCon.User.gNodeID, New Guid(dr("DCLASSID").ToString), dr("NOTEBOOKNAME").ToString, searchText, System.Convert.ToBoolean(dr("SHARED")) AndAlso dr("DUSERID").ToString <> ServerCon.User.strUserID, dsTmp)
                         Dim dt As Data.DataTable
                         If retCode = 0 AndAlso dsTmp.Tables.Count > 0 Then
                             dt = dsTmp.Tables("DEX")
                             If dt.Rows.Count > 0 Then
-                                tempBook = New NoteBook(False, False, dr("NOTEBOOKNAME").ToString, ServerCon.Settings.Version, New Guid(dr("DCLASSID").ToString), Convert.ToBoolean(dr("SHARED")) AndAlso dr("DUSERID").ToString <> ServerCon.User.strUserID)
+                                tempBook = New NoteBook(False, False, dr("NOTEBOOKNAME").ToString, ServerCon.Settings.Version, New Guid(dr("DCLASSID").ToString), System.Convert.ToBoolean(dr("SHARED")) AndAlso dr("DUSERID").ToString <> ServerCon.User.strUserID)
                                 searchSingleNotebook(searchText, tempBook, rtb, draw, False, dt.Rows(0))
                             End If
                         End If
