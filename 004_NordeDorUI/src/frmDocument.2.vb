@@ -161,7 +161,7 @@ Partial Public Class frmDocument
                 Inboxes.localTool.PreferredSelectionTool = toolType.SelectionBox
             Else
                 ' False always selects the lasso, whatever tool was preferred before.
-                Inboxes.localTool.PreferredSelectionTool = toolType.lassoTool
+                Inboxes.localTool.PreferredSelectionTool = toolType.SelectionTool
             End If
 
         End Set

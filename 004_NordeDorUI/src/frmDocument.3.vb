@@ -134,8 +134,8 @@ Partial Public Class frmDocument
 
                 'set current selected tool
                 MyMDINordedor.ResetSelectedToolsInRibbon()
-                ' pentrace and pointer both check bGPCircle, roundedRectangle checks
-                ' bStraightLine, and moveall checks bPalette.
+                ' The group pointer circle and the pointer both check bGPCircle, the straight line checks
+                ' bStraightLine, and the palette checks bPalette.
                 Select Case newTool
                     Case toolType.AnswerBoxTool : MyMDINordedor.bAnswerBox.Checked = True
                     Case toolType.ArrowTool : MyMDINordedor.bArrow.Checked = True
@@ -143,17 +143,17 @@ Partial Public Class frmDocument
                     Case toolType.EraserTool : MyMDINordedor.bEraser.Checked = True
                     Case toolType.HighlighterTool : MyMDINordedor.bHighlighter.Checked = True
                     Case toolType.LineTool : MyMDINordedor.bLine.Checked = True
-                    Case toolType.moveall : MyMDINordedor.bPalette.Checked = True
-                    Case toolType.pentip : MyMDINordedor.bPen.Checked = True
-                    Case toolType.pentrace : MyMDINordedor.bGPCircle.Checked = True
+                    Case toolType.PaletteTool : MyMDINordedor.bPalette.Checked = True
+                    Case toolType.PenTool : MyMDINordedor.bPen.Checked = True
+                    Case toolType.GPCircleTool : MyMDINordedor.bGPCircle.Checked = True
                     Case toolType.RectangleTool : MyMDINordedor.bRectangle.Checked = True
                     Case toolType.RichTextTool : MyMDINordedor.bRichText.Checked = True
-                    Case toolType.roundedRectangle : MyMDINordedor.bStraightLine.Checked = True
+                    Case toolType.StraightLineTool : MyMDINordedor.bStraightLine.Checked = True
                     Case toolType.TableTool : MyMDINordedor.bTable.Checked = True
                     Case toolType.SelectionTool : MyMDINordedor.setSelectionMode(True) : MyMDINordedor.bSelection.Checked = True
-                    Case toolType.scrollerdrag : MyMDINordedor.setSelectionMode(False) : MyMDINordedor.bSelection.Checked = True
+                    Case toolType.SelectionBox : MyMDINordedor.setSelectionMode(False) : MyMDINordedor.bSelection.Checked = True
                     Case toolType.PointerTool : MyMDINordedor.bGPCircle.Checked = True
-                    Case toolType.PointerTool : MyMDINordedor.bTextMode.Checked = True
+                    Case toolType.TextModeTool : MyMDINordedor.bTextMode.Checked = True
                 End Select
 
                 If mdiNORDEDOR.Instance.isProjectorMode Then

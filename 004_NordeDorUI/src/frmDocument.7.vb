@@ -173,7 +173,7 @@ Partial Public Class frmDocument
                 .bArrow.Enabled = True
                 .bStraightLine.Enabled = True
                 .bDashed.Checked = (Inboxes.straightLineType = ElviLio.Controls.BaseBox.LineType.Dashed)
-                .bSolid.Checked = (Inboxes.straightLineType = ElviLio.Controls.BaseBox.LineType.Plain)
+                .bSolid.Checked = (Inboxes.straightLineType = ElviLio.Controls.BaseBox.LineType.Solid)
                 .bAnswerBox.Enabled = Moderator
 
                 .bPartControl.Enabled = Moderator AndAlso ServerCon.InSession
@@ -238,17 +238,17 @@ Partial Public Class frmDocument
                     ' And and AndAlso share precedence and evaluate left to right. A button is on
                     ' only in a session, not for a moderator unless bMultModerator is set, and
                     ' never while the sync state is synchLocked.
-                    button.Enabled = Inboxes.dScroll.InSession AndAlso Not (Moderator And Not mdiNORDEDOR.bMultModerator) And Not (mdiNORDEDOR.MySynchState = Communication.Enums.SynchState.synchLocked)
+                    button.Enabled = Inboxes.dScroll.InSession AndAlso Not (Moderator And Not mdiNORDEDOR.bMultModerator) And Not (mdiNORDEDOR.MySynchState = SynchState.synchLocked)
                 Next
                 If Inboxes.dScroll.InSession Then
                     ChatControl.InSession(True)
                     ChatControl.ChatEnabled = True
                     Select Case ChatControl.MyChatType
-                        Case ChatType.Private
+                        Case SCode.Coordinators
                             mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatReadOnly
-                        Case ChatType.Public
+                        Case SCode.Mods
                             mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatToModerator
-                        Case ChatType.DisabledGroup
+                        Case SCode.None
                             If ServerCon.SessionDoc.Moderator Then
                                 mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatPartDisabled
                             Else
@@ -470,7 +470,7 @@ Partial Public Class frmDocument
     ''' Only sets the flag, for a participant whose session is synchLocked. Nothing here clears it.
     ''' </summary>
     Private Sub SetZoomToFitForSync()
-        If Inboxes.dScroll.InSession AndAlso Not Moderator AndAlso Not ServerCon.SessionDoc.Moderator AndAlso mdiNORDEDOR.MySynchState = Communication.Enums.SynchState.synchLocked Then
+        If Inboxes.dScroll.InSession AndAlso Not Moderator AndAlso Not ServerCon.SessionDoc.Moderator AndAlso mdiNORDEDOR.MySynchState = SynchState.synchLocked Then
             bZoomToFit = True
         End If
     End Sub

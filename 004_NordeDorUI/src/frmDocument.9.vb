@@ -312,7 +312,7 @@ Partial Public Class frmDocument
                                 ' this change does not raise a status-change event. It must be
                                 ' re-enabled on the next steps.
                                 ChatControl.SupressStatusChangeEvent = True
-                                ChatControl.UpdateChatType(New ChatTypeUpdate(ChatType.DISABLED, False))
+                                ChatControl.UpdateChatType(New ChatTypeUpdate(SCode.None, False))
                                 mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ChatTitleText = My.Resources.ChatPartDisabled
                                 ChatControl.SupressStatusChangeEvent = False
                                 ' This drops the last two chat entries. With fewer than two,
@@ -334,13 +334,13 @@ Partial Public Class frmDocument
             End If
 
             Select Case ctObject.ChatType
-                Case ChatType.CHATTOALL
+                Case SCode.All
                     If ServerCon.SessionDoc.Moderator Then
                         mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ChatTitleText = My.Resources.ChatPartToAll
                     Else
                         mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ChatTitleText = My.Resources.ChatToAll
                     End If
-                Case ChatType.WORKGROUP
+                Case SCode.Mods
                     If ServerCon.SessionDoc.Moderator Then
                         mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ChatTitleText = My.Resources.ChatPartToModOnly
                     Else

@@ -513,7 +513,7 @@ Partial Public Class mdiNORDEDOR
                     bTable.Checked = True
                 Case ElviLio.Controls.toolType.SelectionTool
                     bSelection.Checked = True
-                Case ElviLio.Controls.toolType.tSetText
+                Case ElviLio.Controls.toolType.TextModeTool
                     bTextMode.Checked = True
             End Select
         End If

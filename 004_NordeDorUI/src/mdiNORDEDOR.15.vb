@@ -196,7 +196,7 @@ Partial Public Class mdiNORDEDOR
 
         ' The text editing tab is selected only when the notes tool is active and the tab is
         ' visible.
-        If StudentMargin.localTool.currentTool = ElviLio.Controls.toolType.trayNotes Then
+        If StudentMargin.localTool.currentTool = ElviLio.Controls.toolType.TextModeTool Then
             If Me.rtabTextEditing.Visible Then
                 Instance.rtabTextEditing.Checked = True
             End If

@@ -766,7 +766,7 @@ Partial Public Class mdiNORDEDOR
     Private Function CurrentToolUsesColor() As Boolean
         Dim d As frmDocument = CType(ActiveMdiChild, frmDocument)
         Select Case d.Inboxes.localTool.currentTool
-            Case toolType.PenTool, toolType.LineTool, toolType.CircleTool, toolType.RectangleTool, toolType.ArrowTool, toolType.curve
+            Case toolType.PenTool, toolType.LineTool, toolType.CircleTool, toolType.RectangleTool, toolType.ArrowTool, toolType.StraightLineTool
                 If d.Inboxes.activeRichTextBox IsNot Nothing OrElse StudentMargin.activeRichTextBox IsNot Nothing OrElse (Not frmProjectorMode.Instance Is Nothing AndAlso frmProjectorMode.Inboxes.activeRichTextBox IsNot Nothing) Then
                     Return True
                 End If

@@ -320,7 +320,7 @@ Partial Public Class mdiNORDEDOR
     Private Sub SelectSelectionLassoTool()
         UpdatePreviewAnimation()
         setSelectionMode(True)
-        SetCurrentTool(toolType.SelectionLasso)
+        SetCurrentTool(toolType.SelectionTool)
         bSelection.Checked = True
         bSelectionAuthoring.Checked = True
         bSelectionLasso.Checked = True

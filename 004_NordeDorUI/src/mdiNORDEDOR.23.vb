@@ -429,7 +429,7 @@ Partial Public Class mdiNORDEDOR
         ' place.
         If ServerCon.SessionDoc.ClassUserType = cUserType.Moderator And ServerCon.SessionDoc.Inboxes.localTool.currentTool = toolType.GPCircleTool Then SelectPenTool()
         If ServerCon.SessionDoc.ClassUserType = cUserType.Moderator And ServerCon.SessionDoc.Inboxes.localTool.nonPaletteTool = toolType.GPCircleTool Then
-            ServerCon.SessionDoc.Inboxes.localTool.nonPaletteTool = toolType.dselect
+            ServerCon.SessionDoc.Inboxes.localTool.nonPaletteTool = toolType.SelectionTool
         End If
     End Sub
 

@@ -611,7 +611,7 @@ Partial Public Class mdiNORDEDOR
             Case toolType.GPCircleTool
                 SelectGPCircleTool()
             ' Mouse and selection share the selection tool. Tools without a case are ignored.
-            Case toolType.mouse, toolType.SelectionTool
+            Case toolType.SelectionTool
                 SelectSelectionTool()
             Case toolType.TextModeTool
                 SelectTextModeTool()

@@ -110,7 +110,7 @@ Partial Public Class mdiNORDEDOR
                 End If
 
                 Select Case p.MyType
-                    Case NordeDorType.WbObject, NordeDorType.WPObject, NordeDorType.WbObjectEXT, NordeDorType.WbObjectMT, NordeDorType.WbObjectEXTMT, NordeDorType.MultipleChoice, NordeDorType.KeyboardNav, NordeDorType.DistancePlot, NordeDorType.Line, NordeDorType.Circle, NordeDorType.AnswerChoice, NordeDorType.ArrowPlot, NordeDorType.RichTextBox, NordeDorType.TableText
+                    Case NordeDorType.WbObject, NordeDorType.WPObject, NordeDorType.WbObjectEXT, NordeDorType.WbObjectMT, NordeDorType.WbObjectEXTMT, NordeDorType.MultipleChoice, NordeDorType.KeyboardNav, NordeDorType.DistancePlot, NordeDorType.Line, NordeDorType.Circle, NordeDorType.AnswerChoice, NordeDorType.ArrowPlot, NordeDorType.RichTextBox, NordeDorType.TableText, NordeDorType.Pen, NordeDorType.Rectangle, NordeDorType.Link, NordeDorType.DelObj, NordeDorType.ClrObj, NordeDorType.EmbeddedPoll
                         Try
                             If p.MyType = NordeDorType.RichTextBox Then
                                 Dim RT As RichText = CType(p, RichText)

@@ -360,7 +360,7 @@ Partial Public Class mdiNORDEDOR
 
     Private Sub InsertPalette()
         CommitInboxChangesAndCloseOldTools()
-        SetCurrentTool(toolType.tleImagePalette)
+        SetCurrentTool(toolType.PaletteTool)
         ' The current status text is saved before it is overwritten and is handed to the palette's
         ' statusBarHold.
         Dim statusBarTmp As String = sbpTool.Text

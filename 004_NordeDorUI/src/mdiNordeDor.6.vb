@@ -331,7 +331,7 @@ Partial Public Class mdiNORDEDOR
                 End If
 
                 Select Case selectedTool
-                    Case toolType.blackboard : Call SelectAnswerBoxTool()
+                    Case toolType.AnswerBoxTool : Call SelectAnswerBoxTool()
                     Case toolType.ArrowTool : Call SelectArrowTool()
                     Case toolType.CircleTool : Call SelectCircleTool()
                     Case toolType.EraserTool : Call SelectEraserTool()
@@ -339,19 +339,19 @@ Partial Public Class mdiNORDEDOR
                     Case toolType.PenTool : Call SelectPenTool()
                     Case toolType.HighlighterTool : Call SelectHighlighterTool(d.Inboxes.localTool.HighlightColor)
                     Case toolType.RectangleTool : Call SelectRectangleTool()
-                    Case toolType.Selection_Lasso : Call SelectSelectionLassoTool()
+                    Case toolType.SelectionTool : Call SelectSelectionLassoTool()
                     Case toolType.SelectionBox : Call SelectSelectionBoxTool()
                     Case toolType.StraightLineTool : Call SelectStraightLineTool()
                     Case toolType.TableTool : Call SelectTableTool()
                     Case toolType.TextTool : Call SelectRichTextTool()
                     ' The palette entry opens the palette instead of selecting a drawing tool.
                     Case toolType.PaletteTool : Call InsertPalette()
-                    Case toolType.primitive : Call SelectGPCircleTool()
+                    Case toolType.GPCircleTool : Call SelectGPCircleTool()
                     Case toolType.TextModeTool : Call SelectTextModeTool()
                 End Select
                 ' primitive is never kept as the remembered non-palette tool; it falls back to the
                 ' pen.
-                If d.Inboxes.localTool.nonPaletteTool = toolType.primitive Then d.Inboxes.localTool.nonPaletteTool = toolType.PenTool
+                If d.Inboxes.localTool.nonPaletteTool = toolType.GPCircleTool Then d.Inboxes.localTool.nonPaletteTool = toolType.PenTool
 
                 Call SetColorButton(d.Inboxes.localTool.drawingColor)
 

@@ -23,6 +23,8 @@ namespace NordeDor.Common {
 		/// <summary>
 		/// From vision or monitor
 		/// </summary>
-		VISION_OR_MONITOR
+		VISION_OR_MONITOR,
+		// The names the attendance window uses.
+		vision = VISION_ONLY, monitor = MONITOR_ONLY, monitorAndVision = VISION_AND_MONITOR, monitorOrVision = VISION_OR_MONITOR
 	}
 }

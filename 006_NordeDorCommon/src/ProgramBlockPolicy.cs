@@ -12,7 +12,7 @@ namespace NordeDor.Common
     /// </summary>
     [Serializable]
     [XmlRoot("PLAN")]
-    public class ProgramBlockPolicy
+    public class ProgramBlockPolicy : INAME
     {
         /// <summary>
         /// The icon shown for a program that has none (a blank 16x16 PNG, base64).

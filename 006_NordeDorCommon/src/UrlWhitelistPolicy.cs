@@ -9,7 +9,7 @@ namespace NordeDor.Common
     /// </summary>
     [Serializable]
     [XmlRoot("URLPLAN")]
-    public class UrlWhitelistPolicy
+    public class UrlWhitelistPolicy : INAME
     {
         public UrlWhitelistPolicy()
         {

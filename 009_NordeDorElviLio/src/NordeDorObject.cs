@@ -153,7 +153,17 @@ namespace NordeDor.ElviLio
             /// <summary>The single audio marker of a notebook made only to hold a recording.</summary>
             MBAudio = 91,
             // Other names of existing types.
-            Erase = Eraser, Modified = EditObj, MBWebViewer = WebPanel, NordeDorEmbeddedPoll = EmbeddedPoll, NordeDorLink = Link
+            /// <summary>Kinds no class of this program makes; the client still tests for them.</summary>
+            WbObject = 92, WPObject = 93, WbObjectEXT = 94, WbObjectMT = 95, WbObjectEXTMT = 96, MultipleChoice = 97,
+            KeyboardNav = 98, DistancePlot = 99, ParticipantOneWayControl = 100, DESTINATIONBOX = 101, REQUESTSAVE = 102,
+            RECORDACTION = 103, MANIPULATIVE = 104, SM_LEFT_DOC = 105, KeyFrame = 106, Video = 107, Audio = 108, EditObjList = 109,
+            // Other names of existing types.
+            Erase = Eraser, Modified = EditObj, MBWebViewer = WebPanel, NordeDorEmbeddedPoll = EmbeddedPoll, NordeDorLink = Link,
+            RichTextBox = RichText, RTBText = RichText, rText = RichText, TableText = Table, ArrowPlot = Arrow, AnswerChoice = AnswerBox,
+            BackgroundSetting = BackSet, FilterPIPermission = FilterPI, InsertNewPageBefore = InsertNewPanelBefore, SetupMC = SetMCOptions,
+            SHAREDCNTRL = SharedControl, Browser = WebPanel, web = WebPanel, Poll = EmbeddedPoll, rtDelete = DelObj,
+            EditObject = EditObj, dtEditObj = EditObj, rtEdit = EditObj, RemoveAllAnnotations = EditObj,
+            dtPage = Page, dtPointerCommand = Pointer, dtGroupPointerCircle = GroupPointerCircle
     }
 
     /// <summary>

@@ -62,6 +62,12 @@ namespace NordeDor.ElviLio
 		public int nToUserType;
 
 		/// <summary>
+		/// nToUserType values: ClientOnly sends an item only to the class's teachers
+		/// (NordeDor.Common.UserType.TEACHER), as a submitted panel goes.
+		/// </summary>
+		public enum ToUserType { All = 0, ClientOnly = NordeDor.Common.UserType.TEACHER }
+
+		/// <summary>
 		/// Holds the message of the last serialize failure; loads do not set it.
 		/// </summary>
 		private string _Message = "";

@@ -21,6 +21,8 @@ namespace NordeDor.ElviLio.Client
             VERTICAL_ONLY = 1,
             BOTH = 2,
             NONE = 3,
+            /// <summary>The prepared-notes strip, which follows the current panel.</summary>
+            sdTrackCurrent = VERTICAL_ONLY,
         }
 
         public event FilmStripViewerEventHandler raise_dClick;

@@ -9,6 +9,15 @@ namespace NordeDor.ElviLio.Commands
     [System.Xml.Serialization.XmlRoot(ElementName = "CTYP")]
     public class ChatTypeUpdate : CommandsObject
     {
+        /// <summary>
+        /// The monitor's chat states as chat types (the monitor chat window's four choices):
+        /// participants to all, to the teacher, read-only, chat off.
+        /// </summary>
+        public enum CType
+        {
+            TEACHER = SCode.All, SCHOOL = SCode.Mods, CLASSCAST = SCode.None, NONE = SCode.Coordinators
+        }
+
         private int m_ChatType = 0;
 
         [XmlAttribute(AttributeName = "Type")]

@@ -18,7 +18,15 @@ namespace NordeDor.ElviLio.Commands
     /// or request to start/stop
     /// </summary>    
 
-    public enum CmdType : byte { Start, Stop, RequestToStart, Resize }
+    public enum CmdType : byte
+    {
+        Start, Stop, RequestToStart, Resize,
+        // The names the session demonstration uses (a participant is asked to start broadcasting
+        // with RequestToStart).
+        CmdStart = Start, DemoMode = Start, CI_START_DEMO_MODE = Start, CmdStop = Stop, EndDemoMode = Stop,
+        CI_END_DEMO_MODE = Stop, Request2StartDemoMode = RequestToStart, CI_START_RECEIVING_NODE = RequestToStart,
+        ResizeDemoMode = Resize
+    }
 
     /// <summary>
     /// Byte-sized send scopes: all, moderators, a target, or no send.
@@ -39,11 +47,22 @@ namespace NordeDor.ElviLio.Commands
     {
         AvailableStatuses, JoiningClass, LeavingClass, UserUpdate, ModClear,OnTask,
         // The class status view reads the available-status update under this name.
-        ClassStatus = AvailableStatuses
+        ClassStatus = AvailableStatuses,
+        /// <summary>A participant's update that goes to the whole session.</summary>
+        GENERIC,
+        // The client's names: the status list sent to participants, the moderator clearing
+        // statuses (participants are asked for a new one), a participant joining late.
+        SetStatusList = AvailableStatuses, sxhangInClass = ModClear, RequestUpdate = ModClear, JOINLATE = JoiningClass
     }
 
     /// <summary>
     /// Byte-sized answer kinds.
     /// </summary>
-    public enum AnsType : byte { Request, Response, Push }
+    public enum AnsType : byte
+    {
+        Request, Response, Push,
+        // The client's names: the moderator retrieving panels, a participant's answer to it, a
+        // panel a participant submits on its own.
+        RETRIEVEPANEL = Request, Submit = Response, Incentive = Push, Submission = Push, SUBMITPANEL = Push
+    }
 }

@@ -17,7 +17,14 @@ namespace NordeDor.ElviLio.Controls
         FileUploaded,
         FileDownloaded,
         Exception,
-        Error
+        Error,
+        // The transfer windows' names: chunk progress ("count:ms" up, "total:count:ms" down),
+        // completion (elapsed ms), a failure code, and an exception ("code:text").
+        UploadFileProgress = NuggetUploaded, UPLOAD_AUDIO_FILE_PROGRESS = NuggetUploaded,
+        DownloadFileProgress = NuggetDownloaded, GET_AUDIO_FILE_PROGRESS = NuggetDownloaded,
+        UploadFileComplete = FileUploaded, UPLOAD_AUDIO_FILE_COMPLETE = FileUploaded,
+        DownloadFileComplete = FileDownloaded, GET_AUDIO_FILE_COMPLETE = FileDownloaded,
+        FileTransferError = Error, FAILED = Error, SaveError = Exception, WARNING = Exception
     }
     /// <summary>
     /// Carries audio event data.

@@ -18,6 +18,7 @@ namespace NordeDor.ElviLio.Controls
         PowerPoint,
         DyKnowdyz,
         DyKnowdyn,
-        AllFiles
+        AllFiles,
+        NordeDorFiles = DyKnowdyz, NordeDorLegacyFiles = DyKnowdyn
     }
 }

@@ -44,7 +44,13 @@ namespace NordeDor.ElviLio.Enums
     public enum CUserType
     {
         Participant, Moderator,
-        INSTRUCTOR = Moderator
+        INSTRUCTOR = Moderator,
+        // Other names the client uses: a participant, a teacher or moderator (a full-communication
+        // receiving notebook is the moderator's), the owner of a notebook opened outside a session,
+        // and the default before the signed-on user's type is known.
+        Student = Participant, ctStudent = Participant, GUEST = Participant, QuickUser = Participant,
+        Teacher = Moderator, utTeacher = Moderator, TYPE_MODERATOR = Moderator, USER_MODERATOR = Moderator,
+        CUserType_MODERATOR_ID = Moderator, FullCommunication = Moderator, Administrator = Moderator, ctStandAlone = Moderator
     }
 
     /// <summary>
@@ -78,11 +84,19 @@ namespace NordeDor.ElviLio.Enums
         Anonymous,
         /// <summary>No user type chosen yet.</summary>
         NONE = -1,
-        Instructor = Moderator, Tutor = Moderator, Students = Participant, Individual = Participant
+        Instructor = Moderator, Tutor = Moderator, Students = Participant, Individual = Participant,
+        // The client's names: a participant given shared control draws as the moderator does.
+        Student = Participant, Private = Participant, Teacher = Moderator, Shared = Moderator, FullCommunication = Moderator
     }
 
     /// <summary>
     /// Whether a user is in control.
     /// </summary>
-    public enum RoleType { NotInControl, InControl }
+    public enum RoleType
+    {
+        NotInControl, InControl,
+        // The session user list's RoleTypeID: teachers are always in control, a participant row
+        // is checked while in control.
+        Teacher = InControl, Participant = InControl
+    }
 }

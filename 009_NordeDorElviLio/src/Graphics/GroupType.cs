@@ -10,6 +10,10 @@ namespace NordeDor.ElviLio.Graphics
         StartGroup = 1, StopGroup = 2,
         /// <summary>Bracket the strokes of one dashed line.</summary>
         StartDashed = 3, EndDashed = 4,
-        Start = StartGroup, End = StopGroup
+        Start = StartGroup, End = StopGroup, groupBegin = StartGroup, groupEnd = StopGroup,
+        /// <summary>Objects grouped to be drawn together (replayed at once).</summary>
+        Animation = StartGroup,
+        /// <summary>A shared control's group number for the whole class (SharedControl.GroupType 0).</summary>
+        ClassGroup = 0
     }
 }
