@@ -31,7 +31,7 @@ Public Class frmDMBasicInit
 
     Private Function ParticipantsConnected() As Boolean
         Dim ds As New DataSet
-        Dim status As Integer = Srv.GetSessionUsers(User.gNodeID, SessionX.ClassID, ds, UserType.Participant)
+        Dim status As Integer = Srv.GetSessionUsers(User.gNodeID, SessionX.ClassID, ds, NordeDor.Common.UserType.Participant)
         Dim dtParticipants As DataTable
         dtParticipants = ds.Tables("DEX")
         If Not dtParticipants Is Nothing Then
@@ -131,7 +131,7 @@ Public Class frmDMBasicInit
     Private Sub LoadBroadcasters()
         lbBroadcaster.Items.Clear()
         Dim ds As New DataSet
-        Dim status As Integer = Srv.GetSessionUsers(User.gNodeID, SessionX.ClassID, ds, UserType.Participant)
+        Dim status As Integer = Srv.GetSessionUsers(User.gNodeID, SessionX.ClassID, ds, NordeDor.Common.UserType.Participant)
         dtParticipants = ds.Tables("DEX")
 
         If Not dtParticipants Is Nothing Then

@@ -170,6 +170,17 @@ Public Class frmDMReceiver
         End If
     End Sub
 
+    ''' <summary>
+    ''' Shows the broadcaster's cursor at its screen position on the frame; Paint draws it.
+    ''' </summary>
+    Public Sub MoveCursor(ByVal cur As Cursor, ByVal x As Integer, ByVal y As Integer)
+        theCur = cur
+        cursorLoc = New Point(x, y)
+        theOnePic.Invalidate()
+    End Sub
+
+    Private Const WM_NCDESTROY As Integer = &H82
+
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         If m.Msg = WM_NCDESTROY Then
             If mdiNORDEDOR.Instance IsNot Nothing Then mdiNORDEDOR.Instance.childDestroyed()

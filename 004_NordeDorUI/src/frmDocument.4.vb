@@ -451,6 +451,58 @@ Partial Public Class frmDocument
         End Try
     End Function
 
+    ''' <summary>
+    ''' Saves the notebook to the server under its file name and class (NoteBook.Save), the server
+    ''' twin of SaveFile. A server notebook has no local path, so FilePath is cleared.
+    ''' </summary>
+    Public Function SaveNBtoDB() As Boolean
+        Cursor.Current = Cursors.WaitCursor
+        mdiNORDEDOR.Instance.sbpSave.Text = My.Resources.eldemex.Saving
+        mdiNORDEDOR.Instance.sbpSave.Tooltip = My.Resources.welleto.FileBeingSaved
+        Try
+            NordeDor.Common.Log.WriteFormatted("Saving Notebook:", Me.Text & " to the server as " & Inboxes.dScroll.Book.fileName)
+            CommitInboxChanges()
+            Dim ret As Integer = Inboxes.dScroll.Book.Save()
+            If ret <> 0 Then
+                MessageBox.Show(Me, Common.Errors.getMessage(ret), My.Resources.ErrorMsg, MessageBoxButtons.OK)
+                Return False
+            End If
+            CleanUpAutoSave()
+            mdiNORDEDOR.Instance.VersionControl(Me)
+            mdiNORDEDOR.Instance.sbpSave.Text = My.Resources.welleto.FileSaved
+            mdiNORDEDOR.Instance.sbpSave.Tooltip = My.Resources.welleto.FileSaveSuccess
+            _bChatIsModified = False
+            Me.Text = Inboxes.dScroll.Book.fileName
+            If Inboxes.dScroll.InSession Then
+                Me.Text = String.Format(My.Resources.eldemex.SessionFileNameFormat, Inboxes.dScroll.Book.fileName)
+            End If
+            FilePath = String.Empty
+            Return True
+        Catch ex As Exception
+            Log.WriteException(ex)
+            MessageBox.Show(Me, My.Resources.welleto.ErrorWhileSaving & vbCr & vbCr & ex.Message, My.Resources.ErrorMsg)
+            Return False
+        Finally
+            Cursor.Current = Cursors.Default
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Puts a captured screen on the current page at its upper left corner (frmRSCapture), on the
+    ''' window's own thread.
+    ''' </summary>
+    Public Sub InvokePastScreenshot(ByVal img As System.Drawing.Image)
+        If InvokeRequired Then
+            Invoke(New Action(Of System.Drawing.Image)(AddressOf InvokePastScreenshot), img)
+            Return
+        End If
+        Dim imageString As String = ""
+        ElviLio.Graphics.Image.PasteImage(img, imageString)
+        Inboxes.Commit()
+        Inboxes.localTool.activeGraphic = True
+        Inboxes.insertImageBox(imageString, New System.Windows.Point(0, 0))
+    End Sub
+
     Private Sub CleanUpAutoSave()
         Dim path As String
         Try

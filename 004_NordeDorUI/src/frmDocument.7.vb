@@ -244,11 +244,11 @@ Partial Public Class frmDocument
                     ChatControl.InSession(True)
                     ChatControl.ChatEnabled = True
                     Select Case ChatControl.MyChatType
-                        Case SCode.Coordinators
+                        Case ElviLio.Commands.SCode.Coordinators
                             mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatReadOnly
-                        Case SCode.Mods
+                        Case ElviLio.Commands.SCode.Mods
                             mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatToModerator
-                        Case SCode.None
+                        Case ElviLio.Commands.SCode.None
                             If ServerCon.SessionDoc.Moderator Then
                                 mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatPartDisabled
                             Else

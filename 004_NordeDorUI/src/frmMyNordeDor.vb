@@ -986,6 +986,37 @@ End Function
 ''' is ignored; "error" is read for retcode, retMsg and sender. Any other id, or any malformed
 ''' XML, does nothing because the exception is swallowed.
 ''' </summary>
+''' <summary>
+''' Reads the class detail page's ClassDetails value, one element whose attributes carry the
+''' ClassInfo fields by name (dclassid, fullClassName, shortClassName, fullDescription,
+''' shortDescription, dclassusertypeid, insession, blocked, classType), into CurrentClassInfo.
+''' Fields the element lacks keep their defaults.
+''' </summary>
+Private Sub ParseClassDetails(ByVal detailsIn As String)
+    Dim info As New ClassInfo
+    Try
+        Dim xmlr As New System.Xml.XmlTextReader(New StringReader(detailsIn))
+        xmlr.XmlResolver = Nothing
+        xmlr.MoveToContent()
+        While xmlr.MoveToNextAttribute()
+            Select Case xmlr.Name.ToLowerInvariant()
+                Case "dclassid" : info.dclassid = New Guid(xmlr.Value)
+                Case "fullclassname" : info.fullClassName = xmlr.Value
+                Case "shortclassname" : info.shortClassName = xmlr.Value
+                Case "fulldescription" : info.fullDescription = xmlr.Value
+                Case "shortdescription" : info.shortDescription = xmlr.Value
+                Case "dclassusertypeid" : info.dclassusertypeid = CInt(xmlr.Value)
+                Case "insession" : info.insession = CInt(xmlr.Value)
+                Case "blocked" : info.blocked = (xmlr.Value = "1" OrElse xmlr.Value.ToLowerInvariant() = "true")
+                Case "classtype" : info.classType = CType(CInt(xmlr.Value), ClassType)
+            End Select
+        End While
+    Catch ex As Exception
+        Common.Log.WriteException(ex)
+    End Try
+    CurrentClassInfo = info
+End Sub
+
 Private Sub PostMessageHandling(ByVal msgIn As String)
     Try
         Dim xmlr As System.Xml.XmlTextReader

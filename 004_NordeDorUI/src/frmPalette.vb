@@ -126,10 +126,10 @@ Public Class frmPalette
         If amtloaded > 0 Then
             ' The first image is highlighted and becomes the stamp image.
             palettes.Item(0).BorderStyle = BorderStyle.FixedSingle
-            clsDrawingTool.PalettePathAndFile = fileNames.Item(0)
+            ElviLio.Controls.clsDrawingTool.PalettePathAndFile = fileNames.Item(0)
             Return True
         Else
-            clsDrawingTool.PalettePathAndFile = String.Empty
+            ElviLio.Controls.clsDrawingTool.PalettePathAndFile = String.Empty
             Return False
         End If
     End Function
@@ -235,7 +235,7 @@ Public Class frmPalette
         _LastLoc = Me.Location
 
         RemoveHandler mdiNORDEDOR.Instance.WindowsNeedClosing, AddressOf closeWindow
-        clsDrawingTool.activePalette = False
+        ElviLio.Controls.clsDrawingTool.activePalette = False
         Me.Owner = Nothing
         m_Instance = Nothing
         LastPalette = Me.cbPalettes.Text

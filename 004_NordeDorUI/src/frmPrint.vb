@@ -249,6 +249,22 @@ Partial Public Class frmPrint
     End Sub
 
     ''' <summary>
+    ''' Sizes the panel slots for the chosen layout: one panel, two stacked, or four in a 2x2 grid,
+    ''' each keeping a panel's 4:3 shape (1024 x 768) inside the margins, below a 20-unit gap that
+    ''' leaves room for the label drawn 15 units above each slot, and above the page number line.
+    ''' </summary>
+    Private Sub CalcItemSizes(ByVal e As PrintPageEventArgs)
+        Dim rows As Integer = If(onePanel.Checked, 1, 2)
+        Dim cols As Integer = If(fourPanel.Checked, 2, 1)
+        verticalSpacing = 20
+        horizontalSpacing = 20
+        Dim availWidth As Integer = (e.MarginBounds.Width - (cols - 1) * horizontalSpacing) \ cols
+        Dim availHeight As Integer = (e.MarginBounds.Height - 35 - pageNoFont.Height - rows * verticalSpacing) \ rows
+        Dim width As Integer = Math.Min(availWidth, availHeight * 4 \ 3)
+        itemSize = New Size(width, width * 3 \ 4)
+    End Sub
+
+    ''' <summary>
     ''' Every branch advances ItemsToPrintIndex by one, except chat with pages left. The panel loops
     ''' in Print_Page depend on this to fill each slot with the next item.
     ''' </summary>

@@ -429,6 +429,15 @@ Public Class frmRCReceiver
     End Sub
 
 
+    ''' <summary>
+    ''' Shows the remote cursor at its screen position on the frame; Paint draws it.
+    ''' </summary>
+    Private Sub MoveCursor(ByVal cur As Cursor, ByVal x As Integer, ByVal y As Integer)
+        theCur = cur
+        cursorLoc = New Point(x, y)
+        theOnePic.Invalidate()
+    End Sub
+
     Private Sub theOnePic_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles theOnePic.Paint
         Try
             If (Not theCur Is Nothing) Then

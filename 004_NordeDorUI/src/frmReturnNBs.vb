@@ -217,7 +217,7 @@ Public Class frmReturnNBs
                 With ds.Tables(0)
                     For Each row In .Rows
                         ' Only classes where this user is the teacher are offered.
-                        If row("dclassusertypeid") = ClassUserTypeEnum.teacher Then
+                        If row("dclassusertypeid") = NordeDor.Common.UserType.TEACHER Then
                             Dim sName As String = CStr(row("name"))
                             Dim gClassID As New System.Guid(row("dclassid").ToString)
                             Dim newListItem As New ListItem(sName, gClassID)

@@ -174,7 +174,7 @@ Friend Class frmSubmitMCAnswer
                 buttons = buttons + 1
             Next
         Else
-            Dim theCustomAnswers As SelfSortingList(Of DPollAnswer) = mcPoll.CustomAnswers
+            Dim theCustomAnswers As SelfSortingList = mcPoll.CustomAnswers
             For Each theCustomAnswer As DPollAnswer In theCustomAnswers
                 'if is empty, then just shortanswer showing
                 Dim theAnswer As String

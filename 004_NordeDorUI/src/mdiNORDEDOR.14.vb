@@ -578,7 +578,7 @@ Partial Public Class mdiNORDEDOR
         Try
 
             ' updatesIn must be a List(Of StatusUpdate), or the cast throws and is logged.
-            For Each update In CType(updatesIn, List(Of StatusUpdate))
+            For Each update As StatusUpdate In CType(updatesIn, List(Of StatusUpdate))
                 StatusWindow.ProcessNewUpdate(update)
             Next
         Catch ex As Exception

@@ -20,7 +20,7 @@ Partial Public Class mdiNORDEDOR : Inherits DevComponents.DotNetBar.Office2007Ri
         Dim i As Integer
         Dim synchButton As DevComponents.DotNetBar.ButtonItem
         'synch button for each of the boards
-        If ServerCon.SessionX.BoardConfig.MaxIndex > 0 And Not ServerCon.SessionX.DClassUserTypeID = ElviLio.Person.personType.creator Then
+        If ServerCon.SessionX.BoardConfig.MaxIndex > 0 And Not ServerCon.SessionX.DClassUserTypeID = NordeDor.Common.UserType.TEACHER Then
             ' When there are too few buttons, all are cleared and rebuilt, so the count ends equal
             ' to MaxIndex. Handlers on the cleared buttons are not removed here.
             If SyncContainer.SubItems.Count < ServerCon.SessionX.BoardConfig.MaxIndex Then

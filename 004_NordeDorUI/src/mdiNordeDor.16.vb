@@ -1059,7 +1059,7 @@ Partial Public Class mdiNORDEDOR
                                         AddHandler cbStatus.Click, AddressOf cbStatus_Click
                                         ' A status update with no status is sent. Empty name parts
                                         ' are sent as "None".
-                                        Dim cmd As StatusUpdate = New StatusUpdate(ServerCon.User.strUserID, ServerCon.User.gNodeID, Nothing, IIf(ServerCon.User.strLastName.Equals(String.Empty), "None", ServerCon.User.strLastName), IIf(ServerCon.User.strFirstName.Equals(String.Empty), "None", ServerCon.User.strFirstName))
+                                        Dim cmd As StatusUpdate = New StatusUpdate(ServerCon.User.strUserID, ServerCon.User.gNodeID, CType(Nothing, StatusObject), IIf(ServerCon.User.strLastName.Equals(String.Empty), "None", ServerCon.User.strLastName), IIf(ServerCon.User.strFirstName.Equals(String.Empty), "None", ServerCon.User.strFirstName))
                                         ServerCon.SessionDoc.transmitCmd(cmd)
                                     End If
                                 End If
