@@ -1,0 +1,66 @@
+Imports NordeDor.Common
+Imports NordeDor.UI
+
+''' <summary>
+''' The monitor's dialogs build what frmMonitor2 hands to MCRClass: lock flags, the shut-down
+''' command, the URL plan.
+''' </summary>
+Public Class MonitorDialogTests
+
+    Private Shared Function Control(Of T As Control)(ByVal form As Form, ByVal name As String) As T
+        Return DirectCast(form.Controls.Find(name, True).Single(), T)
+    End Function
+
+    <Fact>
+    Public Sub Attention_BlankScreensAlsoLocksKeyboardAndMouse()
+        Using dlg As New frmSetAttention("Eyes front", 0)
+            Control(Of CheckBox)(dlg, "cbBlankScreens").Checked = True
+            dlg.btnOk_Click(Nothing, EventArgs.Empty)
+            Assert.Equal(7, dlg.LockFlags)
+            Assert.Equal("Eyes front", dlg.AttentionMSG)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ShutDown_ChosenActionBecomesTheCommand()
+        Using dlg As New frmShutDownWks()
+            dlg.Show()
+            Control(Of ComboBox)(dlg, "cbSelection").SelectedIndex = 1
+            Control(Of Button)(dlg, "btnOK").PerformClick()
+            dlg.Close()
+            Assert.NotNull(dlg.ShutDownCmd)
+            Assert.True(dlg.ShutDownCmd.DoRestart)
+            Assert.False(dlg.ShutDownCmd.DoShutDown)
+        End Using
+    End Sub
+
+    Private Class PlansOnly
+        Inherits CommService
+        Public ReadOnly Plans As New List(Of UrlWhitelistPolicy)
+        Public Overrides Function GetSharedUrlPlans() As List(Of UrlWhitelistPolicy)
+            Return Plans
+        End Function
+        Public Overrides Function GetReloadURLWhitelistSubItems() As Object
+            Return Nothing
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub UrlWhitelist_HandsOnThePlanChosen()
+        ServerCon.Preferences = New UserPreferences()
+        Dim own As New UrlWhitelistPolicy With {.policyName = "Research", .state = 2}
+        own.exceptionList.urls.Add(New UrlEntry With {.strUrlName = "example.org"})
+        ServerCon.Preferences.UrlWhitelist.Add(own)
+        Dim comm As New PlansOnly()
+        comm.Plans.Add(New UrlWhitelistPolicy With {.policyName = "School", .state = 1, .ReadOnly = True})
+        Using dlg As New frmSetUrlWhitelist(comm)
+            Dim plans = Control(Of ListBox)(dlg, "lbPlans")
+            Assert.Equal(3, plans.Items.Count)
+            Assert.True(DirectCast(plans.SelectedItem, UrlWhitelistPolicy).ReadOnly)
+            plans.SelectedItem = own
+            dlg.btnOK_Click(Nothing, EventArgs.Empty)
+            Assert.Same(own, dlg.SelectedPolicy)
+            Assert.Equal("example.org", dlg.SelectedPolicy.exceptionList.urls.Single().strUrlName)
+        End Using
+    End Sub
+End Class
