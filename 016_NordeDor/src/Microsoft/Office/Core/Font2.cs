@@ -19,8 +19,7 @@ namespace Microsoft.Office.Core
 		}
 		
 		[DispId(15)]
-		[MarshalAs(UnmanagedType.Interface)]
-		FillFormat Fill {get;}
+		FillFormat Fill {[return: MarshalAs(UnmanagedType.Interface)] get;}
 		
 	} // Font2
 

@@ -1,5 +1,7 @@
 namespace Microsoft.Office.Core
 {
+	using System.Runtime.InteropServices;
+
 	/// <summary>
 	/// The values must equal the COM constants; -2 is returned when a selection mixes fill types.
 	/// </summary>

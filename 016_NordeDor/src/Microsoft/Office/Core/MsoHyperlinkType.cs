@@ -1,5 +1,7 @@
 namespace Microsoft.Office.Core
 {
+	using System.Runtime.InteropServices;
+
 	/// <summary>
 	/// The values are passed to COM as they are and must not be renumbered.
 	/// </summary>

@@ -1,5 +1,7 @@
 namespace Microsoft.Office.Core
 {
+	using System.Runtime.InteropServices;
+
 	/// <summary>
 	/// Numbering is zero-based, so msoTextEffect1 is 0; the mixed value -2 appears only when
 	/// reading a mixed selection.

@@ -1,5 +1,7 @@
 namespace Microsoft.Office.Core
 {
+	using System.Runtime.InteropServices;
+
 	/// <summary>
 	/// Members other than Mixed run from 1 to 6; -2 means the selection has different alignments.
 	/// </summary>

@@ -1,5 +1,7 @@
 namespace Microsoft.Office.Core
 {
+	using System.Runtime.InteropServices;
+
 	/// <summary>
 	/// -2 is reported for mixed selections; the rest must keep their COM values.
 	/// </summary>

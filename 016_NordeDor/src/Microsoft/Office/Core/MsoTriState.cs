@@ -1,5 +1,7 @@
 namespace Microsoft.Office.Core
 {
+	using System.Runtime.InteropServices;
+
 	/// <summary>
 	/// COM true is -1, not 1, so test against msoTrue and do not cast a bool.
 	/// </summary>

@@ -1,5 +1,7 @@
 namespace Microsoft.Office.Core
 {
+	using System.Runtime.InteropServices;
+
 	/// <summary>
 	/// Anchor values start at 1; -2 is returned when anchors differ.
 	/// </summary>

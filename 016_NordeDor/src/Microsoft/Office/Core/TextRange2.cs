@@ -12,8 +12,7 @@ namespace Microsoft.Office.Core
 	{
 		
 		[DispId(11)]
-		[MarshalAs(UnmanagedType.Interface)]
-		Font2 Font {get;}
+		Font2 Font {[return: MarshalAs(UnmanagedType.Interface)] get;}
 
 		
 	} // TextRange2

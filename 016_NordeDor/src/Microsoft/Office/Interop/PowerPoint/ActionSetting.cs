@@ -11,8 +11,7 @@ namespace Microsoft.Office.Interop.PowerPoint
 	{
 		
 		[DispId(2002)]
-		[MarshalAs(UnmanagedType.IDispatch)]
-		object Parent {get;}
+		object Parent {[return: MarshalAs(UnmanagedType.IDispatch)] get;}
 
 		
 	} // ActionSetting

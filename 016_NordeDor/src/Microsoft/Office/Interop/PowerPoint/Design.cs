@@ -11,8 +11,7 @@ namespace Microsoft.Office.Interop.PowerPoint
 	{
 		
 		[DispId(2003)]
-		[MarshalAs(UnmanagedType.Interface)]
-		Master SlideMaster {get;}
+		Master SlideMaster {[return: MarshalAs(UnmanagedType.Interface)] get;}
 		
 	} // Design
 
