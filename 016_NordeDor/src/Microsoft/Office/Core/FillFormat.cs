@@ -7,7 +7,7 @@ namespace Microsoft.Office.Core
 	/// InterfaceType(2) makes this a dispatch-only interface, so calls go by DispId and the DispIds
 	/// must match the COM type.
 	/// </summary>
-	[ComVisible(true), Guid("000C0314-0000-0000-C000-000000000046"), ComImport, TypeIdentifier, InterfaceType(2)]
+	[ComVisible(true), Guid("000C0314-0000-0000-C000-000000000046"), ComImport, InterfaceType(2)]
 	public interface FillFormat : _IMsoDispObj
 	{
 		//

@@ -6,7 +6,7 @@ namespace Microsoft.Office.Core
 	/// <summary>
 	/// Declares only Size and Fill; any other font member needs its own DispId added here.
 	/// </summary>
-	[ComVisible(true), Guid("000C039A-0000-0000-C000-000000000046"), ComImport, TypeIdentifier, InterfaceType(2)]
+	[ComVisible(true), Guid("000C039A-0000-0000-C000-000000000046"), ComImport, InterfaceType(2)]
 	public interface Font2 : _IMsoDispObj
 	{
 		

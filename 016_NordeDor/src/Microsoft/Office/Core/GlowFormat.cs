@@ -6,7 +6,7 @@ namespace Microsoft.Office.Core
 	/// <summary>
 	/// Dispatch-only, so Radius is reached through DispId 1 and not through the member's position.
 	/// </summary>
-	[ComVisible(true), Guid("000C03BD-0000-0000-C000-000000000046"), ComImport, TypeIdentifier, InterfaceType(2)]
+	[ComVisible(true), Guid("000C03BD-0000-0000-C000-000000000046"), ComImport, InterfaceType(2)]
 	public interface GlowFormat : _IMsoDispObj
 	{
 		

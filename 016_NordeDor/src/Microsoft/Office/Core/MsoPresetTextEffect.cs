@@ -1,12 +1,9 @@
 namespace Microsoft.Office.Core
 {
-	using System.Runtime.InteropServices;
-
 	/// <summary>
 	/// Numbering is zero-based, so msoTextEffect1 is 0; the mixed value -2 appears only when
 	/// reading a mixed selection.
 	/// </summary>
-	[TypeIdentifier("2df8d04c-5bfa-101b-bde5-00aa0044de52", "Microsoft.Office.Core.MsoPresetTextEffect")]
 	public enum MsoPresetTextEffect
 	{
 		msoTextEffectMixed = -2,

@@ -1,11 +1,8 @@
 namespace Microsoft.Office.Core
 {
-	using System.Runtime.InteropServices;
-
 	/// <summary>
 	/// Members other than Mixed run from 1 to 6; -2 means the selection has different alignments.
 	/// </summary>
-	[TypeIdentifier("2df8d04c-5bfa-101b-bde5-00aa0044de52", "Microsoft.Office.Core.MsoTextEffectAlignment")]
 	public enum MsoTextEffectAlignment
 	{
 		msoTextEffectAlignmentMixed = -2,

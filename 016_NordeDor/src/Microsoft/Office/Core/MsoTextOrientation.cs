@@ -1,11 +1,8 @@
 namespace Microsoft.Office.Core
 {
-	using System.Runtime.InteropServices;
-
 	/// <summary>
 	/// -2 is reported for mixed selections; the rest must keep their COM values.
 	/// </summary>
-	[TypeIdentifier("2df8d04c-5bfa-101b-bde5-00aa0044de52", "Microsoft.Office.Core.MsoTextOrientation")]
 	public enum MsoTextOrientation
 	{
 		msoTextOrientationMixed = -2,

@@ -7,7 +7,7 @@ namespace Microsoft.Office.Core
 
 	// Supports Enumeration
 	// Has default member
-	[ComVisible(true), Guid("000C0397-0000-0000-C000-000000000046"), ComImport, DefaultMember("Text"), TypeIdentifier, InterfaceType(2)]
+	[ComVisible(true), Guid("000C0397-0000-0000-C000-000000000046"), ComImport, DefaultMember("Text"), InterfaceType(2)]
 	public interface TextRange2 : _IMsoDispObj, IEnumerable
 	{
 		

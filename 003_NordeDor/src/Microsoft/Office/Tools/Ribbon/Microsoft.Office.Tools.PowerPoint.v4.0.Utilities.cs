@@ -13,13 +13,11 @@ namespace Microsoft.Office.Tools.Ribbon
     
     
     /// <summary>
-    /// With ComImport and TypeIdentifier, the runtime treats each interface as the same type as the
-    /// host's interface with the same GUID. If a GUID changes, that match is lost and casts from
-    /// host objects fail at run time.
+    /// These are the host's own ribbon types (compiled into the PowerPoint stand-in, which implements
+    /// them), so the add-in and the host share one definition of each.
     /// </summary>
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.GuidAttribute("1012BDD2-303F-4464-A64B-3026BD91C31E")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     [System.Runtime.InteropServices.InterfaceTypeAttribute(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)]
     public interface RibbonFactory
     {
@@ -45,7 +43,6 @@ namespace Microsoft.Office.Tools.Ribbon
     
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.GuidAttribute("c3b587bc-42bc-401b-a1e7-f85777d5156a")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface RibbonReadOnlyCollection : System.Collections.Generic.IList<IRibbonExtension> {
         
         IRibbonExtension GetRibbon(System.Type customRibbonType);
@@ -55,7 +52,6 @@ namespace Microsoft.Office.Tools.Ribbon
     
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.GuidAttribute("19509b89-9091-4063-a495-f688299c8c3a")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface RibbonControl : RibbonComponent {
         
         bool Enabled {
@@ -70,7 +66,6 @@ namespace Microsoft.Office.Tools.Ribbon
     /// </summary>
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.GuidAttribute("09b06894-74de-44ff-9d48-9661ae639f41")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface RibbonComponent : IComponent {
 
         string Name
@@ -88,7 +83,6 @@ namespace Microsoft.Office.Tools.Ribbon
 
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.GuidAttribute("b57e6217-33f2-46bf-9625-c313526de60c")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface RibbonButton : RibbonControl {
 
         event RibbonControlEventHandler Click;
@@ -114,7 +108,6 @@ namespace Microsoft.Office.Tools.Ribbon
     
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.GuidAttribute("5d8ffee9-0105-497d-af15-6dcc5cc78310")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface RibbonGroup : RibbonComponent, System.ComponentModel.IComponent {
 
         /// <summary>
@@ -128,7 +121,6 @@ namespace Microsoft.Office.Tools.Ribbon
 
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.GuidAttribute("e715f92b-e5a0-434e-b8d2-9c43f4a6c0c2")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface RibbonDropDownItem {
 
         string Label
@@ -145,16 +137,12 @@ namespace Microsoft.Office.Tools.Ribbon
     }
 
     /// <summary>
-    /// A delegate has no GUID of its own. Its equivalence with the host type rests on the scope
-    /// GUID and the full name given here, so the delegate's name and namespace must stay as they
-    /// are.
+    /// A delegate has no GUID of its own; the host raises the add-in's handlers through this type.
     /// </summary>
-    [System.Runtime.InteropServices.TypeIdentifierAttribute("E7BFE8E2-64C8-468F-8C69-6DF607A67FE5", "Microsoft.Office.Tools.Ribbon.RibbonControlEventHandler")]
     public delegate void RibbonControlEventHandler(object sender, RibbonControlEventArgs e);
 
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.GuidAttribute("b2c81178-b119-41af-b358-46460ae005d9")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface RibbonTab : RibbonComponent {
 
         IList<RibbonGroup> Groups {
@@ -164,7 +152,6 @@ namespace Microsoft.Office.Tools.Ribbon
 
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.GuidAttribute("dbee9dd2-d9b1-4d37-bb31-099fd6d64a68")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface RibbonDropDown : RibbonControl {
 
         event RibbonControlEventHandler SelectionChanged;
@@ -188,7 +175,6 @@ namespace Microsoft.Office.Tools.Ribbon
     
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.GuidAttribute("c1cff037-81e7-44a0-8f9d-150237dfd312")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface RibbonGallery : RibbonControl {
 
         int ColumnCount
@@ -229,9 +215,7 @@ namespace Microsoft.Office.Tools.Ribbon
     }
 
     /// <summary>
-    /// As with RibbonControlEventHandler, this delegate is matched by the scope GUID and full name,
-    /// so renaming or moving it breaks the match.
+    /// The host raises a ribbon's Load event through this type.
     /// </summary>
-    [System.Runtime.InteropServices.TypeIdentifierAttribute("E7BFE8E2-64C8-468F-8C69-6DF607A67FE5", "Microsoft.Office.Tools.Ribbon.RibbonUIEventHandler")]
     public delegate void RibbonUIEventHandler(object sender, RibbonUIEventArgs e);
 }

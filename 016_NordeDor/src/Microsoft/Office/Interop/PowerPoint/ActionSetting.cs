@@ -6,7 +6,7 @@ namespace Microsoft.Office.Interop.PowerPoint
 	/// <summary>
 	/// Parent comes back as a raw IDispatch, so callers must cast it to the type they expect.
 	/// </summary>
-	[ComVisible(true), Guid("9149348D-5A91-11CF-8700-00AA0060263B"), ComImport, TypeIdentifier, InterfaceType(2)]
+	[ComVisible(true), Guid("9149348D-5A91-11CF-8700-00AA0060263B"), ComImport, InterfaceType(2)]
 	public interface ActionSetting
 	{
 		

@@ -6,7 +6,7 @@ namespace Microsoft.Office.Interop.PowerPoint
 	/// <summary>
 	/// Indexed through DispId 0, the default member; check the index against Count first.
 	/// </summary>
-	[ComVisible(true), Guid("9149347C-5A91-11CF-8700-00AA0060263B"), ComImport, TypeIdentifier, InterfaceType(2)]
+	[ComVisible(true), Guid("9149347C-5A91-11CF-8700-00AA0060263B"), ComImport, InterfaceType(2)]
 	public interface Adjustments
 	{
 		

@@ -5,7 +5,7 @@ namespace Microsoft.Office.Interop.PowerPoint
 	using System.Runtime.InteropServices;
 
 	// Has default member
-	[ComVisible(true), Guid("91493452-5A91-11CF-8700-00AA0060263B"), ComImport, DefaultMember("RGB"), TypeIdentifier, InterfaceType(2)]
+	[ComVisible(true), Guid("91493452-5A91-11CF-8700-00AA0060263B"), ComImport, DefaultMember("RGB"), InterfaceType(2)]
 	public interface ColorFormat
 	{
 		

@@ -6,7 +6,7 @@ namespace Microsoft.Office.Interop.PowerPoint
 	/// <summary>
 	/// Gives access to the design's slide master through DispId 2003.
 	/// </summary>
-	[ComVisible(true), Guid("914934D7-5A91-11CF-8700-00AA0060263B"), ComImport, TypeIdentifier, InterfaceType(2)]
+	[ComVisible(true), Guid("914934D7-5A91-11CF-8700-00AA0060263B"), ComImport, InterfaceType(2)]
 	public interface Design
 	{
 		
