@@ -14,6 +14,8 @@ using Office = Microsoft.Office.Core;
 
 namespace NordeDor.ElviLio.Controls.PowerPointAddin
 {
+    using Graphics = System.Drawing.Graphics;
+
     public partial class NordeDorRibbon : RibbonBase
     {
         public static NordeDorRibbon Instance;
@@ -53,6 +55,24 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
         private frmProgress pg;
         private NordeDor.PowerPointImport.PowerPointImport ppApp;
         private bool HasSeenMessage;
+
+        public NordeDorRibbon()
+            : base(Globals.NordeDorAddIn.RibbonFactory)
+        {
+            InitializeComponent();
+        }
+
+        private void NordeDorRibbon_Load(object sender, RibbonUIEventArgs e)
+        {
+            Microsoft.Office.Interop.PowerPoint.Application app = Globals.NordeDorAddIn.Application;
+            app.WindowSelectionChange += Application_WindowSelectionChange;
+            app.PresentationOpen += Application_PresentationOpen;
+            app.CommandBars.OnUpdate += CommandBars_OnUpdate;
+            // Poll controls stay disabled until a single poll picture is selected.
+            btnEditNordeDorPoll.Enabled = false;
+            FontDropDown.Enabled = false;
+            gallery1.Enabled = false;
+        }
 
         public DPoint Offset
         {
@@ -182,6 +202,34 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
             // This overload does not resize to the longest answer. Redraws use it, so the width
             // the user already chose is kept.
             return DrawDPollOnSlide(sl, poll, X, Y, WIDTH, HEIGHT, fontSize, fontColor, gPollId, false);
+        }
+
+        private Microsoft.Office.Interop.PowerPoint.Shape DrawDPollOnSlide(
+            Slide sl,
+            DPoll poll,
+            float X, float Y,
+            int WIDTH, int HEIGHT,
+            float fontSize, string fontColor,
+            Guid gPollId, bool ResizeToLongestTextbox)
+        {
+            try
+            {
+                // Size and colour keep their defaults until the user has chosen on the ribbon.
+                if (fontSize <= 0)
+                    fontSize = 18;
+                if (string.IsNullOrEmpty(fontColor))
+                    fontColor = "Black";
+                dPollCount++;
+                Microsoft.Office.Interop.PowerPoint.Shape dPollOutline = CreatePollTextBox(sl, poll, X, Y, WIDTH, HEIGHT,
+                    fontSize, System.Drawing.Color.FromName(fontColor), ResizeToLongestTextbox);
+                TextSizeHelper.ResizeTextShape(dPollOutline);
+                return InsertPollImage(sl, gPollId, dPollOutline, DPoll.xmlSerialize(poll), fontColor);
+            }
+            catch (Exception ex)
+            {
+                Log.WriteException(ex);
+                return null;
+            }
         }
 
         private System.Drawing.Graphics GraphicsObj
@@ -851,19 +899,19 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
         {
             switch (e.EventType)
             {
-                case ImportEventType.ProgressBarInitilize:
+                case NordeDorPowerPointEventArgs.EventID.PROGRESS_BAR_MAX:
                     {
                         // Import event arguments arrive as a List<object> whose first element is
                         // the payload.
                         this.pg.ProgressBarMax((int)((List<object>)e.Args)[0]);
                     }
                     break;
-                case ImportEventType.ProgressBarTick:
+                case NordeDorPowerPointEventArgs.EventID.PROGRESS_BAR_TICK:
                     {
                         this.pg.ProgressBarTick((int)((List<object>)e.Args)[0]);
                     }
                     break;
-                case ImportEventType.ProgressBarUpdate:
+                case NordeDorPowerPointEventArgs.EventID.STATUSUPDATE:
                     {
                         string status = ((List<object>)e.Args)[0].ToString();
                         this.pg.StatusMessageUpdate(status);
@@ -937,6 +985,43 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
             {
                 // The converting flag and the session flag are reset whether or not launching
                 // succeeds.
+                ConvertingPPt = false;
+                b_StartSession = false;
+            }
+        }
+
+        // Converts the active presentation on the importer's thread; HandleImportEvent saves and opens it when done.
+        private void StartConversion(bool startSession)
+        {
+            if (ConvertingPPt)
+                return;
+            try
+            {
+                Presentation pres = Globals.NordeDorAddIn.Application.ActivePresentation;
+                if (pres == null)
+                    return;
+                ConvertingPPt = true;
+                b_StartSession = startSession;
+                GetNewWindowHandle();
+                ppApp = new NordeDor.PowerPointImport.PowerPointImport(pres.FullName, Guid.Empty, 1, PowerPointImportParentType.PowerPoint,
+                    PowerPointImportType.Advanced, true, true, PowerPointSlideHorizontalJustify.Center, PowerPointSlideVerticalJustify.Center);
+                ppApp.ppImportEvent += HandleImportEvent;
+                int rc = ppApp.InitializeImporter();
+                if (rc != Errors.DK_ERR_NONE)
+                {
+                    ConvertingPPt = false;
+                    b_StartSession = false;
+                    MessageBox.Show(Errors.getMessage(rc), Resources.NordeDor, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                    return;
+                }
+                pg = new frmProgress();
+                pg.CancelConversionEvent += pg_CancelConversionEvent;
+                pg.Show(PowerPointAppHandle);
+                ppApp.ImportPresentation();
+            }
+            catch (Exception ex)
+            {
+                Log.WriteException(ex);
                 ConvertingPPt = false;
                 b_StartSession = false;
             }
