@@ -140,7 +140,7 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
         List<Microsoft.Office.Interop.PowerPoint.Shape> pollImages;
         string pollColor;
         float pollSize;
-        private DPoint m_offset;
+        private DPoint m_offset = new DPoint();
         private System.Timers.Timer timer;
 
         private void CommandBars_OnUpdate()
