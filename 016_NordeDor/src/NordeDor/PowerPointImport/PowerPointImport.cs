@@ -277,7 +277,7 @@ namespace NordeDor.PowerPointImport
 					string xaml = string.Empty;
 					try
 					{
-						xaml = RichTextConverter.ConvertRTFtoXaml(rtf);
+						xaml = ToXaml(rtf);
 					}
 					catch (Exception ex)
 					{
@@ -347,6 +347,13 @@ namespace NordeDor.PowerPointImport
 				}
 			}
 			timeline.Dispose();
+		}
+
+		/// <summary>Kept apart so that a machine without WPF fails only here, where the caller catches it.</summary>
+		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
+		private static string ToXaml(string rtf)
+		{
+			return RichTextConverter.ConvertRTFtoXaml(rtf);
 		}
 
 		/// <summary>
