@@ -46,7 +46,7 @@ namespace NordeDor.PowerPointImport
 		private NoteBook m_NoteBook;
 		private Thread m_Thread;
 		private volatile bool m_Cancel;
-		private readonly string m_WorkFolder = Path.Combine(Environment.GetEnvironmentVariable("TEMP") ?? Path.GetTempPath(), "NordeDor");
+		private readonly string m_WorkFolder = Environment.GetEnvironmentVariable("TEMP") + "\\NordeDor";
 
 		public event PowerPointImportEventHandler ppImportEvent;
 
@@ -271,7 +271,8 @@ namespace NordeDor.PowerPointImport
 				Guid id = Guid.NewGuid();
 				if (hasText && !isPicture)
 				{
-					if (m_FitToPage)
+					// Fitting moves and shrinks the shape, so a presentation the user has open in PowerPoint is left as it is.
+					if (m_FitToPage && m_ParentType != PowerPointImportParentType.PowerPoint)
 						TextSizeHelper.ResizeTextShape(shape);
 					string rtf = ToRtf(shape.TextFrame.TextRange, ScaleY);
 					string xaml = string.Empty;
