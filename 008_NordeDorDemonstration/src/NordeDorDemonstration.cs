@@ -5,7 +5,7 @@ using System.Drawing.Imaging;
 using System.IO;
 using System.Windows.Forms;
 using NordeDor.Common;
-using NordeDor.ElviLio.Graphics;
+using Frame = NordeDor.ElviLio.Graphics.Frame;
 using NordeDor.Interop;
 
 namespace NordeDor.Demonstration
