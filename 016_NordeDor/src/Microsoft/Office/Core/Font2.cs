@@ -6,7 +6,7 @@ namespace Microsoft.Office.Core
 	/// <summary>
 	/// Declares only Size and Fill; any other font member needs its own DispId added here.
 	/// </summary>
-	[ComVisible(true), Guid("000C039A-0000-0000-C000-000000000046"), ComImport, TypeIdentifier, InterfaceType(2)]
+	[ComVisible(true), Guid("000C039A-0000-0000-C000-000000000046"), ComImport, InterfaceType(2)]
 	public interface Font2 : _IMsoDispObj
 	{
 		
@@ -19,8 +19,7 @@ namespace Microsoft.Office.Core
 		}
 		
 		[DispId(15)]
-		[MarshalAs(UnmanagedType.Interface)]
-		FillFormat Fill {get;}
+		FillFormat Fill {[return: MarshalAs(UnmanagedType.Interface)] get;}
 		
 	} // Font2
 
