@@ -225,8 +225,6 @@ Partial Public Class frmSelectScreenShot
 
             If Not mdiNORDEDOR.Instance.ActiveMdiChild Is CallingDoc Then
                 CallingDoc.Activate()
-                Dim isImageCompatibleTool As Boolean
-                isImageCompatibleTool = (CallingDoc.Inboxes.localTool.currentTool = toolType.typeImage) Or (CallingDoc.Inboxes.localTool.currentTool = toolType.typeConeOfSilence) Or (CallingDoc.Inboxes.localTool.currentTool = toolType.typeNavigate) Or (CallingDoc.Inboxes.localTool.currentTool = toolType.typeMouse)
             End If
 
             ' Crops the full-desktop bitmap to the selection. rect is in client coordinates, which
