@@ -40,10 +40,32 @@ Public Class MonitorDialogTests
         Public Overrides Function GetSharedUrlPlans() As List(Of UrlWhitelistPolicy)
             Return Plans
         End Function
+        Public Overrides Function GetSharedAppBlockPlans() As List(Of ProgramBlockPolicy)
+            Return New List(Of ProgramBlockPolicy)
+        End Function
         Public Overrides Function GetReloadURLWhitelistSubItems() As Object
             Return Nothing
         End Function
-    End Class
+    
+    <Fact>
+    Public Sub AppBlocking_DeletedDefaultPlanIsForgottenAndAllowAllHandedOn()
+        ServerCon.Preferences = New UserPreferences()
+        Dim exams As New ProgramBlockPolicy With {.policyName = "Exams", .state = 2}
+        ServerCon.Preferences.AppBlockPlans.Add(exams)
+        Using dlg As New frmSetAppBlocking(New PlansOnly())
+            dlg.Show()
+            Control(Of ListBox)(dlg, "lbPlans").SelectedItem = exams
+            Control(Of Button)(dlg, "btnMakeDefault").PerformClick()
+            Assert.Equal("Exams", ServerCon.Preferences.DefaultAppBlockPlan)
+            Control(Of Button)(dlg, "btnDelete").PerformClick()
+            Assert.Empty(ServerCon.Preferences.AppBlockPlans)
+            Assert.Equal("", ServerCon.Preferences.DefaultAppBlockPlan)
+            Control(Of Button)(dlg, "btnOK").PerformClick()
+            Assert.True(dlg.SelectedPolicy.ReadOnly)
+            dlg.Close()
+        End Using
+    End Sub
+End Class
 
     <Fact>
     Public Sub UrlWhitelist_HandsOnThePlanChosen()
@@ -61,6 +83,25 @@ Public Class MonitorDialogTests
             dlg.btnOK_Click(Nothing, EventArgs.Empty)
             Assert.Same(own, dlg.SelectedPolicy)
             Assert.Equal("example.org", dlg.SelectedPolicy.exceptionList.urls.Single().strUrlName)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AppBlocking_DeletedDefaultPlanIsForgottenAndAllowAllHandedOn()
+        ServerCon.Preferences = New UserPreferences()
+        Dim exams As New ProgramBlockPolicy With {.policyName = "Exams", .state = 2}
+        ServerCon.Preferences.AppBlockPlans.Add(exams)
+        Using dlg As New frmSetAppBlocking(New PlansOnly())
+            dlg.Show()
+            Control(Of ListBox)(dlg, "lbPlans").SelectedItem = exams
+            Control(Of Button)(dlg, "btnMakeDefault").PerformClick()
+            Assert.Equal("Exams", ServerCon.Preferences.DefaultAppBlockPlan)
+            Control(Of Button)(dlg, "btnDelete").PerformClick()
+            Assert.Empty(ServerCon.Preferences.AppBlockPlans)
+            Assert.Equal("", ServerCon.Preferences.DefaultAppBlockPlan)
+            Control(Of Button)(dlg, "btnOK").PerformClick()
+            Assert.True(dlg.SelectedPolicy.ReadOnly)
+            dlg.Close()
         End Using
     End Sub
 End Class
