@@ -42,11 +42,12 @@ namespace NordeDor.ElviLio.Controls
         void CleanUpForDisposal();
     }
     /// <summary>
-    /// Values run 1 to 14 from CircleTool. PaletteTool jumps to 17, and the later entries continue
-    /// at 18 and up.
+    /// None (0) is no tool. Values run 1 to 14 from CircleTool. PaletteTool jumps to 17, and the
+    /// later entries continue at 18 and up.
     /// </summary>
     public enum toolType
     {
+        None = 0,
         CircleTool = 1,
         LineTool,
         RectangleTool,

@@ -312,6 +312,33 @@ namespace NordeDor.ElviLio.Controls
             Selection.ApplyPropertyValue(TextElement.ForegroundProperty, brush);
         }
 
+        /// <summary>
+        /// Alignment of the selected paragraphs; Stretch justifies them.
+        /// </summary>
+        public HorizontalAlignment SelectionAlignment
+        {
+            get
+            {
+                object align = Selection.GetPropertyValue(Paragraph.TextAlignmentProperty);
+                switch (align is TextAlignment ? (TextAlignment)align : TextAlignment.Left)
+                {
+                    case TextAlignment.Right: return HorizontalAlignment.Right;
+                    case TextAlignment.Center: return HorizontalAlignment.Center;
+                    case TextAlignment.Justify: return HorizontalAlignment.Stretch;
+                    default: return HorizontalAlignment.Left;
+                }
+            }
+            set
+            {
+                TextAlignment align = value == HorizontalAlignment.Right ? TextAlignment.Right
+                    : value == HorizontalAlignment.Center ? TextAlignment.Center
+                    : value == HorizontalAlignment.Stretch ? TextAlignment.Justify
+                    : TextAlignment.Left;
+                Selection.ApplyPropertyValue(Paragraph.TextAlignmentProperty, align);
+                FindSelectionFontDetails();
+            }
+        }
+
         public void SetBold()
         {
             EditingCommands.ToggleBold.Execute(null, this);

@@ -87,11 +87,6 @@ namespace NordeDor.ElviLio.Controls
         public event SetTextBarVisibleEventHandler SetTextBarVisible;
 
         /// <summary>
-        /// Raised with the page that is still active, just before the page changes.
-        /// </summary>
-        public event PageChangingEventHandler BeforePageChanged;
-
-        /// <summary>
         /// Raised when the page changes while animations are being previewed.
         /// </summary>
         public event Action ContinueAnimationPreview;

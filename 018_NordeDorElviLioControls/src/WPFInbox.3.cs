@@ -353,10 +353,10 @@ namespace NordeDor.ElviLio.Controls
                 ContinueAnimationPreview();
 
             b_PreviewAnimations = false;
-            if (BeforePageChanged != null)
+            if (PageChanging != null)
             {
                 // Receives the page that is still active, before the change.
-                BeforePageChanged(dScroll.activePage);
+                PageChanging(dScroll.activePage);
             }
 
         }

@@ -108,6 +108,12 @@ namespace NordeDor.ElviLio.Controls
         /// </summary>
         public event PageAddedEventHandler PageAdded;
         #endregion
+        #region PageChanging
+        /// <summary>
+        /// Occurs just before the current page is going to be changed
+        /// </summary>
+        public event PageChangingEventHandler PageChanging;
+        #endregion
         #region SelectedChanged
         /// <summary>
         /// Occurs when the selected panel or objects have changed
