@@ -30,7 +30,7 @@ namespace MeltaTro
         private NordeDorSettings dkSettings;
 
         public Updater(string url, string customertoken)
-            : this(new UpdaterService(), new MessageClass(NordeDorSettings.Load()), NordeDorSettings.Load(), customertoken) { }
+            : this(new UpdaterService(url), new MessageClass(NordeDorSettings.Load()), NordeDorSettings.Load(), customertoken) { }
 
         public Updater(UpdaterService service, MessageClass client, NordeDorSettings settings, string customertoken)
         {

@@ -10,7 +10,10 @@ namespace MeltaTro
     {
         private UpdateController mUpdateController;
 
-        public UpdaterService()
+        /// <summary>
+        /// An empty updateLocation keeps the usual download address.
+        /// </summary>
+        public UpdaterService(string updateLocation = null)
         {
             mUpdateController = new UpdateController();
             // Chaining is off, so one run moves to at most one update package.
@@ -18,7 +21,7 @@ namespace MeltaTro
             mUpdateController.AutoDetectProxy = true;
             // Header added once here; every AppLife request from this controller sends it.
             mUpdateController.CustomHttpHeaders.Add("Accept-Encoding", "gzip, deflate");
-            mUpdateController.UpdateLocation = "https://downloads.example/desktop-downloads/updates";
+            mUpdateController.UpdateLocation = string.IsNullOrEmpty(updateLocation) ? "https://downloads.example/desktop-downloads/updates" : updateLocation;
             mUpdateController.ApplicationId = new Guid("00000000-0000-0000-0000-000000000000");
             mUpdateController.PublicKeyToken = @"<RSAKeyValue><Modulus>k2K8GcQ9tw/CngQE1FDHLDXi4N4/G12o1XPfpD08A9Dhc/Cj7R/3Vnt0G5QUh+VDP1BwgRCwcVvNUTPeLMVlPjm69MwZuCqq2Pu6IA2NkRClq1kTY7z/FzQBGOH1gZ5m7VJvLzRd8x9xN162Valv/15gJggwr+v4rgv5Lnffj/s=</Modulus><Exponent>AQAB</Exponent></RSAKeyValue>";
             // The version compared for updates is taken from the host assembly, matching the
