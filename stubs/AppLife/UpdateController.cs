@@ -21,7 +21,8 @@ namespace Kjs.AppLife.Update.Controller
     /// file is relative to the location; signature is the base64 RSA PKCS#1 SHA-256 signature of the
     /// package, made with the private half of PublicKeyToken. A package is a zip whose entries are
     /// written over the host assembly's folder. Downloads and the record of the last update are kept
-    /// in the local application data folder, AppLifeUpdates/{ApplicationId}.
+    /// in the local application data folder, Kjs.AppLife.Update/{ApplicationId}; each update applied
+    /// adds a line to Kjs.AppLife.Update/Update.log, where NordeDor's log upload looks for updater logs.
     /// </summary>
     public class UpdateController
     {
@@ -53,9 +54,14 @@ namespace Kjs.AppLife.Update.Controller
         public ReadOnlyCollection<Update> AllUpdates { get; private set; }
         public Update CurrentUpdate { get; set; }
 
+        static string Root
+        {
+            get { return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Kjs.AppLife.Update"); }
+        }
+
         string Folder
         {
-            get { return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "AppLifeUpdates", ApplicationId.ToString()); }
+            get { return Path.Combine(Root, ApplicationId.ToString()); }
         }
 
         string RecordFile
@@ -194,6 +200,8 @@ namespace Kjs.AppLife.Update.Controller
         void Record(UpdateResult result, string errorText)
         {
             Directory.CreateDirectory(Folder);
+            File.AppendAllText(Path.Combine(Root, "Update.log"), string.Format("{0:u} {1} {2} {3}{4}",
+                DateTime.UtcNow, ApplicationId, CurrentUpdate.Version, result, errorText.Length > 0 ? ": " + errorText : "") + Environment.NewLine);
             new XElement("lastUpdate", new XAttribute("result", result), new XAttribute("completed", DateTime.UtcNow),
                 new XAttribute("version", CurrentUpdate.Version), errorText).Save(RecordFile);
         }
