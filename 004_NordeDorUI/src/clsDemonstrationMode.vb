@@ -304,7 +304,7 @@ Public Class clsDemonstrationMode
                 Dim frame As New Frame
                 frame = frameQ.Dequeue
 
-                Dim oldImage As Image = Nothing
+                Dim oldImage As System.Drawing.Image = Nothing
 
                 If Not frmDMReceiver.Instance.theOnePic.Image Is Nothing Then
                     ' handleFrame gets a copy of the picture now on screen, so it can build on it
@@ -321,7 +321,7 @@ Public Class clsDemonstrationMode
         End If
     End Sub
 
-    Public Sub DisplaySettingsChanged(newBounds As Rectangle)
+    Public Sub DisplaySettingsChanged(newBounds As System.Drawing.Rectangle)
         If IsRunning AndAlso demoType = dType.Broadcaster Then
             If Demonstration.DisplaySettingsChanged(newBounds) Then
                 ' This two-argument DemoMode is the resize command. It is sent only when the
@@ -333,7 +333,7 @@ Public Class clsDemonstrationMode
     End Sub
 
     Public Sub CaptureCurrent()
-        Dim img As Image
+        Dim img As System.Drawing.Image
         If Instance.demoType = clsDemonstrationMode.dType.Broadcaster Then
             img = Demonstration.CaptureCurrentPrimaryScreen
         Else

@@ -154,11 +154,11 @@ Partial Public Class frmDocument
     Private Property bSelectModeIsSelectionBox() As Boolean
         Get
             ' Reads true only for the selection box tool. Any other preferred tool reads as false.
-            Return Inboxes.localTool.PreferredSelectionTool = toolType.selectionBoxTool
+            Return Inboxes.localTool.PreferredSelectionTool = toolType.SelectionBox
         End Get
         Set(ByVal value As Boolean)
             If value = True Then
-                Inboxes.localTool.PreferredSelectionTool = toolType.selectionBoxTool
+                Inboxes.localTool.PreferredSelectionTool = toolType.SelectionBox
             Else
                 ' False always selects the lasso, whatever tool was preferred before.
                 Inboxes.localTool.PreferredSelectionTool = toolType.lassoTool
@@ -505,10 +505,10 @@ Partial Public Class frmDocument
             If mdiNORDEDOR.Instance.isProjectorMode Then
                 ' A pointer of type 2 is moved on the projector, and any other type hides it
                 ' there.
-                If (DirectCast(cmd, Pointer).theType <> 2) Then
+                If (DirectCast(cmd, ElviLio.Commands.Pointer).theType <> 2) Then
                     frmProjectorMode.Instance.Inboxes.hidePointer()
                 Else
-                    frmProjectorMode.Instance.Inboxes.movePointer(DirectCast(cmd, Pointer))
+                    frmProjectorMode.Instance.Inboxes.movePointer(DirectCast(cmd, ElviLio.Commands.Pointer))
                 End If
             End If
 

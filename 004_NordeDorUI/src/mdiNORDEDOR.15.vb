@@ -88,7 +88,7 @@ Partial Public Class mdiNORDEDOR
     Private Sub StatusWindow_DirectChat(ByVal userID As String) Handles StatusWindow.DirectChat
         If ExpandableNordeDorControls1.ChatVisible = False Then
             ' The chat panel is shown first if hidden, then the recipient is set.
-            Me.ExpandableNordeDorControls1.ActivateControl(Common.NordeDorControlType.ChatWindow)
+            Me.ExpandableNordeDorControls1.ActivateControl(Common.NordeDorControlType.Chat)
         End If
         SessionDoc.ChatControl.SetRecipient(userID)
     End Sub
@@ -129,10 +129,8 @@ Partial Public Class mdiNORDEDOR
     End Sub
 
     Public Sub ActiveInboxOwnerChanged()
-        ' The preview is refreshed only while some inbox owns the view.
-        If WPFInbox.ActiveInboxOwner <> BaseBox.BoxType.None Then
-            UpdatePreviewAnimation()
-        End If
+        ' Some inbox always owns the view (ResetActiveInboxOwner falls back to the notebook).
+        UpdatePreviewAnimation()
     End Sub
 
     Private Sub checkStatusPopup(sender As Object, e As EventArgs)

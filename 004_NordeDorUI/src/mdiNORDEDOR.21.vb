@@ -125,7 +125,7 @@ Partial Public Class mdiNORDEDOR
     End Sub
 
     Private Sub SelectPenTool()
-        SetCurrentTool(toolType.Pen)
+        SetCurrentTool(toolType.PenTool)
         bPen.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Pen)
@@ -134,28 +134,28 @@ Partial Public Class mdiNORDEDOR
     Private Sub SelectHighlighterTool(ByVal c As Color)
         UpdatePreviewAnimation()
         setHighlightColor(c)
-        SetCurrentTool(toolType.Highlighter)
+        SetCurrentTool(toolType.HighlighterTool)
         bHighlighter.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Highlighter)
     End Sub
 
     Private Sub SelectCircleTool()
-        SetCurrentTool(toolType.Ellipse)
+        SetCurrentTool(toolType.CircleTool)
         bCircle.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Circle)
     End Sub
 
     Private Sub SelectLineTool()
-        SetCurrentTool(toolType.Line)
+        SetCurrentTool(toolType.LineTool)
         bLine.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Line)
     End Sub
 
     Private Sub SelectStraightLineTool()
-        SetCurrentTool(toolType.StraightLine)
+        SetCurrentTool(toolType.StraightLineTool)
         bStraightLine.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.StraightLine)
@@ -201,35 +201,35 @@ Partial Public Class mdiNORDEDOR
     End Sub
 
     Private Sub SelectRectangleTool()
-        SetCurrentTool(toolType.Rectangle)
+        SetCurrentTool(toolType.RectangleTool)
         bRectangle.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Rectangle)
     End Sub
 
     Private Sub SelectArrowTool()
-        SetCurrentTool(toolType.Arrow)
+        SetCurrentTool(toolType.ArrowTool)
         bArrow.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Arrow)
     End Sub
 
     Private Sub SelectAnswerBoxTool()
-        SetCurrentTool(toolType.AnswerBox)
+        SetCurrentTool(toolType.AnswerBoxTool)
         bAnswerBox.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.AnswerBox)
     End Sub
 
     Private Sub SelectTableTool()
-        SetCurrentTool(toolType.Table)
+        SetCurrentTool(toolType.TableTool)
         bTable.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Table)
     End Sub
 
     Private Sub SelectEraserTool()
-        SetCurrentTool(toolType.Eraser)
+        SetCurrentTool(toolType.EraserTool)
         bEraser.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.Eraser)
@@ -242,15 +242,15 @@ Partial Public Class mdiNORDEDOR
             ' A moderator sends SharedControl with its own user ID. A participant sends it only
             ' when in a non-zero group, with that group as receivers. Participants in group 0 send
             ' nothing.
-            If NordeDor.ElviLio.Comm.ServerCon.InSession() Then
-                If NordeDor.ElviLio.Comm.ServerCon.SessionDoc.ObjectUserType = Enums.ObjectUserType.Moderator Then
-                    Dim sc As New SharedControl(Comm.ServerCon.User.strUserID)
-                    Comm.ServerCon.SessionDoc.transmitCmd(sc)
-                ElseIf Not Comm.ServerCon.SessionX.Group = 0 Then
+            If ServerCon.InSession() Then
+                If ServerCon.SessionDoc.ObjectUserType = Enums.ObjectUserType.Moderator Then
+                    Dim sc As New SharedControl(ServerCon.User.strUserID)
+                    ServerCon.SessionDoc.transmitCmd(sc)
+                ElseIf Not ServerCon.SessionX.Group = 0 Then
                     Try
                         'Send group receivers to the command
-                        Dim clnt = New SharedControl(ElviLio.Comm.ServerCon.User.strUserID, Comm.ServerCon.SessionX.Group)
-                        ElviLio.Comm.ServerCon.SessionDoc.transmitCmd(clnt)
+                        Dim clnt = New SharedControl(ServerCon.User.strUserID, ServerCon.SessionX.Group)
+                        ServerCon.SessionDoc.transmitCmd(clnt)
                     Catch ex As Exception
                         Log.WriteException(ex)
                     End Try
@@ -262,7 +262,7 @@ Partial Public Class mdiNORDEDOR
 
         ' The tool switch runs even when the shared control command fails, since those failures
         ' are only logged.
-        SetCurrentTool(toolType.TextMode)
+        SetCurrentTool(toolType.TextModeTool)
         bTextMode.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.FullPanelText)
@@ -291,7 +291,7 @@ Partial Public Class mdiNORDEDOR
     End Sub
 
     Sub SelectRichTextTool()
-        SetCurrentTool(toolType.RichTextBox)
+        SetCurrentTool(toolType.RichTextTool)
         bRichText.Checked = True
 
         sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.Resources.TextBox)
@@ -347,7 +347,7 @@ Partial Public Class mdiNORDEDOR
 
     Private Sub SelectGPCircleTool()
         Try
-            SetCurrentTool(toolType.GPCircle)
+            SetCurrentTool(toolType.GPCircleTool)
             bGPCircle.Checked = True
 
             sbpTool.Text = String.Format(My.Resources.Resources.CurrentTool, My.Resources.eldemex.Pointer)
@@ -547,7 +547,7 @@ Partial Public Class mdiNORDEDOR
   ''' </summary>
   Public Sub AdvanceAndImport()
     Try
-      Windows.Forms.Cursor.Current = Cursors.WaitCursor
+      Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
       Dim doc = ServerCon.SessionDoc
 
       If Not doc Is Nothing Then
@@ -612,7 +612,7 @@ Partial Public Class mdiNORDEDOR
     Catch ex As Exception
       Log.WriteException(ex)
     Finally
-      Windows.Forms.Cursor.Current = Cursors.Default
+      Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Try
   End Sub
 

@@ -533,7 +533,7 @@ Partial Public Class mdiNORDEDOR
                                 End If
 
                                 If ServerCon.SessionDoc.Inboxes.localTool.activeTextMode Then
-                                    SelectTool(toolType.pen)
+                                    SelectTool(toolType.PenTool)
                                 End If
 
                                 ' This node is in control only when its own node ID appears in the
@@ -597,7 +597,7 @@ Partial Public Class mdiNORDEDOR
                                     If sessDoc Is ActiveMdiChild Then
                                         SelectPenTool()
                                     Else
-                                        sessDoc.Inboxes.localTool.currentTool = toolType.pen
+                                        sessDoc.Inboxes.localTool.currentTool = toolType.PenTool
                                         sessDoc.Inboxes.localTool.activePointer = False
                                     End If
 
@@ -1007,7 +1007,7 @@ Partial Public Class mdiNORDEDOR
                                                 statusBalloon.Size = New Size(380, 65)
                                                 statusBalloon.Text = My.Resources.eldemex.ReturnToSessionNotebookStatus
                                                 statusBalloon.Show(TabStrip1, False)
-                                                Dim rect As Rectangle
+                                                Dim rect As System.Drawing.Rectangle
                                                 Dim locationInTabSpace As Integer
                                                 For Each TAB As TabItem In TabStrip1.Tabs
                                                     If TAB.Text.Contains(My.Resources.Resources.SessionWithParens) Then
@@ -1077,13 +1077,13 @@ Partial Public Class mdiNORDEDOR
                             ' notification or toast.
                             If info.MyMID < ServerCon.SessionX.MIDAtJoin Then
                                 ServerCon.SessionDoc.ChatControl.QuietUpdateChatType(CType(p, ChatTypeUpdate))
-                                If CType(p, ChatTypeUpdate).ChatType = ChatStatus.ToAll Then
+                                If CType(p, ChatTypeUpdate).ChatType = SCode.All Then
                                     If ServerCon.SessionDoc.Moderator Then
                                         ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatPartToAll
                                     Else
                                         ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatToAll
                                     End If
-                                ElseIf CType(p, ChatTypeUpdate).ChatType = ChatStatus.ToModerator Then
+                                ElseIf CType(p, ChatTypeUpdate).ChatType = SCode.Mods Then
                                     If ServerCon.SessionDoc.Moderator Then
                                         ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatPartToMod
                                     Else
@@ -1116,13 +1116,13 @@ Partial Public Class mdiNORDEDOR
                                 End If
                             End If
                             sessDoc.ChatControl.UpdateChatType(CType(p, ChatTypeUpdate))
-                            If CType(p, ChatTypeUpdate).ChatType = ChatStatus.ToAll Then
+                            If CType(p, ChatTypeUpdate).ChatType = SCode.All Then
                                 If sessDoc.Moderator Then
                                     ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatPartToAll
                                 Else
                                     ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatToAll
                                 End If
-                            ElseIf CType(p, ChatTypeUpdate).ChatType = ChatStatus.ToModerator Then
+                            ElseIf CType(p, ChatTypeUpdate).ChatType = SCode.Mods Then
                                 If ServerCon.SessionDoc.Moderator Then
                                     ExpandableNordeDorControls1.ChatTitleText = My.Resources.Resources.ChatPartToMod
                                 Else
@@ -1241,7 +1241,7 @@ Partial Public Class mdiNORDEDOR
                                             End If
 
                                             If ServerCon.SessionDoc.Inboxes.localTool.activeTextMode Then
-                                                SelectTool(toolType.pen)
+                                                SelectTool(toolType.PenTool)
                                             End If
                                             ' Count - 1 leaves this participant out. In a
                                             ' four-member group at index 2, the message reads
@@ -1332,11 +1332,11 @@ Partial Public Class mdiNORDEDOR
                             ' communication by class, or full communication by object on group 0.
                             If ServerCon.SessionDoc.ClassUserType = CUserType.FullCommunication Or ServerCon.SessionDoc.ObjectUserType = ObjectUserType.FullCommunication And CType(p, SharedControl).GroupType = 0 Then
                                 If ServerCon.SessionDoc.Inboxes.localTool.activeTextMode Then
-                                    SelectTool(toolType.pen)
+                                    SelectTool(toolType.PenTool)
                                 End If
                             ElseIf (CType(p, SharedControl).GroupType = ServerCon.SessionX.Group AndAlso Not (CType(p, SharedControl).GroupType = 0 And Not ServerCon.SessionDoc.Moderator)) Then
                                 If ServerCon.SessionDoc.Inboxes.localTool.activeTextMode Then
-                                    SelectTool(toolType.pen)
+                                    SelectTool(toolType.PenTool)
                                 End If
 
                             End If
@@ -1547,15 +1547,15 @@ Partial Public Class mdiNORDEDOR
                                 ' part. TimeSpan folds negative parts together: 00:12:10 minus
                                 ' 00:10:50 gives 2 minutes and -40 seconds, which is 80 seconds.
                                 Dim session() As String = result.Split(":"c)
-                                Dim hour As Integer = Convert.ToInt32(session(0))
-                                Dim min As Integer = Convert.ToInt32(session(1))
-                                Dim sec As Integer = Convert.ToInt32(session(2))
+                                Dim hour As Integer = System.Convert.ToInt32(session(0))
+                                Dim min As Integer = System.Convert.ToInt32(session(1))
+                                Dim sec As Integer = System.Convert.ToInt32(session(2))
 
                                 Dim sessionDuration As String = ServerCon.ShowTimerAtJoin.SessionDuration
                                 Dim sessionDurationSplit() As String = sessionDuration.Split(":"c)
-                                Dim hour2 As Integer = Convert.ToInt32(sessionDurationSplit(0))
-                                Dim min2 As Integer = Convert.ToInt32(sessionDurationSplit(1))
-                                Dim sec2 As Integer = Convert.ToInt32(sessionDurationSplit(2))
+                                Dim hour2 As Integer = System.Convert.ToInt32(sessionDurationSplit(0))
+                                Dim min2 As Integer = System.Convert.ToInt32(sessionDurationSplit(1))
+                                Dim sec2 As Integer = System.Convert.ToInt32(sessionDurationSplit(2))
 
 
                                 hour = hour - hour2
