@@ -11,6 +11,7 @@ using System.Net;
 using System.Reflection;
 using System.Runtime.CompilerServices;
 using System.Security.Cryptography;
+using System.Text;
 using System.Xml.Linq;
 
 namespace Kjs.AppLife.Update.Controller
@@ -91,12 +92,18 @@ namespace Kjs.AppLife.Update.Controller
                 if ((Guid?)e.Attribute("application") != ApplicationId || version <= current)
                     continue;
                 string file = (string)e.Attribute("file");
+                string signature = (string)e.Attribute("signature") ?? "";
+                // The download is named by version and signature, so a package published again
+                // under the same version is fetched again.
+                string id;
+                using (SHA256 sha = SHA256.Create())
+                    id = BitConverter.ToString(sha.ComputeHash(Encoding.UTF8.GetBytes(signature)), 0, 8).Replace("-", "");
                 updates.Add(new Update
                 {
                     Version = version,
                     PackageUri = new Uri(list, file),
-                    Signature = (string)e.Attribute("signature"),
-                    LocalFile = Path.Combine(Folder, version + "-" + Path.GetFileName(file)),
+                    Signature = signature,
+                    LocalFile = Path.Combine(Folder, version + "-" + id + "-" + Path.GetFileName(file)),
                 });
             }
             AllUpdates = updates.OrderBy(u => u.Version).ToList().AsReadOnly();

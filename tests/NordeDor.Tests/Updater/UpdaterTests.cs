@@ -10,21 +10,22 @@ using Kjs.AppLife.Update.Controller;
 using MeltaTro;
 using NordeDor.Common;
 using NordeDor.Communication;
+using NordeDor.Tests.Communication;
 using Xunit;
 
 namespace NordeDor.Tests.Updater
 {
     /// <summary>
-    /// The student-PC updater: the server names the current version, the update location (a local
-    /// folder here) holds the signed packages, and a newer one is downloaded and unpacked over the
-    /// folder MeltaTro runs from.
+    /// The student-PC updater: the server (stand-in) names the current version, the update location
+    /// (a local folder here) holds the signed packages, and a newer one is downloaded and unpacked
+    /// over the folder MeltaTro runs from.
     /// </summary>
-    public class UpdaterTests : IDisposable
+    public class UpdaterTests : IClassFixture<StandInServer>, IDisposable
     {
-        /// <summary>Answers GetUpdateVersion with the version the test sets, in place of the server.</summary>
+        /// <summary>Answers GetUpdateVersion with the version the test sets (the stand-in's data names a newer one).</summary>
         class VersionServer : TransportClass
         {
-            public string Version = "";
+            public string Version;
             public VersionServer(NordeDorSettings settings) : base(settings) { }
 
             public override int SyncServerCall(string strOut, ref string strIn, ref string strNotUsed)
@@ -51,17 +52,22 @@ namespace NordeDor.Tests.Updater
         readonly string marker = "applied-" + Guid.NewGuid().ToString("N") + ".txt";
         readonly string hostFolder = Path.GetDirectoryName(typeof(MeltaTro.Updater).Assembly.Location);
         readonly RSA key = RSA.Create();
-        readonly NordeDorSettings settings = new NordeDorSettings { ShortName = "school" };
-        readonly VersionServer server;
+        readonly NordeDorSettings settings;
         readonly UpdaterService service;
         readonly MeltaTro.Updater updater;
+        /// <summary>The version the stand-in tells the updater to be on.</summary>
+        readonly Version serverVersion;
 
-        public UpdaterTests()
+        public UpdaterTests(StandInServer server)
         {
             Directory.CreateDirectory(location);
-            server = new VersionServer(settings);
+            MessageClass client = server.Client();
+            settings = NordeDorSettings.Load();
+            string version;
+            Assert.Equal(0, client.GetUpdateVersion(settings.ShortName, "token", out version));
+            serverVersion = Version.Parse(version);
             service = new UpdaterService(location);
-            updater = new MeltaTro.Updater(service, new MessageClass(settings, server), settings, "token");
+            updater = new MeltaTro.Updater(service, client, settings, "token");
         }
 
         public void Dispose()
@@ -69,18 +75,16 @@ namespace NordeDor.Tests.Updater
             File.Delete(Path.Combine(hostFolder, marker));
         }
 
-        /// <summary>Puts a package signed with the test's key into the update location and returns its version.</summary>
-        Version Publish(byte[] package)
+        /// <summary>Puts a package for the server's version, signed with the test's key, into the update location.</summary>
+        void Publish(byte[] package)
         {
-            // A fresh version each time, so no package downloaded by an earlier run is taken for it.
-            Version version = new Version(1, 0, 0, new Random().Next(1, int.MaxValue));
+            Version version = serverVersion;
             string file = version + ".zip";
             File.WriteAllBytes(Path.Combine(location, file), package);
             new XElement("updates", new XElement("update",
                 new XAttribute("application", Guid.Empty), new XAttribute("version", version), new XAttribute("file", file),
                 new XAttribute("signature", Convert.ToBase64String(key.SignData(package, HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1)))))
                 .Save(Path.Combine(location, "updates.xml"));
-            return version;
         }
 
         byte[] MarkerPackage()
@@ -109,7 +113,7 @@ namespace NordeDor.Tests.Updater
         public void ANewerVersionAtTheUpdateLocationIsDownloadedAndApplied()
         {
             TrustTestKey();
-            server.Version = Publish(MarkerPackage()).ToString();
+            Publish(MarkerPackage());
 
             updater.GetUpdate();
 
@@ -124,9 +128,11 @@ namespace NordeDor.Tests.Updater
         {
             TrustTestKey();
             Publish(MarkerPackage());
-            server.Version = typeof(MeltaTro.Updater).Assembly.GetName().Version.ToString();
+            NordeDorSettings local = new NordeDorSettings { ShortName = "demo" };
+            VersionServer sameVersion = new VersionServer(local) { Version = typeof(MeltaTro.Updater).Assembly.GetName().Version.ToString() };
+            MeltaTro.Updater current = new MeltaTro.Updater(service, new MessageClass(local, sameVersion), local, "token");
 
-            updater.GetUpdate();
+            current.GetUpdate();
 
             Assert.False(File.Exists(Path.Combine(hostFolder, marker)));
             Assert.Null(service.AllUpdates);
@@ -135,7 +141,7 @@ namespace NordeDor.Tests.Updater
         [Fact]
         public void APackageNotSignedWithTheShippedKeyIsNotApplied()
         {
-            server.Version = Publish(MarkerPackage()).ToString();
+            Publish(MarkerPackage());
 
             updater.GetUpdate();
 
@@ -146,8 +152,6 @@ namespace NordeDor.Tests.Updater
         [Fact]
         public void NothingAtTheUpdateLocationFailsCleanly()
         {
-            server.Version = "9.0.0.0";
-
             updater.GetUpdate();
 
             Assert.Null(service.AllUpdates);
@@ -158,7 +162,7 @@ namespace NordeDor.Tests.Updater
         public void AFailedUpdateIsReportedAndHoldsTheNextCheckBackFiveHours()
         {
             TrustTestKey();
-            server.Version = Publish(Encoding.ASCII.GetBytes("not a zip")).ToString();
+            Publish(Encoding.ASCII.GetBytes("not a zip"));
             updater.GetUpdate();
             Assert.True(service.LastUpdateWasError);
 
