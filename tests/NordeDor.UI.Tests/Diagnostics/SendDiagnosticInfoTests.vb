@@ -1,10 +1,7 @@
-Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
-Imports System.Windows.Forms
 Imports NordeDor.Common
-Imports Xunit
 
 ''' <summary>
 ''' The diagnostics sender (013): the chosen days' log files go to the SOAP log service whose
