@@ -22,13 +22,13 @@ namespace NordeDor.Common
         }
 
         /// <summary>
-        /// Writes the plain text of an encrypted log next to it (same name, .log) and returns that
-        /// file's name. A record cut short at the end of the file (one still being written) ends
-        /// the text.
+        /// Writes the plain text of an encrypted log to a temporary file of its own (the log's name,
+        /// .log) and returns that file's name; the caller deletes it. A record cut short at the end of
+        /// the file (one still being written) ends the text.
         /// </summary>
         public static string DecryptLogFile(string strFile)
         {
-            string strTarget = Path.ChangeExtension(strFile, ".log");
+            string strTarget = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + "-" + Path.GetFileNameWithoutExtension(strFile) + ".log");
             using (FileStream fs = new FileStream(strFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
             using (BinaryReader reader = new BinaryReader(fs))
             using (StreamWriter writer = new StreamWriter(strTarget, false, Encoding.UTF8))

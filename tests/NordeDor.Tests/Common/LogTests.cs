@@ -19,13 +19,12 @@ namespace NordeDor.Tests.Common
             bool found = false;
             foreach (string file in Log.getFilesByDate(DateTime.Today, DateTime.Today))
             {
-                // Read from a copy: the log folder is machine-wide, so another program may remove its files meanwhile.
-                string copy = CommonTestFiles.NewFile(Path.GetFileName(file));
-                try { File.Copy(file, copy); }
-                catch (FileNotFoundException) { continue; }
                 // Encrypted logs (.dat) are read the way NordeDorCompression reads them for upload.
-                string plain = copy.EndsWith(".dat") ? LogEncryption.DecryptLogFile(copy) : copy;
-                found |= File.ReadAllText(plain).Contains(marker);
+                string plain = file.EndsWith(".dat") ? LogEncryption.DecryptLogFile(file) : file;
+                using (StreamReader reader = new StreamReader(new FileStream(plain, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)))
+                    found |= reader.ReadToEnd().Contains(marker);
+                if (plain != file)
+                    File.Delete(plain);
             }
             Assert.True(found);
         }

@@ -86,8 +86,7 @@ Public Class SendDiagnosticInfoTests
     Private Shared Function WriteLog(text As String) As String
         Assert.True(Log.WriteFormatted("SendDiagnosticInfoTests", text), Log.Message)
         For Each name As String In Log.getFilesByDate(Date.Today, Date.Today)
-            ' A plain copy left beside an encrypted log may be gone by now.
-            If File.Exists(name) AndAlso ReadLog(name).Contains(text) Then Return name
+            If ReadLog(name).Contains(text) Then Return name
         Next
         Throw New InvalidOperationException("not logged")
     End Function
