@@ -1,12 +1,10 @@
 using System;
 using System.Collections.Generic;
-using NordeDor.Demonstration.Class.Socket;
 using NordeDor.Common;
 using System.Threading;
 using System.Runtime.Remoting;
 using NordeDor.Interop;
 using NordeDor.ElviLio.Monitor;
-using NordeDor.Demonstration.Monitor;
 using NordeDor.ElviLio.Graphics;
 using System.Timers;
 

@@ -4,6 +4,7 @@ using NordeDor.Common;
 using System.Collections.Generic;
 using NordeDor.ElviLio.Monitor;
 using NordeDor.ElviLio.Graphics;
+using NordeDor.Monitor.ModernUI.exe;
 
 namespace NordeDor.Monitor
 {

@@ -68,11 +68,17 @@ namespace NordeDor.Monitor
         private void handle_InteractionStateChanaged(MonitorEventWksState newState)
         {
             this.myState = newState;
+            // The state arrives on a remoting thread; the tray icon and menu follow it on the
+            // form's thread.
+            if (base.IsHandleCreated)
+            {
+                base.BeginInvoke(new Action<MonitorEventWksState>(this.doStateUpdate), newState);
+            }
         }
 
         private void MonitorInteractions_Load(object sender, EventArgs e)
         {
-            Log.MyLogType = LogType.File;
+            Log.MyLogType = LogType.DYKNOWMI;
             SystemEvents.UserPreferenceChanged += new UserPreferenceChangedEventHandler(this.SystemEvents_UserPreferenceChanged);
             SystemEvents.UserPreferenceChanging += new UserPreferenceChangingEventHandler(this.SystemEvents_UserPreferenceChanging);
         }
@@ -115,10 +121,24 @@ namespace NordeDor.Monitor
 
         private void cnmnMain_Popup(object sender, System.EventArgs e)
         {
+            this.doStateUpdate(this.myState);
         }
 
         private void UpdateView(bool Visible)
         {
+            // Opens the windows the tray menu offers for the current state.
+            if (Visible)
+            {
+                this.doStateUpdate(this.myState);
+                if (this.mnuOpenFileTransfer.Enabled)
+                {
+                    this.mnuOpenFileTransfer_Click(this, EventArgs.Empty);
+                }
+                if (this.mnuOpenChat.Enabled)
+                {
+                    this.mnuOpenChat_Click(this, EventArgs.Empty);
+                }
+            }
         }
 
         private void doStateUpdate(MonitorEventWksState newState)
@@ -158,7 +178,7 @@ namespace NordeDor.Monitor
         {
             try
             {
-                RemotingServerObjAbstract.InitLog(LogType.File);
+                RemotingServerObjAbstract.InitLog(LogType.DYKNOWMI);
                 RemotingServerObjAbstract.HostWindowHandle = this.label1.Handle;
                 RemotingServerObjAbstract.host = this;
                 RemotingServerObjAbstract.Ending += new RemotingEvent(this.InteractionServer_Ending);
@@ -305,6 +325,7 @@ namespace NordeDor.Monitor
             this.ShowInTaskbar = false;
             this.StartPosition = System.Windows.Forms.FormStartPosition.Manual;
             this.Text = "Monitor Interaction";
+            this.Load += new System.EventHandler(this.MonitorInteractions_Load);
             this.ResumeLayout(false);
             this.PerformLayout();
 

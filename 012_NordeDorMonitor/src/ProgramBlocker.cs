@@ -11,6 +11,7 @@ using System.Threading;
 using NordeDor.Common;
 using NordeDor.Interop;
 using NordeDor.Monitor.Util;
+using WinOSServices.Desktops;
 using Microsoft.Win32;
 
 namespace NordeDor.Monitor {

@@ -11,6 +11,7 @@ using NordeDor.ElviLio.Monitor;
 using NordeDor.Monitor;
 using NordeDor.Demonstration;
 using NordeDor.ModernUITools;
+using Image = System.Drawing.Image;
 
 namespace NordeDor.Monitor
 {

@@ -11,8 +11,8 @@ using System.Threading;
 
 using NordeDor.ElviLio.Monitor;
 using NordeDor.Common;
-using NordeDor.Common.Sockets;
 using NordeDor.ModernUITools;
+using NordeDor.Monitor.ModernUI.exe;
 
 namespace NordeDor.Monitor
 {

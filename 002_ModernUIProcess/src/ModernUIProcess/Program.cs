@@ -8,7 +8,7 @@ using System.Windows.Forms;
 using NordeDor.Common;
 using NordeDor.ElviLio.Monitor;
 using NordeDor.Monitor;
-using NordeDor.Monitor.Bridges;
+using NordeDor.Monitor.Features.UrlBlock;
 using NordeDor.Monitor.Features.AeroPeek;
 using NordeDor.Monitor.Forms;
 using NordeDor.Monitor.ModernUI.exe;

@@ -85,6 +85,7 @@ namespace NordeDor.Monitor.Controls
             resources.GetString("cboChatType.Items1"),
             resources.GetString("cboChatType.Items2")});
             this.cboChatType.Name = "cboChatType";
+            this.cboChatType.SelectedIndexChanged += new System.EventHandler(this.cboChatType_SelectedIndexChanged);
             // 
             // MonitorChatWindow
             // 
@@ -95,6 +96,8 @@ namespace NordeDor.Monitor.Controls
             this.Controls.Add(this.btnSend);
             this.Controls.Add(this.txtMessage);
             this.Name = "MonitorChatWindow";
+            this.Load += new System.EventHandler(this.MonitorChatWindow_Load);
+            this.SizeChanged += new System.EventHandler(this.NordeDorChatWindow2_SizeChanged);
             this.pnlOptions.ResumeLayout(false);
             this.ResumeLayout(false);
             this.PerformLayout();

@@ -384,7 +384,7 @@ namespace NordeDor.Monitor.Forms
             Log.WriteFormatted("Blocker", "Start Allowed Applications");
             _appBlockRule = appBlockRule;
             _appExceptionList.Clear();
-            foreach (var exceptionApp in appExceptionList.programs)
+            foreach (ProgramListing exceptionApp in appExceptionList.programs)
             {
                 _appExceptionList.Add(exceptionApp.InternalName);
             }

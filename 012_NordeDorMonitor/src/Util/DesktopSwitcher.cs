@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Globalization;
 using NordeDor.Interop;
 using NordeDor.Common;
+using WinOSServices.Desktops;
 
 namespace NordeDor.Monitor.Util
 {

@@ -704,7 +704,7 @@ namespace NordeDor.Monitor.Features.UrlBlock
         public bool isEquivalent(string browser_url, string blocking_url)
         {
             var rUri =
-                @"^((http[s]?|ftp):\/\/)?\/?([^\/\.]+\.)*?([^\/\.]+\.[^:\/\s\.]{2,3}(\.[^:\/\s\.]‌​{2,3})?)(:\d+)?($|\/)([^#?\s]+)?(.*?)?(#[\w\-]+)?$";
+                @"^((http[s]?|ftp):\/\/)?\/?([^\/\.]+\.)*?([^\/\.]+\.[^:\/\s\.]{2,3}(\.[^:\/\s\.]{2,3})?)(:\d+)?($|\/)([^#?\s]+)?(.*?)?(#[\w\-]+)?$";
 
             var mResult1 = Regex.Match(browser_url, rUri);
             var mResult2 = Regex.Match(blocking_url, rUri);
