@@ -54,6 +54,11 @@ namespace NordeDor.Monitor.ModernUI.exe
         {
             bool block = apps != null && apps.UseBlockModernApps &&
                 (rule == 2 || (rule == 1 && apps.programs.Count > 0));
+            if (block && !HasStartScreen)
+            {
+                Log.WriteFormatted(ClassName, "No Start screen on this system; Start-screen blocking is not needed.");
+                return 0;
+            }
             try
             {
                 OnHostThread(() =>
@@ -78,6 +83,14 @@ namespace NordeDor.Monitor.ModernUI.exe
                 Log.WriteException(e);
                 return Errors.REMEX_APPMANAGER_STARTMODERNAPPBLK;
             }
+        }
+
+        /// <summary>
+        /// The Start screen and its app visibility service come with Windows 8 (NT 6.2).
+        /// </summary>
+        private static bool HasStartScreen
+        {
+            get { return Environment.OSVersion.Platform == PlatformID.Win32NT && Environment.OSVersion.Version >= new Version(6, 2); }
         }
 
         private static void OnHostThread(MethodInvoker action)
