@@ -25,7 +25,6 @@ namespace NordeDor.Monitor
         public const int REMOTEEX_REPEATLIMIT = 10000;
         public const int REMOTEEX_REPEATSLEEP = 500;
 
-        private const string IPC_CLIENT_CHANNEL = "ipc client";
         private static readonly object channelLock = new object();
 
         public string ClassName = "AppManagerAbstract";
@@ -87,7 +86,7 @@ namespace NordeDor.Monitor
             {
                 lock (channelLock)
                 {
-                    if (ChannelServices.GetChannel(IPC_CLIENT_CHANNEL) == null)
+                    if (!Array.Exists(ChannelServices.RegisteredChannels, c => c is IpcClientChannel || c is IpcChannel))
                         ChannelServices.RegisterChannel(new IpcClientChannel(), false);
                 }
             }

@@ -97,7 +97,6 @@ namespace NordeDor.Monitor.Controls
             this.Controls.Add(this.txtMessage);
             this.Name = "MonitorChatWindow";
             this.Load += new System.EventHandler(this.MonitorChatWindow_Load);
-            this.SizeChanged += new System.EventHandler(this.NordeDorChatWindow2_SizeChanged);
             this.pnlOptions.ResumeLayout(false);
             this.ResumeLayout(false);
             this.PerformLayout();

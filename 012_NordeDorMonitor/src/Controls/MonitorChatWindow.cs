@@ -95,6 +95,7 @@ namespace NordeDor.Monitor.Controls
             this.chatWindow.MinimumSize = new Size(0, 0);
             this.Controls.Add(this.chatWindow);
             this.VisibleChanged += new EventHandler(this.MonitorChatWindow_VisibleChanged);
+            this.SizeChanged += new EventHandler(this.NordeDorChatWindow2_SizeChanged);
             this._LastChatType = (int)ChatType.None;
         }
 

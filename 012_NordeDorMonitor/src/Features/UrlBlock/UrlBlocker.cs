@@ -618,6 +618,8 @@ namespace NordeDor.Monitor.Features.UrlBlock
         public void Block(List<string> urls)
         {
             activate();
+            // A block list lets every other url through: only a blacklist match blocks.
+            Blocking = false;
             Whitelist.Clear();
             WhiteRexlist.Clear();
             // The caller's list is stored itself, not a copy.

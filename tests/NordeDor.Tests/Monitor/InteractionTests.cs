@@ -1,0 +1,105 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Threading;
+using NordeDor.ElviLio.Commands;
+using NordeDor.ElviLio.Monitor;
+using NordeDor.Monitor;
+using Xunit;
+
+namespace NordeDor.Tests.Monitor
+{
+    /// <summary>
+    /// The service (InteractionAppManager) and dkInteraction's side (frmMonitorInteraction serving
+    /// InteractionServer at ipc://DySessInteractionApp/IDySvcInteractionApi.rem) in two AppDomains.
+    /// </summary>
+    public class InteractionFixture
+    {
+        public readonly StudentSide Student = StudentSide.StartIn("dkInteraction", false);
+        public readonly InteractionAppManager Service = new InteractionAppManager(Path.GetTempPath(), new LogService(), true, true);
+    }
+
+    public class InteractionTests : IClassFixture<InteractionFixture>
+    {
+        private readonly InteractionFixture fx;
+
+        public InteractionTests(InteractionFixture fx)
+        {
+            this.fx = fx;
+        }
+
+        [Fact]
+        public void FileRequest_StudentSubmitsFiles_FilesSubmittedCarriesThem()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "h012-files-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            string essay = Path.Combine(dir, "essay.txt"), notes = Path.Combine(dir, "notes.txt");
+            File.WriteAllText(essay, "my essay");
+            File.WriteAllText(notes, "my notes");
+
+            MonitorEventFileGroup received = null;
+            ManualResetEvent submitted = new ManualResetEvent(false);
+            InteractionAppManager.FilesSubmittedHandler handler = (MonitorEventFileGroup files, out int rc) =>
+            {
+                received = files;
+                rc = 0;
+                submitted.Set();
+            };
+            fx.Service.FilesSubmitted += handler;
+            try
+            {
+                MonitorFileTransfer request = new MonitorFileTransfer("Ms Teacher", "Biology", "Send your essay", 100000);
+                fx.Service.handleFileTransferState(new MonitorEventWksState { oFileTransfer = request });
+
+                Assert.Equal("Send your essay", fx.Student.SubmitFileRequest(new[] { essay, notes }));
+                Assert.True(submitted.WaitOne(20000));
+                Assert.Equal(request.UniqueID, received.RequestID);
+                Assert.False(received.UserCanceledRequest);
+                List<string> names = received.Files.ConvertAll(f => f.FileName);
+                names.Sort();
+                Assert.Equal(new[] { "essay.txt", "notes.txt" }, names);
+                Assert.Equal(16, received.TotalLength);
+            }
+            finally
+            {
+                fx.Service.FilesSubmitted -= handler;
+                Directory.Delete(dir, true);
+            }
+        }
+
+        [Fact]
+        public void Chat_TeacherMessageShown_StudentAnswerReachesService()
+        {
+            List<MonitorChat> fromStudent = null;
+            ManualResetEvent answered = new ManualResetEvent(false);
+            InteractionAppManager.ChatMessagesSubmittedHandler handler = messages =>
+            {
+                fromStudent = messages;
+                answered.Set();
+            };
+            fx.Service.messagesSubmitted += handler;
+            try
+            {
+                // Chat state 1: the student may write to everybody.
+                MonitorEventWksState state = new MonitorEventWksState { chatState = 1, sDuserId = "stud", sFName = "Dent, Stu" };
+                MonitorChatData data = new MonitorChatData { userName = "stud", userFullName = "Dent, Stu", chatState = 1, gnodeid = Guid.NewGuid() };
+                Assert.Equal(0, fx.Service.HandleChatState(state, data));
+                fx.Service.HandleChatMessage(new MonitorChat("teach", "", "Teacher", "", "", "", "Open chapter 3", "", true, SCode.All));
+
+                Assert.Contains("Open chapter 3", fx.Student.ChatMessages(2));
+                fx.Student.SendChat("Done with chapter 3");
+
+                Assert.True(answered.WaitOne(20000));
+                MonitorChat answer = fromStudent[0];
+                Assert.Equal("Done with chapter 3", answer.ChatMessage);
+                Assert.Equal("stud", answer.SenderName);
+                Assert.Equal(SCode.All, answer.SendCode);
+            }
+            finally
+            {
+                fx.Service.messagesSubmitted -= handler;
+                fx.Service.SetMessageTimer(false);
+            }
+        }
+    }
+}
