@@ -618,6 +618,8 @@ namespace NordeDor.Monitor.Features.UrlBlock
         public void Block(List<string> urls)
         {
             activate();
+            // A block list lets every other url through: only a blacklist match blocks.
+            Blocking = false;
             Whitelist.Clear();
             WhiteRexlist.Clear();
             // The caller's list is stored itself, not a copy.
@@ -704,7 +706,7 @@ namespace NordeDor.Monitor.Features.UrlBlock
         public bool isEquivalent(string browser_url, string blocking_url)
         {
             var rUri =
-                @"^((http[s]?|ftp):\/\/)?\/?([^\/\.]+\.)*?([^\/\.]+\.[^:\/\s\.]{2,3}(\.[^:\/\s\.]‌​{2,3})?)(:\d+)?($|\/)([^#?\s]+)?(.*?)?(#[\w\-]+)?$";
+                @"^((http[s]?|ftp):\/\/)?\/?([^\/\.]+\.)*?([^\/\.]+\.[^:\/\s\.]{2,3}(\.[^:\/\s\.]{2,3})?)(:\d+)?($|\/)([^#?\s]+)?(.*?)?(#[\w\-]+)?$";
 
             var mResult1 = Regex.Match(browser_url, rUri);
             var mResult2 = Regex.Match(blocking_url, rUri);
