@@ -335,7 +335,7 @@ Partial Public Class frmDocument
 
 #Region "Sizing"
 
-    Private Sub frmDocument_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub frmDocument_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
         ' Layout is suspended so the container and scroll bars are not laid out between steps.
         Me.SuspendLayout()
         Me.ResizeAndRepositionInboxes()

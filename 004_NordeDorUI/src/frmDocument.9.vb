@@ -187,7 +187,7 @@ Partial Public Class frmDocument
     ''' <summary>
     ''' Sends a chat message written locally. It does nothing unless signed on and in a session.
     ''' </summary>
-    Private Sub NewChatMessage(ByVal cObject As Chat)
+    Private Sub NewChatMessage(ByVal cObject As Chat) Handles ChatControl.NewChatMessage
 
         'NEW SESSION METHODS FOR CHAT OBJECT
         If ServerCon.SignedOn AndAlso ServerCon.InSession Then
@@ -291,7 +291,7 @@ Partial Public Class frmDocument
 
     End Sub
 
-    Private Sub ChatTypeChange(ByVal ctObject As ChatTypeUpdate)
+    Private Sub ChatTypeChange(ByVal ctObject As ChatTypeUpdate) Handles ChatControl.ChangeChatType
 
         If ServerCon.SignedOn AndAlso ServerCon.InSession AndAlso Inboxes.dScroll.InSession Then
             ' And does not short-circuit, so NotificationStateChangeHelper runs even when no toast

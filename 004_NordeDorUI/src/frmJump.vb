@@ -249,7 +249,7 @@ Partial Public Class frmJump
         btnViewAnswer.PerformClick()
     End Sub
 
-    Private Sub partAnswerLv_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub partAnswerLv_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles partAnswerLv.MouseLeave
         ToolTip1.Hide(Me)
         lastIndexMousedOver = -1
     End Sub
@@ -258,7 +258,7 @@ Partial Public Class frmJump
     ''' A value of -1 means no row currently has a tooltip shown.
     ''' </summary>
     Private lastIndexMousedOver As Integer = -1
-    Private Sub partAnswerLv_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub partAnswerLv_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles partAnswerLv.MouseMove
         Dim showTooltip As Boolean = True
 
         Try

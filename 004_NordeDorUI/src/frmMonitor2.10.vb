@@ -100,7 +100,7 @@ Partial Public Class frmMonitor2
 
 #Region "Chat"
 
-    Private Sub ChatTypeChanged(ctu As ChatTypeUpdate)
+    Private Sub ChatTypeChanged(ctu As ChatTypeUpdate) Handles ChatControl.ChangeChatType
         ' Reset on every type change so only a decline in this call affects the next message.
         bDualChatHandled = False
         'see if a classcast window is running
@@ -185,7 +185,7 @@ Partial Public Class frmMonitor2
         lastChatState = nChatState
     End Sub
 
-    Private Sub NewChatMessage(message As Chat)
+    Private Sub NewChatMessage(message As Chat) Handles ChatControl.NewChatMessage
 
 
         'Below if checks to see that there isn't already a chat happening. With the new AIO classcast and chat. There shouldn't
@@ -239,7 +239,7 @@ Partial Public Class frmMonitor2
         _MCR2.SendMessage(msgData)
     End Sub
 
-    Private Sub Chat_RequestParticipantList()
+    Private Sub Chat_RequestParticipantList() Handles ChatControl.RequestParticipantList
         Try
             Dim DS As New DataSet
             Dim dt As New DataTable
@@ -332,7 +332,7 @@ Partial Public Class frmMonitor2
         mdiNORDEDOR.Instance.ExpandableNordeDorControls1.chatReceived(ChatType.MONITOR)
     End Sub
 
-    Private Sub MonitorChatsSaved()
+    Private Sub MonitorChatsSaved() Handles ChatControl.MonitorChatsSaved
         ' The key "sbpSave" must match the status bar item's name.
         mdiNORDEDOR.Instance.barStatus.GetItem("sbpSave").Text = ResourcesLocale.MonitorChatSaved
 

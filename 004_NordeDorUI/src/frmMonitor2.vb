@@ -68,7 +68,7 @@ Partial Public Class frmMonitor2
     Private Const TIME_INTERVAL_AUTOREFRESH As Double = 60000.0
     Private lastChatState As Integer
     Public AllowExtraSetWindow As Boolean
-    Public FeatureManager As MonitorFeatureManager
+    Public FeatureManager As New MonitorFeatureManager
     Private LastAttentionFlag As Integer
     Private LastBrowseFlag As Integer
     Private LastAppPlan As String
@@ -147,7 +147,7 @@ Partial Public Class frmMonitor2
     Private b_OutdatedFeatureWarning As Boolean
     Public Event AsyncReturn As AsyncReturnDelegate
     Public AsyncThread As Thread
-    Private AsyncQueue As Queue(Of AsyncCallObj)
+    Private AsyncQueue As New Queue(Of AsyncCallObj)
     Private KillAsync As Boolean
     Private bDualChatHandled As Boolean
 

@@ -477,7 +477,7 @@ Partial Public Class frmPrint
         End Try
     End Sub
 
-    Private Sub frmPrint_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmPrint_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim localPrinters As PrinterSettings.StringCollection = Nothing
         m_Instance = Me
         NordeDorDoc = CType(mdiNORDEDOR.Instance.ActiveMdiChild, frmDocument)
@@ -553,7 +553,7 @@ Partial Public Class frmPrint
         AddHandler mdiNORDEDOR.Instance.WindowsNeedClosing, AddressOf closewindow
     End Sub
 
-    Private Sub frmPrint_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub frmPrint_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         RemoveHandler mdiNORDEDOR.Instance.WindowsNeedClosing, AddressOf closewindow
 
         If PrintDoc IsNot Nothing Then

@@ -610,7 +610,7 @@ Public Class frmReplay2
         End If
     End Sub
 
-    Private Sub frmReplay_Closing(ByVal sender As Object, ByVal e As CancelEventArgs)
+    Private Sub frmReplay_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles MyBase.Closing
 
         ReplayClock.Stop()
         Me.Owner = Nothing
@@ -677,7 +677,7 @@ Public Class frmReplay2
         End If
     End Sub
 
-    Private Sub frmReplay_Closed(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub frmReplay_Closed(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Closed
         If Not mdiNORDEDOR.Instance.isProjectorMode Or Not frmProjectorMode.bPrimary Then
             _LastLoc = Me.Location
         Else

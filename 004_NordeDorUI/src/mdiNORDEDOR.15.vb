@@ -234,25 +234,25 @@ Partial Public Class mdiNORDEDOR
         End If
     End Sub
 
-    Private Sub WksStatusWindow_OpenURL_Click()
+    Private Sub WksStatusWindow_OpenURL_Click() Handles WksStatusWindow.OpenURL_Click
         If frmMonitor2.Instance IsNot Nothing Then
             CType(frmMonitor2.Instance, frmMonitor2).ExecuteCommand("WksList_mnuOpenURL_Click", Nothing)
         End If
     End Sub
 
-    Private Sub WksStatusWindow_OpenApplications_Click()
+    Private Sub WksStatusWindow_OpenApplications_Click() Handles WksStatusWindow.OpenApplications_Click
         If frmMonitor2.Instance IsNot Nothing Then
             CType(frmMonitor2.Instance, frmMonitor2).ExecuteCommand("WksList_mnuOpenApplications_Click", Nothing)
         End If
     End Sub
 
-    Private Sub WksStatusWindow_CloseApplications_Click()
+    Private Sub WksStatusWindow_CloseApplications_Click() Handles WksStatusWindow.CloseApplications_Click
         If frmMonitor2.Instance IsNot Nothing Then
             CType(frmMonitor2.Instance, frmMonitor2).ExecuteCommand("WksList_mnuCloseApplications_CLick", Nothing)
         End If
     End Sub
 
-    Private Sub WksStatusWindow_ShutdownWks_Click()
+    Private Sub WksStatusWindow_ShutdownWks_Click() Handles WksStatusWindow.ShutDownWks_Click
         If frmMonitor2.Instance IsNot Nothing Then
             CType(frmMonitor2.Instance, frmMonitor2).ExecuteCommand("WksList_mnuShutdown_Click", Nothing)
         End If

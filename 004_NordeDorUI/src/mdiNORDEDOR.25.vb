@@ -102,27 +102,27 @@ Partial Public Class mdiNORDEDOR
         End If
     End Sub
 
-    Private Sub rpHome_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub rpHome_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles rpHome.Resize
         RelayoutHome()
     End Sub
 
-    Private Sub rpAuthoring2_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub rpAuthoring2_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles rpAuthoring2.Resize
         RelayoutAuthoring()
     End Sub
 
-    Private Sub rpView_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub rpView_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles rpView.Resize
         RelayoutView()
     End Sub
 
-    Private Sub rpTextEditing_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub rpTextEditing_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles rpTextEditing.Resize
         RelayoutTextEditing()
     End Sub
 
-    Private Sub rpAuthoring1_Resize(sender As Object, e As EventArgs)
+    Private Sub rpAuthoring1_Resize(sender As Object, e As EventArgs) Handles rpAuthoring1.Resize
         RelayoutInsert()
     End Sub
 
-    Private Sub rpMonitor_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub rpMonitor_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles rpMonitor.Resize
         RelayoutMonitor()
     End Sub
 
@@ -153,7 +153,7 @@ Partial Public Class mdiNORDEDOR
         SetParticipantControlChecked()
     End Sub
 
-    Private Sub rpVision2_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub rpVision2_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles rpVision2.Resize
         RelayoutSession()
     End Sub
 
