@@ -7,6 +7,7 @@ runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.conso
 export MONO_IOMAP=all
 status=0
 for t in tests/*/bin/Debug/NordeDor*.Tests.dll; do
-  xvfb-run -a mono "$runner" "$t" -noshadow -parallel none || status=1
+  # a hung GUI test (a dialog nobody closes) must not hold CI past its limit
+  timeout 1800 xvfb-run -a mono "$runner" "$t" -noshadow -parallel none || status=1
 done
 exit $status
