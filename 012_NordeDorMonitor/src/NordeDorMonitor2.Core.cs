@@ -70,7 +70,8 @@ namespace NordeDor.Monitor
                 interaction = new InteractionAppManager(true);
                 interaction.FilesSubmitted += interaction_FilesSubmitted;
                 interaction.messagesSubmitted += interaction_messagesSubmitted;
-                modernUI = new ModernUIAppManager(true, new UserAppManager());
+                // The IPC client channel is this process's one, registered by InteractionAppManager.
+                modernUI = new ModernUIAppManager(false, new UserAppManager());
                 mcr = new MCRClass(Guid.Empty, (int)MonitorType.SET_IT, null);
                 mcr.MonitorEvent += mcr_MonitorEvent;
                 mcr.FileRequestRetryEvent += mcr_FileRequestRetryEvent;
