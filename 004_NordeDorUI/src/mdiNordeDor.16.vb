@@ -110,7 +110,7 @@ Partial Public Class mdiNORDEDOR
                 End If
 
                 Select Case p.MyType
-                    Case NordeDorType.WbObject, NordeDorType.WPObject, NordeDorType.WbObjectEXT, NordeDorType.WbObjectMT, NordeDorType.WbObjectEXTMT, NordeDorType.MultipleChoice, NordeDorType.KeyboardNav, NordeDorType.DistancePlot, NordeDorType.Line, NordeDorType.Circle, NordeDorType.AnswerChoice, NordeDorType.ArrowPlot, NordeDorType.RichTextBox, NordeDorType.TableText
+                    Case NordeDorType.WbObject, NordeDorType.WPObject, NordeDorType.WbObjectEXT, NordeDorType.WbObjectMT, NordeDorType.WbObjectEXTMT, NordeDorType.MultipleChoice, NordeDorType.KeyboardNav, NordeDorType.DistancePlot, NordeDorType.Line, NordeDorType.Circle, NordeDorType.AnswerChoice, NordeDorType.ArrowPlot, NordeDorType.RichTextBox, NordeDorType.TableText, NordeDorType.Pen, NordeDorType.Rectangle, NordeDorType.Link, NordeDorType.DelObj, NordeDorType.ClrObj, NordeDorType.EmbeddedPoll
                         Try
                             If p.MyType = NordeDorType.RichTextBox Then
                                 Dim RT As RichText = CType(p, RichText)
@@ -1059,7 +1059,7 @@ Partial Public Class mdiNORDEDOR
                                         AddHandler cbStatus.Click, AddressOf cbStatus_Click
                                         ' A status update with no status is sent. Empty name parts
                                         ' are sent as "None".
-                                        Dim cmd As StatusUpdate = New StatusUpdate(ServerCon.User.strUserID, ServerCon.User.gNodeID, Nothing, IIf(ServerCon.User.strLastName.Equals(String.Empty), "None", ServerCon.User.strLastName), IIf(ServerCon.User.strFirstName.Equals(String.Empty), "None", ServerCon.User.strFirstName))
+                                        Dim cmd As StatusUpdate = New StatusUpdate(ServerCon.User.strUserID, ServerCon.User.gNodeID, CType(Nothing, StatusObject), IIf(ServerCon.User.strLastName.Equals(String.Empty), "None", ServerCon.User.strLastName), IIf(ServerCon.User.strFirstName.Equals(String.Empty), "None", ServerCon.User.strFirstName))
                                         ServerCon.SessionDoc.transmitCmd(cmd)
                                     End If
                                 End If
