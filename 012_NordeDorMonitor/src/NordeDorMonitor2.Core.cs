@@ -50,6 +50,10 @@ namespace NordeDor.Monitor
         private Guid instructor = Guid.Empty;
         private bool monitored;
         private bool stopping;
+        /// <summary>
+        /// Whether this agent started ProgramBlocker (its WMI watcher is built only when needed).
+        /// </summary>
+        private bool programBlocking;
 
         public NordeDorMonitor2(StopServiceHandler stop, FatalExceptionHandler onFatalException)
         {
@@ -94,7 +98,7 @@ namespace NordeDor.Monitor
             AppDomain.CurrentDomain.UnhandledException -= CurrentDomain_UnhandledException;
             if (mcr != null)
                 mcr.ServiceShutDown();
-            if (ProgramBlocker.isWorking)
+            if (programBlocking)
                 ProgramBlocker.Stop();
             if (interaction != null)
             {
@@ -266,14 +270,18 @@ namespace NordeDor.Monitor
             {
                 if (state.nAppsRule != 0)
                 {
-                    if (ProgramBlocker.isWorking)
+                    if (programBlocking)
                         ProgramBlocker.update(state.oAppsList, state.nAppsRule, state.gAppsList, state.bUseAdvGameDetection);
                     else
+                    {
                         ProgramBlocker.Start(state.oAppsList, state.nAppsRule, state.gAppsList, state.bUseAdvGameDetection);
+                        programBlocking = true;
+                    }
                 }
-                else if (ProgramBlocker.isWorking)
+                else if (programBlocking)
                 {
                     ProgramBlocker.Stop();
+                    programBlocking = false;
                 }
             }
             catch (Exception e)
