@@ -375,6 +375,12 @@ namespace NordeDor.Interop
         public static int GetActiveSessionUserInfo(ref string sDomain, ref string sUser)
         {
             const int ERROR_NO_SUCH_LOGON_SESSION = 1312;
+            if (Environment.OSVersion.Platform != PlatformID.Win32NT)
+            {
+                sUser = Environment.UserName;
+                sDomain = Environment.UserDomainName;
+                return string.IsNullOrEmpty(sUser) ? ERROR_NO_SUCH_LOGON_SESSION : 0;
+            }
             uint sessionId = WTSGetActiveConsoleSessionId();
             if (sessionId == 0xFFFFFFFF)
                 return ERROR_NO_SUCH_LOGON_SESSION;
