@@ -204,12 +204,18 @@ namespace NordeDor.Common
         public int LogRetentionDays { get; set; }
         #endregion
 
-        #region Service addresses: LogServiceUrl (diagnostics SOAP log service), AppCatalogUrl (cloud app catalogue)
+        #region Service addresses: LogServiceUrl (diagnostics SOAP log service), AppCatalogUrl (cloud app catalogue), UpdateLocation (updates)
         [XmlAttribute("LOGSERVICE")]
         public string LogServiceUrl { get; set; }
 
         [XmlAttribute("APPCATALOG")]
         public string AppCatalogUrl { get; set; }
+
+        /// <summary>
+        /// Where the monitor service's updater looks for updates; empty keeps the updater's own address.
+        /// </summary>
+        [XmlAttribute("UPDATELOCATION")]
+        public string UpdateLocation { get; set; }
         #endregion
 
         #region Other values: AudioCacheSize, CommLocked, CommTampered

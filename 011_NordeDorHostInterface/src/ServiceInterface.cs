@@ -111,13 +111,13 @@ namespace NordeDor.Host.Interface
             // the caller of StartUpdater never waits on it.
             Thread th = new Thread(new ThreadStart(delegate()
             {
-                NordeDorSettings.Load();
+                NordeDorSettings settings = NordeDorSettings.Load();
                 IErrorReporter errRep = new ErrorReporter(new LogService());
                 DeploymentGroupProvider dgp = new DeploymentGroupProvider(null, null, null);
                 DeploymentGroup dg = dgp.Get();
 
                 // Start upgrader process
-                myUpdater = new MonitorUpdater(String.Empty, dg.Secret.ToString(), errRep, null);
+                myUpdater = new MonitorUpdater(settings.UpdateLocation, dg.Secret.ToString(), errRep, null);
                 myUpdater.Start();
             }));
             th.Start();
