@@ -47,6 +47,11 @@ namespace NordeDor.Monitor
         /// The state last handed to the features.
         /// </summary>
         private MonitorEventWksState applied = ClearedState();
+        /// <summary>
+        /// Held while a state is read and applied: the attach and the message loop both do it,
+        /// and the state read last must be the one applied last.
+        /// </summary>
+        private readonly object stateLock = new object();
         private Guid instructor = Guid.Empty;
         private bool monitored;
         private bool stopping;
@@ -156,7 +161,8 @@ namespace NordeDor.Monitor
                     case (int)MonitorEventType.WKS_DETACH_USER:
                         SetMonitored(false);
                         if (!stopping)
-                            ApplyState(ClearedState());
+                            lock (stateLock)
+                                ApplyState(ClearedState());
                         break;
                     case (int)MonitorEventType.MESSAGE_FROM_SERVER:
                         HandleMessage((MCRMessageData)o.data);
@@ -245,16 +251,19 @@ namespace NordeDor.Monitor
         /// </summary>
         private void UpdateState()
         {
-            MonitorEventWksState state = new MonitorEventWksState();
-            int nRetCode = mcr.MCRGetServerState(ref state);
-            if (nRetCode != 0)
+            lock (stateLock)
             {
-                Log.WriteError(nRetCode, "NordeDorMonitor2: could not read the workstation state.");
-                return;
+                MonitorEventWksState state = new MonitorEventWksState();
+                int nRetCode = mcr.MCRGetServerState(ref state);
+                if (nRetCode != 0)
+                {
+                    Log.WriteError(nRetCode, "NordeDorMonitor2: could not read the workstation state.");
+                    return;
+                }
+                state.sDuserId = mcr.DUSERID;
+                state.sFName = mcr.FULLNAME;
+                ApplyState(state);
             }
-            state.sDuserId = mcr.DUSERID;
-            state.sFName = mcr.FULLNAME;
-            ApplyState(state);
         }
 
         private void ApplyState(MonitorEventWksState state)
