@@ -101,6 +101,13 @@ Public Class frmSendDiagnosticInfo
         lblStatus.Visible = True
         btnSend.Enabled = False
 
+        ' The worker reads these for its report, so they are set before it starts.
+        FullName = txtName.Text
+        username = txtUsername.Text
+        Inst = txtInstitution.Text
+        email = txtEmail.Text
+        notes = txtNotes.Text
+
         ' Thread.Start takes a single Object, so both dates go in one array, start first, and
         ' SendLogData casts it back.
         Dim param As Object = New Date() {dtpStartDate.Value, dtpEndDate.Value}
@@ -108,12 +115,6 @@ Public Class frmSendDiagnosticInfo
         SendThread.Name = "Log File Transmission Thread"
         SendThread.Priority = System.Threading.ThreadPriority.BelowNormal
         SendThread.Start(param)
-
-        FullName = txtName.Text
-        username = txtUsername.Text
-        Inst = txtInstitution.Text
-        email = txtEmail.Text
-        notes = txtNotes.Text
 
     End Sub
 
