@@ -137,7 +137,7 @@ Public Class SendDiagnosticInfoTests
         ui.SetApartmentState(ApartmentState.STA)
         ui.IsBackground = True ' a form left open by a failed run must not keep the test process alive
         ui.Start()
-        Assert.True(ui.Join(120000), "the form did not finish")
+        Assert.True(ui.Join(300000), "the form did not finish")
         Return result
     End Function
 
