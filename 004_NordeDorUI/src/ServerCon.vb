@@ -254,13 +254,15 @@ Public Class ServerCon
                     End If
                 Next
                 ' Group membership and lists are reset, and the status window returns to its
-                ' non-group menus.
+                ' non-group menus; the participant list and OnTask panes leave the main window.
                 inGroup = False
                 groupList = New List(Of List(Of String))
                 If Not mdiNORDEDOR.Instance.StatusWindow Is Nothing Then
                     mdiNORDEDOR.Instance.StatusWindow.inPartControl = 0
                     mdiNORDEDOR.Instance.setStatusWindowGroupPartMenus(1)
                 End If
+                mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ParticipantList = Nothing
+                mdiNORDEDOR.Instance.ExpandableNordeDorControls1.OnTask = Nothing
             End If
             mdiNORDEDOR.Instance.SetMenusAndToolbarState()
 

@@ -319,7 +319,8 @@ Partial Public Class SessionHandlers
     ''' Ends this client's session: the moderator stops it for everyone (after switching follow-me
     ''' off), a participant leaves it. Recording, the demonstration and OnTask reporting stop, the
     ''' session windows close and the notebook keeps its pages without the session mark. With no
-    ''' session of its own and a class given, the class's session is stopped on the server.
+    ''' session of its own and a class given, the class's session is stopped on the server. Either
+    ''' way the open class pages are shown again without the session.
     ''' closingDocument: the session notebook is closing, so its title is left alone.
     ''' </summary>
     Public Shared Sub Session_End(ByVal mClassID As Guid, ByVal closingDocument As Boolean)
@@ -347,9 +348,11 @@ Partial Public Class SessionHandlers
                 ServerCon.SessionX = Nothing
                 main.SetMenusAndToolbarState()
                 main.ExpandableNordeDorControls1.UpdateButtonsAndText()
+                If frmMyNordeDor.Instance IsNot Nothing Then frmMyNordeDor.Instance.EndSessionUpdate(doc.ClassID, doc.Moderator)
             ElseIf Not mClassID.Equals(Guid.Empty) Then
                 Dim ret As Integer = NewSession(mClassID).Stop()
                 If ret <> 0 Then ErrorHandling(ret)
+                If frmMyNordeDor.Instance IsNot Nothing Then frmMyNordeDor.Instance.EndSessionUpdate(mClassID, True)
             End If
         Catch ex As Exception
             Log.WriteException(ex)
@@ -362,7 +365,8 @@ Partial Public Class SessionHandlers
 
     ''' <summary>
     ''' Hands the session's items, errors and answers to the main window, builds the session
-    ''' notebook and starts (or joins) the session loop.
+    ''' notebook and starts (or joins) the session loop. A moderator's participant list and OnTask
+    ''' panes join the main window; they leave it when the session ends (ServerCon.InSession).
     ''' </summary>
     Private Shared Function OpenSession(ByVal session As SessionClass, ByVal mClassName As String, ByVal mClassID As Guid, ByVal mUserType As CUserType, ByVal isSession As Boolean, ByVal join As Boolean) As Boolean
         Dim main As mdiNORDEDOR = CType(mdiNORDEDOR.Instance, mdiNORDEDOR)
@@ -374,6 +378,10 @@ Partial Public Class SessionHandlers
             BuildDocument(mClassName, mClassID, mUserType, isSession)
             Dim ret As Integer = If(join, session.Join(), session.Start())
             If ret = 0 Then
+                If mUserType = CUserType.MODERATOR Then
+                    main.ExpandableNordeDorControls1.ParticipantList = main.StatusWindow
+                    main.ExpandableNordeDorControls1.OnTask = main.OnTaskWindow
+                End If
                 main.SetMenusAndToolbarState()
                 main.ExpandableNordeDorControls1.UpdateButtonsAndText()
                 Return True
