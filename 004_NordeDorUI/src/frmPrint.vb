@@ -534,6 +534,10 @@ Partial Public Class frmPrint
             PrintDoc.PrinterSettings.PrinterName = CStr(cbPrinters.SelectedItem)
             box = New NordeDor.ElviLio.Controls.PrintBox(NordeDorDoc.Inboxes.ShowUserIDs, 100)
             AddHandler PrintDoc.PrintPage, AddressOf Print_Page
+            pageNoFont = New Font("Microsoft Sans Serif", 8)
+            uNameFont = New Font("Microsoft Sans Serif", 10, FontStyle.Bold)
+            footNoteFont = New Font("Microsoft Sans Serif", 10)
+            identifierFont = New Font("Microsoft Sans Serif", 8)
             If ServerCon.SignedOn Then
                 txtUsername.Text = ServerCon.User.strUserID
             Else
