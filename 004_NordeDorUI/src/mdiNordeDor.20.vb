@@ -58,6 +58,9 @@ Partial Public Class mdiNORDEDOR
             Next
 
             If frmExitFullScreen.Instance Is Nothing Then
+                Dim exitFullScreen As New frmExitFullScreen
+                exitFullScreen.Owner = Me
+                exitFullScreen.Show()
             End If
 
             ' Set size and location of full screen mode
