@@ -119,7 +119,7 @@ Partial Public Class frmDocument
         Return Decimal.Add(Decimal.Truncate(valIn / (onePanel + 1)), 1)
     End Function
 
-    Public Sub AnimationTimeLine_AnimationSelected(ByVal index As Integer)
+    Public Sub AnimationTimeLine_AnimationSelected(ByVal index As Integer) Handles aniTimeline.AnimationSelected
         If Inboxes.PreviewAnimations Then
             Inboxes.PreviewAnimations = False
         End If

@@ -34,6 +34,8 @@ Partial Public Class frmDocument
         AddHandler Inboxes.InboxBackgroundChanged, AddressOf Inboxes_BackgroundChanged
         AddHandler Inboxes.RequestInboxDeletePanel, AddressOf Inboxes_RequestDeletePanel
         AddHandler Inboxes.editLabel, AddressOf Inboxes_editLabel
+        AddHandler Inboxes.AnimationListChanged, AddressOf UpdateAnimationTimeline
+        AddHandler Inboxes.EditPollRequested, AddressOf InboxEmbeddedPoll_Edit
         AddHandler WPFInbox.PenInversionChanged, AddressOf Inboxes_PenInversionChanged
 
         AddHandler d_VerticalScroll.NavFirst, AddressOf d_VerticalScroll_NavFirst
@@ -78,6 +80,8 @@ Partial Public Class frmDocument
             RemoveHandler Inboxes.InboxBackgroundChanged, AddressOf Inboxes_BackgroundChanged
             RemoveHandler Inboxes.RequestInboxDeletePanel, AddressOf Inboxes_RequestDeletePanel
             RemoveHandler Inboxes.editLabel, AddressOf Inboxes_editLabel
+            RemoveHandler Inboxes.AnimationListChanged, AddressOf UpdateAnimationTimeline
+            RemoveHandler Inboxes.EditPollRequested, AddressOf InboxEmbeddedPoll_Edit
         End If
         RemoveHandler WPFInbox.PenInversionChanged, AddressOf Inboxes_PenInversionChanged
 
