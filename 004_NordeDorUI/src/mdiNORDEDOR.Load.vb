@@ -16,9 +16,9 @@ Partial Public Class mdiNORDEDOR
         ExpandableNordeDorControls1.PrivateNotes = New NordeDorElementHost With {.Child = StudentMargin}
         ColorButtons = New List(Of DevComponents.DotNetBar.ButtonItem)
         LoadColorButtons()
-        ' The three speed buttons start as the designer draws them: black, blue, red.
-        speedColors = New List(Of String) From {"Black", "Blue", "Red"}
-        speedNumbers = New List(Of Integer) From {0, 0, 0}
+        ' Empty until the stored preferences or the first notebook's setSpeedToolbar fill them.
+        speedColors = New List(Of String)
+        speedNumbers = New List(Of Integer)
         imageCache = New imageCaching()
         statusArray = New List(Of StatusObject)
         qPointer = New Queue(Of Pointer)

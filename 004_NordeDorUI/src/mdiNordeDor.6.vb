@@ -343,7 +343,7 @@ Partial Public Class mdiNORDEDOR
                     Case toolType.SelectionBox : Call SelectSelectionBoxTool()
                     Case toolType.StraightLineTool : Call SelectStraightLineTool()
                     Case toolType.TableTool : Call SelectTableTool()
-                    Case toolType.TextTool : Call SelectRichTextTool()
+                    Case toolType.RichTextTool : Call SelectRichTextTool()
                     ' The palette entry opens the palette instead of selecting a drawing tool.
                     Case toolType.PaletteTool : Call InsertPalette()
                     Case toolType.GPCircleTool : Call SelectGPCircleTool()
