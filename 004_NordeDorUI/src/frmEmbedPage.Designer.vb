@@ -15,6 +15,7 @@ Partial Class frmEmbedPage
     Private Sub InitializeComponent()
         Me.lblURL = New System.Windows.Forms.Label()
         Me.txtURL = New System.Windows.Forms.TextBox()
+        Me.btnBrowse = New System.Windows.Forms.Button()
         Me.lblEmbed = New System.Windows.Forms.Label()
         Me.txtEmbed = New System.Windows.Forms.TextBox()
         Me.lblPosition = New System.Windows.Forms.Label()
@@ -26,8 +27,12 @@ Partial Class frmEmbedPage
         Me.lblURL.Size = New System.Drawing.Size(90, 20)
         Me.lblURL.Text = "Address:"
         Me.txtURL.Location = New System.Drawing.Point(108, 12)
-        Me.txtURL.Size = New System.Drawing.Size(300, 20)
+        Me.txtURL.Size = New System.Drawing.Size(219, 20)
         Me.txtURL.Name = "txtURL"
+        Me.btnBrowse.Location = New System.Drawing.Point(333, 10)
+        Me.btnBrowse.Size = New System.Drawing.Size(75, 23)
+        Me.btnBrowse.Name = "btnBrowse"
+        Me.btnBrowse.Text = "Browse..."
         Me.lblEmbed.Location = New System.Drawing.Point(12, 41)
         Me.lblEmbed.Size = New System.Drawing.Size(90, 20)
         Me.lblEmbed.Text = "Embed code:"
@@ -55,7 +60,7 @@ Partial Class frmEmbedPage
         Me.AcceptButton = Me.btnOK
         Me.CancelButton = Me.btnCancel
         Me.ClientSize = New System.Drawing.Size(420, 197)
-        Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblURL, Me.txtURL, Me.lblEmbed, Me.txtEmbed, Me.lblPosition, Me.cboPosition, Me.btnOK, Me.btnCancel})
+        Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblURL, Me.txtURL, Me.btnBrowse, Me.lblEmbed, Me.txtEmbed, Me.lblPosition, Me.cboPosition, Me.btnOK, Me.btnCancel})
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
@@ -68,6 +73,7 @@ Partial Class frmEmbedPage
 
     Friend WithEvents lblURL As System.Windows.Forms.Label
     Friend WithEvents txtURL As System.Windows.Forms.TextBox
+    Friend WithEvents btnBrowse As System.Windows.Forms.Button
     Friend WithEvents lblEmbed As System.Windows.Forms.Label
     Friend WithEvents txtEmbed As System.Windows.Forms.TextBox
     Friend WithEvents lblPosition As System.Windows.Forms.Label

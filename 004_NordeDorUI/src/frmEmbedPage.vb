@@ -70,6 +70,15 @@ Public Class frmEmbedPage
         DialogResult = DialogResult.OK
     End Sub
 
+    ''' <summary>
+    ''' Finds the page in the browser dialog; the address it closes on with OK becomes URL.
+    ''' </summary>
+    Private Sub btnBrowse_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnBrowse.Click
+        Using find As New frmFindURL()
+            If find.ShowDialog(Me) = DialogResult.OK Then URL = find.URL
+        End Using
+    End Sub
+
     Private Sub frmEmbedPage_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         m_Instance = Me
     End Sub
