@@ -305,7 +305,8 @@ Partial Public Class frmMonitor2
 #Region " Construction "
 
     ''' <summary>
-    ''' The open monitor window, Nothing once it has closed.
+    ''' The open monitor window, Nothing once it has closed or was disposed unopened (a failed
+    ''' VerifyObject).
     ''' </summary>
     Public Shared ReadOnly Property Instance As frmMonitor2
         Get
@@ -358,6 +359,7 @@ Partial Public Class frmMonitor2
     End Sub
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If mInstance Is Me Then mInstance = Nothing
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If
