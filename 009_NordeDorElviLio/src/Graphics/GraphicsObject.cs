@@ -48,6 +48,7 @@ namespace NordeDor.ElviLio.Graphics
         /// The advance-animation step that shows this object, if it has one. Held only in memory.
         /// </summary>
         [XmlIgnore]
+        [field: NonSerialized]
         public AdvanceAnimation Animation { get; set; }
 
         #region Serialized Properties

@@ -1,8 +1,11 @@
 using System;
 using System.Collections.Generic;
+using System.Drawing;
+using System.Drawing.Imaging;
 using System.IO;
 using System.Threading;
 using NordeDor.ElviLio.Commands;
+using NordeDor.ElviLio.Graphics;
 using NordeDor.ElviLio.Monitor;
 using NordeDor.Monitor;
 using Xunit;
@@ -64,6 +67,28 @@ namespace NordeDor.Tests.Monitor
             {
                 fx.Service.FilesSubmitted -= handler;
                 Directory.Delete(dir, true);
+            }
+        }
+
+        [Fact]
+        public void Demonstration_FrameWithPicture_IsShownInTheReceiverWindow()
+        {
+            byte[] picture;
+            using (Bitmap bmp = new Bitmap(40, 30))
+            using (MemoryStream ms = new MemoryStream())
+            {
+                bmp.Save(ms, ImageFormat.Png);
+                picture = ms.ToArray();
+            }
+            try
+            {
+                Assert.Equal(0, fx.Service.HandleDemoModeCommand(new MonitorDemoMode(NordeDor.ElviLio.Monitor.CmdType.Start, 100, 1000, 800, 600, "teach", "teach", 0)));
+                Assert.Equal(0, fx.Service.HandleFrame(new Frame(picture, 10, 10, 0)));
+                Assert.Equal(new Size(40, 30), fx.Student.DemonstrationPicture());
+            }
+            finally
+            {
+                fx.Service.HandleDemoModeCommand(new MonitorDemoMode(NordeDor.ElviLio.Monitor.CmdType.Stop));
             }
         }
 

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Drawing;
 using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
@@ -100,6 +101,17 @@ namespace NordeDor.Tests.Monitor
                 return new string[0];
             return (string[])frmMonitorChat.Instance.Invoke(new Func<string[]>(() =>
                 frmMonitorChat.Instance.ChatControl.ChatMessages.ConvertAll(m => m.ChatMessage).ToArray()));
+        }
+
+        /// <summary>
+        /// The size of the picture the demonstration window shows, once it shows one.
+        /// </summary>
+        public Size DemonstrationPicture()
+        {
+            Func<frmDMReceiverMonitor> window = () => clsDemonstrationModeMonitor.Instance == null ? null : clsDemonstrationModeMonitor.Instance.DMReceiver;
+            if (!WaitFor(() => window() != null && window().theOnePic.Image != null, 20000))
+                return Size.Empty;
+            return (Size)window().Invoke(new Func<Size>(() => window().theOnePic.Image.Size));
         }
 
         /// <summary>
