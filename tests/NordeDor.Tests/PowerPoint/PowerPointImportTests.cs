@@ -56,6 +56,7 @@ namespace NordeDor.Tests.PowerPoint
                 Assert.Equal(2, pages.Count);
                 var pictures = pages.Select(p => p.GetItems().OfType<NbImage>().Single()).ToList();
                 Assert.All(pictures, i => Assert.Equal((int)ObjectUserType.Background, i.theUserType));
+                Assert.All(pictures, i => Assert.True(i.RetCode == 0 && i.IsCached));
                 Assert.Equal("Hello title", pictures[0].slideText);
                 Assert.Equal("Picture caption", pictures[1].slideText);
                 Assert.True(File.Exists(importer.SaveNotebook()));
@@ -74,6 +75,9 @@ namespace NordeDor.Tests.PowerPoint
                 Assert.Equal("Hello title", pages[0].GetItems().OfType<NbRichText>().Single().theCaption);
                 Assert.Contains("Picture caption", pages[1].GetItems().OfType<NbRichText>().Single().RTF);
                 var picture = pages[1].GetItems().OfType<NbImage>().Single();
+                // The text-less picture shape reaches the notebook with its exported picture.
+                Assert.Equal(0, picture.RetCode);
+                Assert.True(picture.IsCached);
                 var animation = pages[1].AnimationList.Single();
                 Assert.Equal(picture.UniqueID, animation.ObjectID);
                 Assert.Equal(AnimationType.ONACTION, animation.AnimationType);

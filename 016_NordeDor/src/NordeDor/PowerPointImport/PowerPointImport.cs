@@ -46,7 +46,8 @@ namespace NordeDor.PowerPointImport
 		private NoteBook m_NoteBook;
 		private Thread m_Thread;
 		private volatile bool m_Cancel;
-		private readonly string m_WorkFolder = Environment.GetEnvironmentVariable("TEMP") + "\\NordeDor";
+		// Joined with Path.Combine: the exported pictures are read back through GDI+, which under Mono maps no backslashes.
+		private readonly string m_WorkFolder = Path.Combine(Environment.GetEnvironmentVariable("TEMP") ?? Path.GetTempPath(), "NordeDor");
 
 		public event PowerPointImportEventHandler ppImportEvent;
 
