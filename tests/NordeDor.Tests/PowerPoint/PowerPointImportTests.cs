@@ -35,7 +35,7 @@ namespace NordeDor.Tests.PowerPoint
             {
                 if (e.EventType != NordeDorPowerPointEventArgs.EventID.STATUSUPDATE) return;
                 status = (string)e.Args[0];
-                if (status == "done" || status == "cancel" || status == "exception") finished.Set();
+                if (status == "done" || status == "cancelled" || status == "exception") finished.Set();
             };
             Assert.Equal(0, importer.InitializeImporter());
             importer.CancelConversion = cancel;
@@ -90,7 +90,7 @@ namespace NordeDor.Tests.PowerPoint
             string status;
             using (var importer = Run(PowerPointImportType.JPG, out status, cancel: true))
             {
-                Assert.Equal("cancel", status);
+                Assert.Equal("cancelled", status);
                 Assert.Null(importer.ImportedNotebook);
             }
         }

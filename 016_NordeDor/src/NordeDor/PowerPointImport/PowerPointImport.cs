@@ -25,7 +25,7 @@ namespace NordeDor.PowerPointImport
 	/// JPG and PNG place a picture of each slide on the background layer; Advanced places the
 	/// slide's text as rich text and every other shape as a picture, and keeps the animations.
 	/// ImportPresentation works on its own thread and reports through ppImportEvent: the slide
-	/// count, each slide number and status text, then "done", "cancel" or "exception".
+	/// count, each slide number and status text, then "done", "cancelled" or "exception".
 	/// </summary>
 	public class PowerPointImport : IDisposable
 	{
@@ -68,7 +68,7 @@ namespace NordeDor.PowerPointImport
 			m_VJustify = vJustify;
 		}
 
-		/// <summary>Set to stop a running import; the importer then reports "cancel".</summary>
+		/// <summary>Set to stop a running import; the importer then reports "cancelled".</summary>
 		public bool CancelConversion
 		{
 			get { return m_Cancel; }
@@ -186,7 +186,7 @@ namespace NordeDor.PowerPointImport
 				{
 					if (m_Cancel)
 					{
-						Raise(NordeDorPowerPointEventArgs.EventID.STATUSUPDATE, "cancel");
+						Raise(NordeDorPowerPointEventArgs.EventID.STATUSUPDATE, "cancelled");
 						return;
 					}
 					Raise(NordeDorPowerPointEventArgs.EventID.STATUSUPDATE, string.Format("{0} {1}/{2}", Resources_rallevel.ExportingSlides, i, count));
