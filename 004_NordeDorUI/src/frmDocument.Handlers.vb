@@ -36,6 +36,7 @@ Partial Public Class frmDocument
         AddHandler Inboxes.editLabel, AddressOf Inboxes_editLabel
         AddHandler Inboxes.AnimationListChanged, AddressOf UpdateAnimationTimeline
         AddHandler Inboxes.EditPollRequested, AddressOf InboxEmbeddedPoll_Edit
+        AddHandler Inboxes.LaunchPollRequested, New WPFInbox.LaunchPollDelegate(AddressOf InboxEmbeddedPoll_Launch)
         AddHandler WPFInbox.PenInversionChanged, AddressOf Inboxes_PenInversionChanged
 
         AddHandler d_VerticalScroll.NavFirst, AddressOf d_VerticalScroll_NavFirst
@@ -82,6 +83,7 @@ Partial Public Class frmDocument
             RemoveHandler Inboxes.editLabel, AddressOf Inboxes_editLabel
             RemoveHandler Inboxes.AnimationListChanged, AddressOf UpdateAnimationTimeline
             RemoveHandler Inboxes.EditPollRequested, AddressOf InboxEmbeddedPoll_Edit
+            RemoveHandler Inboxes.LaunchPollRequested, New WPFInbox.LaunchPollDelegate(AddressOf InboxEmbeddedPoll_Launch)
         End If
         RemoveHandler WPFInbox.PenInversionChanged, AddressOf Inboxes_PenInversionChanged
 

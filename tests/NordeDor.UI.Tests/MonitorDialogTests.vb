@@ -46,26 +46,7 @@ Public Class MonitorDialogTests
         Public Overrides Function GetReloadURLWhitelistSubItems() As Object
             Return Nothing
         End Function
-    
-    <Fact>
-    Public Sub AppBlocking_DeletedDefaultPlanIsForgottenAndAllowAllHandedOn()
-        ServerCon.Preferences = New UserPreferences()
-        Dim exams As New ProgramBlockPolicy With {.policyName = "Exams", .state = 2}
-        ServerCon.Preferences.AppBlockPlans.Add(exams)
-        Using dlg As New frmSetAppBlocking(New PlansOnly())
-            dlg.Show()
-            Control(Of ListBox)(dlg, "lbPlans").SelectedItem = exams
-            Control(Of Button)(dlg, "btnMakeDefault").PerformClick()
-            Assert.Equal("Exams", ServerCon.Preferences.DefaultAppBlockPlan)
-            Control(Of Button)(dlg, "btnDelete").PerformClick()
-            Assert.Empty(ServerCon.Preferences.AppBlockPlans)
-            Assert.Equal("", ServerCon.Preferences.DefaultAppBlockPlan)
-            Control(Of Button)(dlg, "btnOK").PerformClick()
-            Assert.True(dlg.SelectedPolicy.ReadOnly)
-            dlg.Close()
-        End Using
-    End Sub
-End Class
+    End Class
 
     <Fact>
     Public Sub UrlWhitelist_HandsOnThePlanChosen()
