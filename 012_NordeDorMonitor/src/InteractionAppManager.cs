@@ -613,6 +613,55 @@ namespace NordeDor.Monitor
         }
 
         /// <summary>
+        /// Hands the files the teacher sent, fetched into folder, to the interaction application,
+        /// which puts them in place and tells the student. Failures are only logged.
+        /// </summary>
+        public void ReceiveFiles(MonitorEventFileGroup filegroup, string folder)
+        {
+            RemotingServerObjAbstract _remev = null;
+
+            try
+            {
+                if (!PrepForLaunch(ref _remev))
+                {
+                    Log.WriteFormatted(ClassName, "ReceiveFiles - Prepare for launch failed, exiting.");
+                    return;
+                }
+                (_remev as InteractionServer).ReceiveFiles(filegroup, folder);
+            }
+            catch (Exception e)
+            {
+                Log.WriteFormatted(ClassName, "ReceiveFiles - An exception occurred while attempting to hand over the received files.");
+                Log.WriteException(e);
+            }
+        }
+
+        /// <summary>
+        /// Shows the poll to the student (an empty one takes the open poll down) and waits for the
+        /// chosen short answer; null when none was chosen or the call failed.
+        /// </summary>
+        public string GetPollAnswer(MonitorPoll poll)
+        {
+            RemotingServerObjAbstract _remev = null;
+
+            try
+            {
+                if (!PrepForLaunch(ref _remev))
+                {
+                    Log.WriteFormatted(ClassName, "GetPollAnswer - Prepare for launch failed, exiting.");
+                    return null;
+                }
+                return (_remev as InteractionServer).GetPollAnswer(poll);
+            }
+            catch (Exception e)
+            {
+                Log.WriteFormatted(ClassName, "GetPollAnswer - An exception occurred while attempting to show the poll.");
+                Log.WriteException(e);
+                return null;
+            }
+        }
+
+        /// <summary>
         /// Only a RemotingException is retried. A launch failure, a wrong proxy type or a nonzero
         /// remote result breaks out at once with that code.
         /// </summary>

@@ -1,10 +1,12 @@
 using System;
+using System.IO;
 using System.Windows.Forms;
 using NordeDor.Common;
 using System.Collections.Generic;
 using NordeDor.ElviLio.Monitor;
 using NordeDor.ElviLio.Graphics;
 using NordeDor.Monitor.ModernUI.exe;
+using NordeDor.ModernUITools;
 
 namespace NordeDor.Monitor
 {
@@ -261,6 +263,52 @@ namespace NordeDor.Monitor
                 Log.WriteException(e);
             }
             return returnCode;
+        }
+
+        // Processor hands over the files the teacher sent, fetched into folder and named by their
+        // FileID: they are copied where the teacher chose, here in the student's session so that
+        // Desktop and My Documents are the student's own, and the student is told.
+        public void ReceiveFiles(MonitorEventFileGroup filegroup, string folder)
+        {
+            List<string> received = new List<string>();
+            foreach (MonitorEventFile file in filegroup.Files)
+            {
+                try
+                {
+                    string place = file.Location == "Desktop" ? Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
+                        : file.Location == "My Documents" ? Environment.GetFolderPath(Environment.SpecialFolder.Personal)
+                        : file.Location;
+                    Directory.CreateDirectory(place);
+                    string path = Path.Combine(place, Path.GetFileName(file.FileName));
+                    File.Copy(Path.Combine(folder, file.FileID.ToString()), path, true);
+                    received.Add(path);
+                }
+                catch (Exception e)
+                {
+                    Log.WriteError(Errors.ERR_MCR_FILETRANSFER_MOVE_FILE, "ReceiveFiles - " + file.FileName + " could not be put in " + file.Location);
+                    Log.WriteException(e);
+                }
+            }
+            if (received.Count > 0)
+            {
+                // Shown on the form's thread, so the processor is not held until the student
+                // closes the message.
+                frmMonitorInteraction.Instance.label1.BeginInvoke(new voidMethodDel(delegate
+                {
+                    if (ModernUIManager.IsWin8AndLauncherVisible())
+                    {
+                        ModernUIManager.sendToast(Properties.Resources.MonitorFileReceived);
+                    }
+                    MessageBox.Show(Properties.Resources.MonitorFileReceived + Environment.NewLine + string.Join(Environment.NewLine, received.ToArray()),
+                        Properties.Resources.MonitorInteraction);
+                }));
+            }
+        }
+
+        // Processor shows the teacher's poll and waits for the student's answer
+        public string GetPollAnswer(MonitorPoll poll)
+        {
+            return frmMonitorPoll.ShowMe(poll);
         }
 
         // Proessor calls monitor to handle demo commands

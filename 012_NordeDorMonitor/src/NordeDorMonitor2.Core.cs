@@ -170,6 +170,9 @@ namespace NordeDor.Monitor
                     case (int)MonitorEventType.FILE_TRANSFER_UPLOAD:
                         interaction.doUpdateFileUploadStatus((FileTransferUploadData)o.data);
                         break;
+                    case (int)MonitorEventType.FILE_TRANSFER_WKS_FILE:
+                        WriteFileChunk((MonitorEventFile)o.data);
+                        break;
                     case (int)MonitorEventType.SAFE_STOP_SVC:
                         stopService();
                         break;
@@ -218,6 +221,9 @@ namespace NordeDor.Monitor
                     break;
                 case MonitorCommand.WKS_CHATMULTI:
                     interaction.HandleChatMessageMult(((MonitorChatGroup)msg.oData).Chats);
+                    break;
+                case MonitorCommand.SEND_FILEGROUP:
+                    ReceiveFiles((MonitorEventFileGroup)msg.oData);
                     break;
                 case (int)MCRMessageData.MessageType.DEMO_STARTSTOP:
                     LogResult(Errors.ERR_MCR_DEMO_HANDLECOMMAND, interaction.HandleDemoModeCommand((MonitorDemoMode)msg.oData));
@@ -312,6 +318,8 @@ namespace NordeDor.Monitor
             Guid request = state.oFileTransfer == null ? Guid.Empty : state.oFileTransfer.UniqueID;
             if (request != applied.oFileTransfer.UniqueID)
                 interaction.handleFileTransferState(state);
+
+            ApplyPoll(state);
 
             if (state.oFileTransfer == null)
                 state.oFileTransfer = new MonitorFileTransfer();

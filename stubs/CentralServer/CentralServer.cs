@@ -174,7 +174,7 @@ namespace NordeDor.ServerStandIn
                 case (int)NordeDorTrans.MCR_SETFILERECEIVESTATE: case (int)NordeDorTrans.MCR_SETPOLLANSWER:
                 case (int)NordeDorTrans.MCR_SETFILEUPLOADPERCENT: return SetWksState(t, trn);
                 case (int)NordeDorTrans.MCR_SETPOLLSTATE: case (int)NordeDorTrans.MCR_SETCHATSTATE: return SetMonitorState(t, trn);
-                case 5632: case 5633: return PollAnswers(t);
+                case 5632: case 5633: return PollAnswers(t, trn == 5633);
                 case 4528: return FileExists(t);
                 case 4529: return FileStart(t);
                 case 4530: return FileChunk(t);

@@ -456,16 +456,32 @@ namespace NordeDor.ServerStandIn
             return Code(0);
         }
 
-        Reply PollAnswers(XElement t)
+        /// <summary>
+        /// The workstations' answers to the monitor's poll: per answer with its count (5632), or
+        /// (individual, 5633) per workstation with its user's and its own name.
+        /// </summary>
+        Reply PollAnswers(XElement t, bool individual)
         {
             Monitor m = TeachersMonitor(t, "MCR");
             if (m == null)
                 return Code(Errors.ERR_MCR_NOTACTIVE);
-            DataTable dt = Table("DS", "WHOID", typeof(string), "DUSERID", typeof(string), "FULLNAME", typeof(string), "ANSWER", typeof(string));
-            foreach (Wks w in m.Members.Values.Where(w => w.State.PollAnswer.Length > 0))
+            IEnumerable<Wks> answered = m.Members.Values.Where(w => w.State.PollAnswer.Length > 0);
+            DataTable dt;
+            if (individual)
             {
-                XElement user = UserById(w.Uid);
-                dt.Rows.Add(w.Who.ToString(), w.Uid, user == null ? "" : FullName(user), w.State.PollAnswer);
+                dt = Table("DS", "WHOID", typeof(string), "DUSERID", typeof(string), "FULLNAME", typeof(string), "WKSNAME", typeof(string),
+                    "WKSDESC", typeof(string), "ANSWER", typeof(string));
+                foreach (Wks w in answered)
+                {
+                    XElement user = UserById(w.Uid);
+                    dt.Rows.Add(w.Who.ToString(), w.Uid, user == null ? "" : FullName(user), w.Host, w.Host, w.State.PollAnswer);
+                }
+            }
+            else
+            {
+                dt = Table("DS", "ANSWER", typeof(string), "COUNT", typeof(int));
+                foreach (IGrouping<string, Wks> g in answered.GroupBy(w => w.State.PollAnswer).OrderBy(g => g.Key))
+                    dt.Rows.Add(g.Key, g.Count());
             }
             return Code(0).Set(dt.DataSet);
         }

@@ -211,5 +211,29 @@ namespace NordeDor.Tests.MonitorService
                 return 0;
             });
         }
+
+        /// <summary>
+        /// dkInteraction: the question and choices of the poll on the student's screen (none when
+        /// no poll is up).
+        /// </summary>
+        public List<string> PollTexts()
+        {
+            return OnUiThread(() => frmMonitorPoll.instance == null ? new List<string>()
+                : frmMonitorPoll.instance.Controls[0].Controls.Cast<Control>().Where(c => c is Label || c is RadioButton).Select(c => c.Text).ToList());
+        }
+
+        /// <summary>
+        /// dkInteraction: the student picks the poll's choice with this text and presses Submit.
+        /// </summary>
+        public void StudentPicks(string choice)
+        {
+            OnUiThread(() =>
+            {
+                frmMonitorPoll poll = frmMonitorPoll.instance;
+                ((RadioButton)poll.Controls[0].Controls.Cast<Control>().Single(c => c.Text == choice)).PerformClick();
+                ((Button)typeof(frmMonitorPoll).GetField("btnSubmit", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(poll)).PerformClick();
+                return 0;
+            });
+        }
     }
 }
