@@ -225,6 +225,22 @@ namespace NordeDor.Monitor
                 case (int)MCRMessageData.MessageType.DEMO_FRAME_UPDATE:
                     LogResult(Errors.ERR_MCR_DEMO_HANDLEFRAME, interaction.HandleFrame((Frame)msg.oData));
                     break;
+                case (int)MCR_COMMAND_TYPE.MCR_RC_START:
+                    StartRealTime(msg.gFromWho, (MonitorEventRCStart)msg.oData);
+                    break;
+                case (int)MCR_COMMAND_TYPE.MCR_RC_KEEP_ALIVE:
+                    AnswerKeepAlive(msg.gFromWho, (MonitorEventRCKeepAlive)msg.oData);
+                    break;
+                case (int)MCR_COMMAND_TYPE.MCR_REALTIME_SST:
+                case (int)MonitorEventType.RS_END:
+                    StopRealTime();
+                    break;
+                case (int)MonitorEventType.RS_RESTART:
+                    RestartRealTime(msg.gFromWho);
+                    break;
+                case (int)MonitorEventType.RS_RC_INPUT:
+                    Util.KeySender.SendInputs(((MonitorEventRCInputPackage)msg.oData).inputs);
+                    break;
             }
         }
 

@@ -1,11 +1,12 @@
 using System;
+using System.Collections.Generic;
 using System.Runtime.InteropServices;
 
 namespace NordeDor.Monitor.Util
 {
     /// <summary>
-    /// Injects synthetic keyboard input through SendInput; each method throws when no input event
-    /// was inserted.
+    /// Injects synthetic keyboard input, and the teacher's remote-control input, through
+    /// SendInput; each method throws when no input event was inserted.
     /// </summary>
     public class KeySender
     {
@@ -107,6 +108,27 @@ namespace NordeDor.Monitor.Util
 
             INPUT[] inputs = new INPUT[] { inputUp };
             int result = (int)SendInput(1, inputs, Marshal.SizeOf(typeof(INPUT)));
+            if (result == 0)
+                throw new Exception();
+        }
+
+        /// <summary>
+        /// The teacher's remote-control input (RS_RC_INPUT): its mouse and key events as the view
+        /// window built them, in their order, in one SendInput call.
+        /// </summary>
+        public static void SendInputs(List<NordeDor.Interop.RCINPUT> packet)
+        {
+            INPUT[] inputs = new INPUT[packet.Count];
+            for (int i = 0; i < packet.Count; i++)
+            {
+                NordeDor.Interop.RCINPUT rc = packet[i];
+                inputs[i].Type = (uint)rc.type;
+                if (rc.type == NordeDor.Interop.InputType.keyboard)
+                    inputs[i].Data.Keyboard = new KEYBDINPUT() { Vk = rc.k.wVk, Scan = rc.k.wScan, Flags = rc.k.dwFlags, Time = rc.k.time };
+                else
+                    inputs[i].Data.Mouse = new MOUSEINPUT() { X = rc.m.dx, Y = rc.m.dy, MouseData = (uint)rc.m.mouseData, Flags = rc.m.dwFlags, Time = rc.m.time };
+            }
+            int result = (int)SendInput((uint)inputs.Length, inputs, Marshal.SizeOf(typeof(INPUT)));
             if (result == 0)
                 throw new Exception();
         }
