@@ -65,10 +65,6 @@ namespace NordeDor.Common
             m_logType = logtype;
             try
             {
-                // A change to dexter.dat re-reads the logging flag without a restart.
-                m_fsWatcher = new System.IO.FileSystemWatcher(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + "\\NordeDor\\", "dexter.dat");
-                m_fsWatcher.Changed += new FileSystemEventHandler(m_fsWatcher_Changed);
-                m_fsWatcher.EnableRaisingEvents = true;
                 // Logging is on only if both the directory and the file were created. Any failure
                 // leaves it off until the watcher turns it back on.
                 m_Logging = CreateLogDirectory();
@@ -76,6 +72,11 @@ namespace NordeDor.Common
                 {
                     m_Logging = CreateLogFile();
                 }
+                // A change to dexter.dat re-reads the logging flag without a restart. The watcher
+                // needs the NordeDor folder, so it comes after CreateLogDirectory has made it.
+                m_fsWatcher = new System.IO.FileSystemWatcher(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + "\\NordeDor\\", "dexter.dat");
+                m_fsWatcher.Changed += new FileSystemEventHandler(m_fsWatcher_Changed);
+                m_fsWatcher.EnableRaisingEvents = true;
                 // Only these four types get a rollover timer. Other types keep writing to the file
                 // opened at startup, whatever the date.
                 if ((m_logType == LogType.DYKNOWMON) || (m_logType == LogType.DYKNOWRS) || (m_logType == LogType.DYKNOWMI) || (m_logType == LogType.DYKNOWMODERN))
