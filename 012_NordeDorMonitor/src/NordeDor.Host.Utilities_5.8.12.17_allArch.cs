@@ -201,9 +201,11 @@ namespace NordeDor.Monitor
 
         private void InteractionServer_Ending()
         {
-            ((INordeDorProcessServer)this).StopIPC();
+            // The close is queued first: End arrives on a thread of this channel, and under Mono
+            // unregistering the channel aborts its threads, this one included.
             CloseDelegate closeDelegate = new CloseDelegate(((INordeDorProcessServer)this).CloseThis);
             base.BeginInvoke(closeDelegate);
+            ((INordeDorProcessServer)this).StopIPC();
         }
 
         void INordeDorProcessServer.StopIPC()

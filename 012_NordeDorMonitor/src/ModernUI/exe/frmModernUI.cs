@@ -63,8 +63,10 @@ namespace NordeDor.Monitor.ModernUI.exe
 
         private void ModernUIServer_Ending()
         {
-            ((INordeDorProcessServer)this).StopIPC();
+            // Queued before the channel goes: under Mono unregistering it aborts the thread End
+            // arrived on, this one.
             this.BeginInvoke(new MethodInvoker(((INordeDorProcessServer)this).CloseThis));
+            ((INordeDorProcessServer)this).StopIPC();
         }
 
         void INordeDorProcessServer.StopIPC()
