@@ -4,6 +4,7 @@ using System.Diagnostics;
 using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
+using System.Threading;
 using System.Windows.Forms;
 using NordeDor.Common;
 using NordeDor.Common.MonitorTypes;
@@ -37,6 +38,11 @@ namespace NordeDor.Monitor
         /// </summary>
         private const int INSTRUCTOR = 1;
         private const int THUMBNAIL_WIDTH = 320;
+        /// <summary>
+        /// How long (ms) handed-in files wait for the instructor's id: its messages come at least
+        /// once a minute (the teacher's monitor refreshes its thumbnails every minute).
+        /// </summary>
+        private const int INSTRUCTOR_WAIT = 60000;
 
         private readonly StopServiceHandler stopService;
         private readonly FatalExceptionHandler fatalException;
@@ -53,6 +59,10 @@ namespace NordeDor.Monitor
         /// </summary>
         private readonly object stateLock = new object();
         private Guid instructor = Guid.Empty;
+        /// <summary>
+        /// Set once a message from the instructor has named it.
+        /// </summary>
+        private readonly ManualResetEvent instructorKnown = new ManualResetEvent(false);
         private bool monitored;
         private bool stopping;
         /// <summary>
@@ -100,6 +110,8 @@ namespace NordeDor.Monitor
         public void Stop()
         {
             stopping = true;
+            // Handed-in files waiting for the instructor go on (and fail) rather than hold the stop.
+            instructorKnown.Set();
             AppDomain.CurrentDomain.UnhandledException -= CurrentDomain_UnhandledException;
             if (mcr != null)
                 mcr.ServiceShutDown();
@@ -189,7 +201,10 @@ namespace NordeDor.Monitor
         private void HandleMessage(MCRMessageData msg)
         {
             if (msg.nFromWhoType == INSTRUCTOR)
+            {
                 instructor = msg.gFromWho;
+                instructorKnown.Set();
+            }
             switch (msg.nMCRCommand)
             {
                 case MonitorCommand.WKS_UPDATE_STATE:
@@ -364,6 +379,9 @@ namespace NordeDor.Monitor
             long nBytesSent = 0;
             int nSentFileCount = 0;
             bool bCancel = false;
+            // A request read with the attach reaches the student before the instructor's message
+            // that came with it has named the instructor, and the files are sent to that id.
+            instructorKnown.WaitOne(INSTRUCTOR_WAIT);
             mcr.ParticipantFileRequestActive = true;
             try
             {
