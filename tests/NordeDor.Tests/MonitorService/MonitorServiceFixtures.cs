@@ -120,6 +120,8 @@ namespace NordeDor.Tests.MonitorService
     /// </summary>
     public class HelperProgram : MarshalByRefObject
     {
+        Thread main;
+
         public static HelperProgram Start(string exe)
         {
             AppDomain domain = AppDomain.CreateDomain(exe, null, AppDomain.CurrentDomain.SetupInformation);
@@ -136,11 +138,37 @@ namespace NordeDor.Tests.MonitorService
         void Run(string exe)
         {
             string path = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, exe);
-            Thread main = new Thread(() => AppDomain.CurrentDomain.ExecuteAssembly(path, new[] { "cassiusclay", "True" }));
+            main = new Thread(() => AppDomain.CurrentDomain.ExecuteAssembly(path, new[] { "cassiusclay", "True" }));
             main.SetApartmentState(ApartmentState.STA);
             main.IsBackground = true;
             main.Start();
             Assert.True(Wait.For(() => RemotingServerObjAbstract.host != null, 30), exe + " did not start serving");
+        }
+
+        /// <summary>
+        /// Ends the program if the service's stop left it running (true once it has ended): a
+        /// dialog a failed test left open holds its main thread, so open dialogs are cancelled,
+        /// then the windows still open are closed, until the thread has ended.
+        /// </summary>
+        public bool Stop()
+        {
+            for (DateTime end = DateTime.Now.AddSeconds(30); !main.Join(500) && DateTime.Now < end; )
+            {
+                try
+                {
+                    List<Form> open = Application.OpenForms.Cast<Form>().Reverse().ToList();
+                    Form modal = open.FirstOrDefault(f => f.Modal);
+                    if (modal != null)
+                        modal.BeginInvoke(new MethodInvoker(() => modal.DialogResult = DialogResult.Cancel));
+                    else
+                        open.ForEach(f => f.BeginInvoke(new MethodInvoker(f.Close)));
+                }
+                catch (Exception)
+                {
+                    // the windows changed meanwhile
+                }
+            }
+            return !main.IsAlive;
         }
 
         static T OnUiThread<T>(Func<T> f)

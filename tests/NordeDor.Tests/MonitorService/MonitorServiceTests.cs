@@ -67,10 +67,18 @@ namespace NordeDor.Tests.MonitorService
 
         public void Dispose()
         {
-            ServiceInterface.DoStop();
-            Teacher.Dispose();
-            student.Dispose();
-            Server.Dispose();
+            try
+            {
+                ServiceInterface.DoStop();
+                Assert.True(Interaction.Stop(), "dkInteraction did not end");
+                Assert.True(ModernUI.Stop(), "fenvoRia did not end");
+            }
+            finally
+            {
+                Teacher.Dispose();
+                student.Dispose();
+                Server.Dispose();
+            }
         }
     }
 
