@@ -45,6 +45,47 @@ namespace NordeDor.Tests.MonitorService
     }
 
     /// <summary>
+    /// A student PC that joins the monitor session after the teacher asked the class for files.
+    /// </summary>
+    [Collection("Monitor service")]
+    public class LateWorkstationTests
+    {
+        [Fact]
+        public void AFileRequestMadeBeforeThePCJoinedIsHandedInToTheTeacherOnceTheTeacherIsHeardFrom()
+        {
+            using (StandInServer server = new StandInServer())
+            using (new StudentSignedOn("student1"))
+            using (Teacher teacher = new Teacher(server))
+            {
+                HelperProgram interaction = HelperProgram.Start("dkInteraction.exe");
+                MonitorFileTransfer request = new MonitorFileTransfer("Tess Teacher", "Biology", "Hand in your lab report", 1000000);
+                string report = Path.Combine(server.DataDir, "report.txt");
+                File.WriteAllText(report, "ATP is made in the mitochondria.");
+                Assert.Equal(0, teacher.Mcr.SetFileReceive(request, null));
+                ServiceInterface.DoStart();
+                try
+                {
+                    // The request comes with the attach, before any message from the teacher.
+                    Assert.True(Wait.For(() => interaction.FileRequest() == request.UniqueID + " Hand in your lab report", 45));
+                    Guid wks = teacher.Workstation("student1");
+                    interaction.StudentHandsIn(new[] { report });
+                    interaction.StudentAnswers(DialogResult.Yes);
+
+                    // The teacher's monitor asks its workstations for thumbnails every minute.
+                    Assert.Equal(0, teacher.Mcr.SendMessage(new MCRMessageData(wks, (int)MCRMessageData.MessageType.UPDATE_AGENT, null)));
+                    Assert.True(Wait.For(() => teacher.Received(m => m.nMCRCommand == MonitorCommand.SEND_FILEGROUP && m.gFromWho == wks
+                        && ((MonitorEventFileGroup)m.oData).RequestID == request.UniqueID), 30));
+                }
+                finally
+                {
+                    ServiceInterface.DoStop();
+                    Assert.True(interaction.Stop(), "dkInteraction did not end");
+                }
+            }
+        }
+    }
+
+    /// <summary>
     /// A student PC monitored by the teacher: the service started as IntOnSrv starts it, its helper
     /// programs running in the student's session.
     /// </summary>
