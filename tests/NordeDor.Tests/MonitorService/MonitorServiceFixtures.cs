@@ -142,7 +142,8 @@ namespace NordeDor.Tests.MonitorService
             main.SetApartmentState(ApartmentState.STA);
             main.IsBackground = true;
             main.Start();
-            Assert.True(Wait.For(() => RemotingServerObjAbstract.host != null, 30), exe + " did not start serving");
+            // Served once its window can take calls (OnUiThread invokes on it).
+            Assert.True(Wait.For(() => RemotingServerObjAbstract.host is Control ui && ui.IsHandleCreated, 30), exe + " did not start serving");
         }
 
         /// <summary>
