@@ -146,6 +146,14 @@ namespace NordeDor.Tests.MonitorService
         }
 
         /// <summary>
+        /// True once the program has ended by itself, within that many seconds.
+        /// </summary>
+        public bool Ended(int seconds)
+        {
+            return main.Join(seconds * 1000);
+        }
+
+        /// <summary>
         /// Ends the program if the service's stop left it running (true once it has ended): a
         /// dialog a failed test left open holds its main thread, so open dialogs are cancelled,
         /// then the windows still open are closed, until the thread has ended.

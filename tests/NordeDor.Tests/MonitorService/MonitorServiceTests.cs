@@ -22,12 +22,13 @@ namespace NordeDor.Tests.MonitorService
     public class ServiceStartTests
     {
         [Fact]
-        public void TheStartedServiceShowsUpToTheTeacherAsAMonitoredWorkstationAndLeavesWhenStopped()
+        public void TheStartedServiceShowsUpToTheTeacherAsAMonitoredWorkstationAndWhenStoppedLeavesAndEndsItsHelper()
         {
             using (StandInServer server = new StandInServer())
             using (new StudentSignedOn("student1"))
             using (Teacher teacher = new Teacher(server))
             {
+                HelperProgram interaction = HelperProgram.Start("dkInteraction.exe");
                 ServiceInterface.DoStart();
                 try
                 {
@@ -40,6 +41,7 @@ namespace NordeDor.Tests.MonitorService
                     ServiceInterface.DoStop();
                 }
                 Assert.Equal(Guid.Empty, teacher.Workstation("student1"));
+                Assert.True(interaction.Ended(10), "dkInteraction did not end");
             }
         }
     }
