@@ -142,7 +142,8 @@ namespace NordeDor.Tests.MonitorService
             main.SetApartmentState(ApartmentState.STA);
             main.IsBackground = true;
             main.Start();
-            Assert.True(Wait.For(() => RemotingServerObjAbstract.host != null, 30), exe + " did not start serving");
+            Assert.True(Wait.For(() => RemotingServerObjAbstract.host != null && ((Control)RemotingServerObjAbstract.host).IsHandleCreated, 30),
+                exe + " did not start serving");
         }
 
         /// <summary>
