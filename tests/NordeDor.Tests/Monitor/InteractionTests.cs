@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Runtime.Remoting;
 using System.Threading;
 using NordeDor.ElviLio.Commands;
 using NordeDor.ElviLio.Monitor;
@@ -13,10 +14,29 @@ namespace NordeDor.Tests.Monitor
     /// The service (InteractionAppManager) and dkInteraction's side (frmMonitorInteraction serving
     /// InteractionServer at ipc://DySessInteractionApp/IDySvcInteractionApi.rem) in two AppDomains.
     /// </summary>
-    public class InteractionFixture
+    public class InteractionFixture : IDisposable
     {
         public readonly StudentSide Student = StudentSide.StartIn("dkInteraction", false);
         public readonly InteractionAppManager Service = new InteractionAppManager(Path.GetTempPath(), new LogService(), true, true);
+
+        /// <summary>
+        /// Ends dkInteraction as the service's stop ends it, so later tests' helpers get its port.
+        /// </summary>
+        public void Dispose()
+        {
+            RemotingServerObjAbstract helper = null;
+            if (Service.IsRunning() && Service.PrepForLaunch(ref helper))
+            {
+                try
+                {
+                    helper.End();
+                }
+                catch (RemotingException)
+                {
+                    // the channel End closes is the one this call came in on
+                }
+            }
+        }
     }
 
     public class InteractionTests : IClassFixture<InteractionFixture>
