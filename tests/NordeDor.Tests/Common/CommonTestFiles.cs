@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Text;
 using NordeDor.Common;
 
 namespace NordeDor.Tests.Common
@@ -23,6 +24,20 @@ namespace NordeDor.Tests.Common
         internal static string NewFile(string name)
         {
             return Path.Combine(Folder, Guid.NewGuid().ToString("N") + "-" + name);
+        }
+    }
+
+    /// <summary>
+    /// The machine's data-protection key that log records are encrypted with. Windows has it from
+    /// its install; Mono makes it at first use, and processes or app domains starting together
+    /// would each make and keep their own and read none of the others' records. So a test makes it
+    /// before it starts another process or domain.
+    /// </summary>
+    internal static class MachineKey
+    {
+        internal static void Make()
+        {
+            LogEncryption.Encrypt(new StringBuilder());
         }
     }
 }

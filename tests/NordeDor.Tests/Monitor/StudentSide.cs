@@ -20,6 +20,7 @@ namespace NordeDor.Tests.Monitor
 
         public static StudentSide StartIn(string name, bool modern)
         {
+            NordeDor.Tests.Common.MachineKey.Make();
             AppDomain domain = AppDomain.CreateDomain(name, null, AppDomain.CurrentDomain.SetupInformation);
             StudentSide side = (StudentSide)domain.CreateInstanceAndUnwrap(typeof(StudentSide).Assembly.FullName, typeof(StudentSide).FullName);
             side.Start(modern);

@@ -124,6 +124,7 @@ namespace NordeDor.Tests.MonitorService
 
         public static HelperProgram Start(string exe)
         {
+            NordeDor.Tests.Common.MachineKey.Make();
             AppDomain domain = AppDomain.CreateDomain(exe, null, AppDomain.CurrentDomain.SetupInformation);
             HelperProgram helper = (HelperProgram)domain.CreateInstanceAndUnwrap(typeof(HelperProgram).Assembly.FullName, typeof(HelperProgram).FullName);
             helper.Run(exe);
