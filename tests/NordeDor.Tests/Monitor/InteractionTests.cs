@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
-using System.Runtime.Remoting;
 using System.Threading;
 using NordeDor.ElviLio.Commands;
 using NordeDor.ElviLio.Graphics;
@@ -27,18 +26,7 @@ namespace NordeDor.Tests.Monitor
         /// </summary>
         public void Dispose()
         {
-            RemotingServerObjAbstract helper = null;
-            if (Service.IsRunning() && Service.PrepForLaunch(ref helper))
-            {
-                try
-                {
-                    helper.End();
-                }
-                catch (RemotingException)
-                {
-                    // the channel End closes is the one this call came in on
-                }
-            }
+            StudentSide.EndAsTheServiceStops(Service);
         }
     }
 

@@ -1,6 +1,5 @@
 using System.Diagnostics;
 using System.IO;
-using System.Runtime.Remoting;
 using System.Threading;
 using NordeDor.Common;
 using NordeDor.ElviLio.Monitor;
@@ -39,18 +38,7 @@ namespace NordeDor.Tests.Monitor
                 if (service.thrdProcWatch != null)
                     service.thrdProcWatch.Join(5000);
                 // fenvoRia is ended as the service's stop ends it, so later tests' helpers get its port.
-                RemotingServerObjAbstract helper = null;
-                if (service.IsRunning() && service.PrepForLaunch(ref helper))
-                {
-                    try
-                    {
-                        helper.End();
-                    }
-                    catch (RemotingException)
-                    {
-                        // the channel End closes is the one this call came in on
-                    }
-                }
+                StudentSide.EndAsTheServiceStops(service);
                 Directory.Delete(dir, true);
             }
         }

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Reflection;
+using System.Runtime.Remoting;
 using System.Threading;
 using System.Windows.Forms;
 using NordeDor.Monitor;
@@ -25,6 +26,26 @@ namespace NordeDor.Tests.Monitor
             StudentSide side = (StudentSide)domain.CreateInstanceAndUnwrap(typeof(StudentSide).Assembly.FullName, typeof(StudentSide).FullName);
             side.Start(modern);
             return side;
+        }
+
+        /// <summary>
+        /// Ends the helper program the service runs, as the service's stop ends it, so later
+        /// tests' helpers get its port.
+        /// </summary>
+        public static void EndAsTheServiceStops<T>(AppManagerAbstract<T> service) where T : RemotingServerObjAbstract
+        {
+            RemotingServerObjAbstract helper = null;
+            if (service.IsRunning() && service.PrepForLaunch(ref helper))
+            {
+                try
+                {
+                    helper.End();
+                }
+                catch (RemotingException)
+                {
+                    // the channel End closes is the one this call came in on
+                }
+            }
         }
 
         public override object InitializeLifetimeService()
