@@ -63,7 +63,6 @@ Public Class MonitorCommandTests
         Dim otherSettings As String = NordeDorSettings.FileName
         NordeDorSettings.FileName = Path.Combine(dataDir, "dexter.dat")
         Assert.True(New NordeDorSettings With {.Server = "127.0.0.1", .Port = port, .ShortName = "demo"}.Save())
-        SendDiagnosticInfoTests.MakeMachineKey()
         Dim server As Process = Process.Start(New ProcessStartInfo("mono", """" & Built("NordeDorServerStandIn.exe") & """ " & port & " """ & dataDir & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         server.BeginOutputReadLine()
         Dim mcr As MCRClass = Nothing

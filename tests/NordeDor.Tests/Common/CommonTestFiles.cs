@@ -29,9 +29,9 @@ namespace NordeDor.Tests.Common
 
     /// <summary>
     /// The machine's data-protection key that log records are encrypted with. Windows has it from
-    /// its install; Mono makes it at first use, and processes or app domains starting together
-    /// would each make and keep their own and read none of the others' records. So a test makes it
-    /// before it starts another process or domain.
+    /// its install; Mono makes it at first use, and app domains starting together would each make
+    /// and keep their own and read none of the others' records. So a test makes it before it
+    /// starts a helper's app domain (the server stand-in's process writes no log).
     /// </summary>
     internal static class MachineKey
     {

@@ -29,7 +29,6 @@ namespace NordeDor.Tests.Communication
 
         public StandInServer()
         {
-            NordeDor.Tests.Common.MachineKey.Make();
             TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
             probe.Start();
             Port = ((IPEndPoint)probe.LocalEndpoint).Port;

@@ -62,7 +62,6 @@ Public Class SendDiagnosticInfoTests
         Assert.NotNull(exe)
         Dim args As String = port & " """ & serverData & """"
         Dim mono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
-        MakeMachineKey()
         service = Process.Start(New ProcessStartInfo(If(mono, "mono", exe), If(mono, """" & exe & """ " & args, args)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         service.BeginOutputReadLine()
         For i As Integer = 1 To 100
@@ -75,16 +74,6 @@ Public Class SendDiagnosticInfoTests
             End Try
         Next
         Throw New InvalidOperationException("the server stand-in did not start")
-    End Sub
-
-    ''' <summary>
-    ''' Makes the machine's data-protection key that log records are encrypted with. Windows has it
-    ''' from its install; Mono makes it at first use, and processes starting together would each
-    ''' make and keep their own and read none of the others' records. So a test makes it before it
-    ''' starts another process.
-    ''' </summary>
-    Friend Shared Sub MakeMachineKey()
-        LogEncryption.Encrypt(New System.Text.StringBuilder())
     End Sub
 
     ''' <summary>The uploads the stand-in keeps, one folder each (logs/sDirectory).</summary>
