@@ -78,6 +78,17 @@ namespace NordeDor.ServerStandIn
             return monitors.TryGetValue(id, out m) && m.Active ? m : null;
         }
 
+        /// <summary>
+        /// A monitor session that ends lets go of its workstations, so their next MonitorControl
+        /// finds the session that takes them now.
+        /// </summary>
+        void EndMonitor(Monitor m)
+        {
+            m.Active = false;
+            foreach (Wks w in m.Members.Values.Where(w => w.Mcr == m.Id))
+                w.Mcr = Guid.Empty;
+        }
+
         bool InMonitor(Guid mcr, string uid)
         {
             Monitor m = ActiveMonitor(mcr);
@@ -261,7 +272,7 @@ namespace NordeDor.ServerStandIn
                          "LFN", FullName(other.Teacher.User), "CFN", FullName(other.Teacher.User));
             }
             if (other != null)
-                other.Active = false;
+                EndMonitor(other);
             Monitor m = new Monitor { Teacher = n, Class = c, Lab = lab };
             monitors[m.Id] = m;
             return Code(0).Dat("MCR", m.Id, "WHO", m.Who, "IID", (int?)inst.Attribute("IID") ?? 1, "DML", (int?)inst.Attribute("DML") ?? 30,
@@ -283,7 +294,7 @@ namespace NordeDor.ServerStandIn
             Monitor m = TeachersMonitor(t, Config.MID_STR);
             if (m == null)
                 return Code(Errors.ERR_MCR_NOTACTIVE);
-            m.Active = false;
+            EndMonitor(m);
             return Code(0);
         }
 

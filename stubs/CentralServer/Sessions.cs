@@ -78,7 +78,7 @@ namespace NordeDor.ServerStandIn
             foreach (Session s in sessions.Values)
                 s.Members.Remove(n.Id);
             foreach (Monitor m in monitors.Values.Where(m => m.Teacher == n).ToList())
-                m.Active = false;
+                EndMonitor(m);
         }
 
         int NextMid(Guid cid)

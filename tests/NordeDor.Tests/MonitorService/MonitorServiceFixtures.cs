@@ -63,10 +63,11 @@ namespace NordeDor.Tests.MonitorService
     /// </summary>
     public sealed class Teacher : IDisposable
     {
-        public readonly MCRClass Mcr;
+        public MCRClass Mcr;
         public readonly List<MCRMessageData> Messages = new List<MCRMessageData>();
         readonly MessageClass srv;
         readonly UserInfo info = new UserInfo();
+        readonly Guid biology;
 
         public Teacher(StandInServer server)
         {
@@ -76,7 +77,15 @@ namespace NordeDor.Tests.MonitorService
             Assert.Equal(0, srv.SignOn("demo", "teacher", "teacher1", ref info, true, ref prefs, ref motd));
             DataSet ds = new DataSet();
             Assert.Equal(0, srv.GetCVActiveClasses(info.gNodeID, ref ds));
-            Guid biology = new Guid((string)ds.Tables["DEX"].Select("NAME = 'Biology'").Single()["DCLASSID"]);
+            biology = new Guid((string)ds.Tables["DEX"].Select("NAME = 'Biology'").Single()["DCLASSID"]);
+            StartsMonitoring();
+        }
+
+        /// <summary>
+        /// Starts monitoring Biology with a new MCRClass, as frmMonitor2 does.
+        /// </summary>
+        public void StartsMonitoring()
+        {
             Mcr = new MCRClass(Guid.Empty, info.gNodeID, info.gAuthToken, 1, srv);
             Mcr.MonitorEvent += e =>
             {

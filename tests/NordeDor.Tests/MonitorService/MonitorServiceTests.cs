@@ -47,6 +47,41 @@ namespace NordeDor.Tests.MonitorService
     }
 
     /// <summary>
+    /// A teacher who stops monitoring the class and starts again.
+    /// </summary>
+    [Collection("Monitor service")]
+    public class MonitorRestartTests
+    {
+        [Fact]
+        public void TheStudentsPCJoinsTheTeachersNextMonitorSessionAndItsStateArrives()
+        {
+            using (StandInServer server = new StandInServer())
+            using (new StudentSignedOn("student1"))
+            using (Teacher teacher = new Teacher(server))
+            {
+                HelperProgram interaction = HelperProgram.Start("dkInteraction.exe");
+                ServiceInterface.DoStart();
+                try
+                {
+                    Assert.True(Wait.For(() => teacher.Workstation("student1") != Guid.Empty, 45));
+                    Assert.Equal(0, teacher.Mcr.StopMCR());
+                    lock (teacher.Messages)
+                        teacher.Messages.Clear();
+                    teacher.StartsMonitoring();
+                    Assert.True(Wait.For(() => teacher.Workstation("student1") != Guid.Empty, 30));
+                    Assert.True(Wait.For(() => teacher.Received(m => m.nMCRCommand == MonitorCommand.WKS_UPDATE_STATE
+                        && ((MonitorEventWksState)m.oData).sDuserId == "student1"), 15));
+                }
+                finally
+                {
+                    ServiceInterface.DoStop();
+                    Assert.True(interaction.Stop(), "dkInteraction did not end");
+                }
+            }
+        }
+    }
+
+    /// <summary>
     /// A student PC that joins the monitor session after the teacher asked the class for files.
     /// </summary>
     [Collection("Monitor service")]
