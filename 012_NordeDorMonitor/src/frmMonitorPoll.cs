@@ -27,6 +27,8 @@ namespace NordeDor.Monitor
             InitializeComponent();
             instance = this;
             lblQuestion.Text = poll.Question;
+            // A flow panel sizes a label by its one-line height; the wrapped question keeps its lines.
+            lblQuestion.MinimumSize = lblQuestion.GetPreferredSize(lblQuestion.MaximumSize);
             foreach (DPollAnswer answer in poll.CustomAnswers)
             {
                 RadioButton choice = new RadioButton();
@@ -136,6 +138,7 @@ namespace NordeDor.Monitor
             this.pnlPoll.Name = "pnlPoll";
             this.pnlPoll.Padding = new System.Windows.Forms.Padding(12);
             this.pnlPoll.TabIndex = 0;
+            this.pnlPoll.WrapContents = false;
             // 
             // lblQuestion
             // 
@@ -151,6 +154,7 @@ namespace NordeDor.Monitor
             this.pnlButtons.Controls.Add(this.btnCancel);
             this.pnlButtons.Margin = new System.Windows.Forms.Padding(0, 9, 0, 0);
             this.pnlButtons.Name = "pnlButtons";
+            this.pnlButtons.WrapContents = false;
             // 
             // btnSubmit
             // 
