@@ -160,7 +160,7 @@ namespace NordeDor.ServerStandIn
 
         /// <summary>
         /// Polled by a workstation: WKS_ATTACH names the monitor session that takes it (its lab's,
-        /// or its user's class's), WKS_DETACH ends one that stopped, SAFE otherwise.
+        /// or its user's class's), SAFE otherwise; a session that ended has let go of it (EndMonitor).
         /// </summary>
         Reply MonitorControl(XElement t)
         {
@@ -170,8 +170,8 @@ namespace NordeDor.ServerStandIn
             if (Str(t, "DUS").Length > 0)
                 w.Uid = Str(t, "DUS");
             w.Ip = Str(t, "IPA");
-            if (w.Mcr != Guid.Empty)
-                return Code(0).Dat("MCR", w.Mcr, "CMD", ActiveMonitor(w.Mcr) == null ? MonitorCommand.WKS_DETACH : MonitorCommand.SAFE);
+            if (ActiveMonitor(w.Mcr) != null)
+                return Code(0).Dat("MCR", w.Mcr, "CMD", MonitorCommand.SAFE);
             int lab = LabOf(w.Host);
             Monitor m = monitors.Values.FirstOrDefault(x => x.Active &&
                 ((lab != 0 && x.Lab == lab) || (x.Class != null && w.Uid.Length > 0 && Role(x.Class, w.Uid) == UserType.User)));
