@@ -60,7 +60,7 @@ namespace NordeDor.Monitor
         private readonly object stateLock = new object();
         private Guid instructor = Guid.Empty;
         /// <summary>
-        /// Set once a message from the instructor has named it.
+        /// Set once a message from the monitor session's instructor has named it.
         /// </summary>
         private readonly ManualResetEvent instructorKnown = new ManualResetEvent(false);
         private bool monitored;
@@ -173,8 +173,12 @@ namespace NordeDor.Monitor
                     case (int)MonitorEventType.WKS_DETACH_USER:
                         SetMonitored(false);
                         if (!stopping)
+                        {
+                            // The next session's instructor is named by that session's messages.
+                            instructorKnown.Reset();
                             lock (stateLock)
                                 ApplyState(ClearedState());
+                        }
                         break;
                     case (int)MonitorEventType.MESSAGE_FROM_SERVER:
                         HandleMessage((MCRMessageData)o.data);

@@ -53,24 +53,40 @@ namespace NordeDor.Tests.MonitorService
     public class MonitorRestartTests
     {
         [Fact]
-        public void TheStudentsPCJoinsTheTeachersNextMonitorSessionAndItsStateArrives()
+        public void TheStudentsPCJoinsTheTeachersNextMonitorSessionItsStateArrivesAndFilesHandedInReachTheNewSession()
         {
             using (StandInServer server = new StandInServer())
             using (new StudentSignedOn("student1"))
             using (Teacher teacher = new Teacher(server))
             {
                 HelperProgram interaction = HelperProgram.Start("dkInteraction.exe");
+                MonitorFileTransfer request = new MonitorFileTransfer("Tess Teacher", "Biology", "Hand in your lab report", 1000000);
+                string report = Path.Combine(server.DataDir, "report.txt");
+                File.WriteAllText(report, "ATP is made in the mitochondria.");
                 ServiceInterface.DoStart();
                 try
                 {
                     Assert.True(Wait.For(() => teacher.Workstation("student1") != Guid.Empty, 45));
+                    // The first session's teacher is heard from (its thumbnail request, answered).
+                    Guid wks = teacher.Workstation("student1");
+                    Assert.Equal(0, teacher.Mcr.SendMessage(new MCRMessageData(wks, (int)MCRMessageData.MessageType.UPDATE_AGENT, null)));
+                    Assert.True(Wait.For(() => teacher.Received(m => m.nMCRCommand == (int)MCR_COMMAND_TYPE.MCR_RETURN_THUMB), 30));
                     Assert.Equal(0, teacher.Mcr.StopMCR());
                     lock (teacher.Messages)
                         teacher.Messages.Clear();
                     teacher.StartsMonitoring();
+                    Assert.Equal(0, teacher.Mcr.SetFileReceive(request, null));
                     Assert.True(Wait.For(() => teacher.Workstation("student1") != Guid.Empty, 30));
                     Assert.True(Wait.For(() => teacher.Received(m => m.nMCRCommand == MonitorCommand.WKS_UPDATE_STATE
                         && ((MonitorEventWksState)m.oData).sDuserId == "student1"), 15));
+
+                    // Handed in before the new session's teacher is heard from: they go to it, not the first.
+                    Assert.True(Wait.For(() => interaction.FileRequest() == request.UniqueID + " Hand in your lab report", 30));
+                    interaction.StudentHandsIn(new[] { report });
+                    interaction.StudentAnswers(DialogResult.Yes);
+                    Assert.Equal(0, teacher.Mcr.SendMessage(new MCRMessageData(wks, (int)MCRMessageData.MessageType.UPDATE_AGENT, null)));
+                    Assert.True(Wait.For(() => teacher.Received(m => m.nMCRCommand == MonitorCommand.SEND_FILEGROUP && m.gFromWho == wks
+                        && ((MonitorEventFileGroup)m.oData).RequestID == request.UniqueID), 30));
                 }
                 finally
                 {
