@@ -36,7 +36,7 @@ Public Class ActiveView
         Try
             For x = 0 To UBound(IncludedItems)
                 If IncludedItems(x) <> "INSESSION" AndAlso IncludedItems(x) <> "BLOCKED" Then
-                    strings(x) = Row(IncludedItems(x))
+                    strings(x) = Row(IncludedItems(x)).ToString()
                 ElseIf IncludedItems(x) = "INSESSION" AndAlso Row(IncludedItems(x)) = True Then
                     strings(x) = My.Resources.eldemex.InSession
                 ElseIf IncludedItems(x) = "BLOCKED" AndAlso Row(IncludedItems(x)) = True Then
@@ -109,6 +109,6 @@ Public Class ActiveView
 
     End Sub
     Public Overrides Function UserBlocked(ByVal ClassID As String) As Boolean
-        Return FindString("DCLASSID", "BLOCKED", ClassID, ViewData)
+        Return ToFlag(FindString("DCLASSID", "BLOCKED", ClassID, ViewData))
     End Function
 End Class
