@@ -50,19 +50,21 @@ Public Class DocEvents
         LastPanelCount = TotalPage
     End Sub
     ''' <summary>
-    ''' Compared with the count recorded at the last add or document switch. This handler never
-    ''' updates that count.
+    ''' Compared with the count recorded at the last add, page change or document switch. This handler
+    ''' then records the current count.
     ''' </summary>
     Private Sub PageChanged(ByVal CurPage As Integer, ByVal TotalPage As Integer)
         If LastPanelCount > TotalPage Then
             RaiseEvent PanelRemoved()
         End If
+        LastPanelCount = TotalPage
     End Sub
     ''' <summary>
-    ''' Reported as an addition without updating LastPanelCount.
+    ''' Reported as an addition, and LastPanelCount is updated to the current count.
     ''' </summary>
     Private Sub SpecialPaste()
         RaiseEvent PanelAdded()
+        LastPanelCount = CurrentDoc.Inboxes.dScroll.PageCount
     End Sub
     ''' <summary>
     ''' Requires the main window to exist. CleanUp must be called to detach from it.
