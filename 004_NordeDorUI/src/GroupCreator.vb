@@ -448,8 +448,8 @@ Public Class GroupCreator
     End Function
 
     ''' <summary>
-    ''' Rebuilds the participant list from NeedUserInfo and empties the tree, but does not touch the
-    ''' grouped-ID list.
+    ''' Rebuilds the participant list from NeedUserInfo and empties the tree and the grouped-ID
+    ''' list.
     ''' </summary>
     Public Sub loadWithoutGroups()
         Try
@@ -457,6 +457,7 @@ Public Class GroupCreator
             clbParticipants.Items.Clear()
             m_hashDataTable.Clear()
             tvGroupings.Nodes.Clear()
+            m_listOfUsersInGroups.Clear()
 
             Dim dsNewUserData As New DataSet
             Dim dtData As DataTable = Nothing
@@ -570,6 +571,7 @@ Public Class GroupCreator
         Try
             clbParticipants.Items.Clear()
             tvGroupings.Nodes.Clear()
+            m_listOfUsersInGroups.Clear()
             m_hashDataTable.Clear()
             Dim dsNewUserData As New DataSet
             Dim dtData As DataTable = Nothing
