@@ -317,6 +317,7 @@ Public Class LogSender
                                     End Try
                                     Exit While
                                 Catch ex As Exception
+                                    nErrCode = 900000000
                                     Dim errSend As New ErrorSendDel(AddressOf Me.ErrorSend)
                                     Try
                                         Me.Invoke(errSend, nErrCode, ex.Message)
@@ -328,8 +329,9 @@ Public Class LogSender
 
                                 Dim sRetMessage As String = String.Empty
                                 ' The server's retCode is written into nErrCode by reference; a
-                                ' reply without retCode leaves it unchanged.
+                                ' reply that cannot be read sets it from the returned value.
                                 Dim retValue As Integer = getRetValue(sServerData, nErrCode, sRetMessage)
+                                If nErrCode = 0 Then nErrCode = retValue
 
 
                                 ' Checked after the send so that a cancelled upload shows no error

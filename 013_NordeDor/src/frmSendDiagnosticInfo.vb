@@ -348,6 +348,7 @@ Public Class frmSendDiagnosticInfo
                                         Me.Invoke(ee, nError, webEx.Message)
                                         Exit Do
                                     Catch ex As Exception
+                                        nError = 900000000
                                         Dim ee As ErrorSendDel = New ErrorSendDel(AddressOf Me.ErrorSend)
                                         Me.Invoke(ee, nError, ex.Message)
                                         Exit Do
@@ -358,6 +359,7 @@ Public Class frmSendDiagnosticInfo
                                     ' Sets nError from the reply's retCode through ByRef. A
                                     ' nonzero code stops the upload.
                                     nRetVal = getRetValue(xmlRet, nError, sErrMessage)
+                                    If nError = 0 Then nError = nRetVal
 
                                     'if we aborted the transmission, get out with no error
                                     If bClose Then
