@@ -148,7 +148,9 @@ Partial Public Class NordeDorControls
             If Not m_IsVertical = value Then
                 m_IsVertical = value
                 If Not m_suppressLayoutChanges Then
+                    m_IsVerticalChanged = True
                     UpdateLayout()
+                    m_IsVerticalChanged = False
                 Else
                     m_IsVerticalChanged = True
                 End If
@@ -1051,6 +1053,8 @@ Partial Public Class NordeDorControls
                 Return Me.WorkstationListIsUndocked
             Case NordeDorControlType.AnimationTimeline
                 Return Me.AnimationTimelineIsUndocked
+            Case NordeDorControlType.OnTask
+                Return Me.OnTaskIsUndocked
             Case Else
                 ' Types not listed are logged and reported as docked.
                 Log.WriteError("Cannot determine undocked-ness of control " & type.ToString & " at " & New StackTrace().ToString)
