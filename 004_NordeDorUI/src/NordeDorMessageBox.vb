@@ -12,8 +12,9 @@ Public Class NordeDorMessageBox
     End Sub
 
     Public Shared Function DShow(<System.ComponentModel.Localizable(True)> ByVal message As String, <System.ComponentModel.Localizable(True)> ByVal caption As String) As DialogResult
-        Dim msgbox As New NordeDorMessageBox(message, caption)
-        Return msgbox.ShowDialog(mdiNORDEDOR.Instance)
+        Using msgbox As New NordeDorMessageBox(message, caption)
+            Return msgbox.ShowDialog(mdiNORDEDOR.Instance)
+        End Using
     End Function
 
     Private Sub NordeDorMessageBox_Load(sender As Object, e As System.EventArgs) Handles Me.Load
