@@ -1,7 +1,7 @@
 Public Class NotebookManager
     ''' <summary>
     ''' Returns the notebook's RetCode, 0 on success; after an exception it shows a message and
-    ''' falls through, returning 0.
+    ''' returns -1.
     ''' </summary>
     Public Shared Function OpenServerNotebook(ByVal nbName As String, ByVal dclassid As System.Guid, _
     ByVal cName As String, ByVal sharedNB As Boolean) As Integer
@@ -39,6 +39,7 @@ Public Class NotebookManager
         Catch ex As Exception
             NordeDor.Common.Log.WriteException(ex)
             MessageBox.Show(mdiNORDEDOR.Instance, String.Format(My.Resources.velravex.ErrorOccuredTryingToOpenNotebook, ex.Message), My.Resources.velravex.OpenNotebookError, MessageBoxButtons.OK)
+            Return -1
         End Try
 
     End Function
