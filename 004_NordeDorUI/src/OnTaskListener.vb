@@ -2,11 +2,12 @@ Public Class OnTaskListener
 
     Private Shared listenerThread As System.Threading.Thread
     ''' <summary>
-    ''' Starts True, so IsListening reports True before StartListening has ever run.
+    ''' Starts False, so IsListening reports False before StartListening has ever run.
     ''' </summary>
-    Private Shared bListenerRunning As Boolean = True
+    Private Shared bListenerRunning As Boolean = False
     Private Shared bLastTopmost As Boolean = False
     Private Shared bHaveSentUpdate As Boolean = False
+    Private Shared ReadOnly updateLock As New Object
 
     Public Shared ReadOnly Property IsListening() As Boolean
         Get
@@ -37,16 +38,16 @@ Public Class OnTaskListener
             ' Abort raises ThreadAbortException inside the loop, where it is caught and logged.
             listenerThread.Abort()
             listenerThread = Nothing
-            ' Goes out only if the last reported state was in front or nothing has been sent yet.
+            ' Always goes out when a session document is present.
             SendUpdate(False, False)
         End If
 
     End Sub
 
     Private Shared Sub SendUpdate(ByVal dykIsTopmost As Boolean, ByVal isListening As Boolean)
-        ' Sends only when the topmost state changes or no update has gone out yet; a change in
-        ' isListening alone never sends.
-        If dykIsTopmost <> bLastTopmost Or Not bHaveSentUpdate Then
+        ' Sends when the topmost state changes, no update has gone out yet, or listening ends.
+        SyncLock updateLock
+        If dykIsTopmost <> bLastTopmost Or Not bHaveSentUpdate Or Not isListening Then
             ' Updated even without a session document; bHaveSentUpdate then stays False, so every
             ' poll retries.
             bLastTopmost = dykIsTopmost
@@ -58,6 +59,7 @@ Public Class OnTaskListener
                 bHaveSentUpdate = True
             End If
         End If
+        End SyncLock
     End Sub
 
     Private Shared Function GetTopmost() As Boolean
