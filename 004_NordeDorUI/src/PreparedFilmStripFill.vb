@@ -15,12 +15,16 @@ Public Class PreparedFilmStripFill
         'create prepared notes filmstrip
         Dim doc As frmDocument = ServerCon.SessionDoc
         If (Not doc Is Nothing) Then
-            ' On failure this clears the filmstrip and stored notebook itself, so the next line
-            ' then assigns Nothing.
+            ' On failure this clears the filmstrip and stored notebook itself, so the flag is
+            ' cleared as well and the panel is left alone.
             PreparedNotesFilmstrip()
-            ' Add Prepared notes filmstrip to Expandable Panel
-            mdiNORDEDOR.Instance.ExpandableNordeDorControls1.PreparedNotes = doc.PreparedNotesFilmstrip
-            mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ActivateControl(NordeDor.Common.NordeDorControlType.PreparedNotes)
+            If mdiNORDEDOR.nbPreparedNotes Is Nothing Then
+                mdiNORDEDOR.boolPreparedNotes = False
+            Else
+                ' Add Prepared notes filmstrip to Expandable Panel
+                mdiNORDEDOR.Instance.ExpandableNordeDorControls1.PreparedNotes = doc.PreparedNotesFilmstrip
+                mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ActivateControl(NordeDor.Common.NordeDorControlType.PreparedNotes)
+            End If
             'prepared notes showing, disable active notebook commands that relate to image creation...(notebook should be surpressing stuff but this should be disabled for safety..that way changes require more testing)
 
             If mdiNORDEDOR.Instance.ActiveMdiChild Is ServerCon.SessionDoc Then
