@@ -235,7 +235,7 @@ Public Class ServerCon
                 For Each child As Form In CType(mdiNORDEDOR.Instance, Form).MdiChildren
                     If TypeOf child Is frmDocument Then
                         Dim mdiChild As frmDocument = CType(child, frmDocument)
-                        If mdiChild.Inboxes.dScroll.InSession Then
+                        If mdiChild.Inboxes.dScroll IsNot Nothing AndAlso mdiChild.Inboxes.dScroll.InSession Then
                             ' Unfinished animations are written into the notebook before the
                             ' document leaves the session.
                             If My.Forms.mdiNORDEDOR.LastPanelHasAnimation Then
@@ -353,7 +353,7 @@ Public Class ServerCon
             ' document itself is never touched.
             If (Not SessionDoc Is Nothing) AndAlso (SessionDoc.Moderator = False) Then
                 For Each child As Form In CType(mdiNORDEDOR.Instance, Form).MdiChildren
-                    If TypeOf child Is frmDocument AndAlso Not CType(child, frmDocument).Inboxes.dScroll.InSession Then
+                    If TypeOf child Is frmDocument AndAlso (CType(child, frmDocument).Inboxes.dScroll Is Nothing OrElse Not CType(child, frmDocument).Inboxes.dScroll.InSession) Then
 
                         ' A notebook is active only if viewing is allowed and the client is not
                         ' synch-locked. For example, Value True while locked still gives Active
