@@ -73,6 +73,7 @@ Partial Public Class SessionHandlers
                 Else
                     ErrorHandling(frmSt.RetCode)
                 End If
+                frmSt.Dispose()
             Else
                 Dim frmS As New frmSessionAdvanced2(mClassID, My.Resources.StartSession, False)
                 If frmS.RetCode = 0 Then
@@ -86,6 +87,7 @@ Partial Public Class SessionHandlers
                 Else
                     ErrorHandling(frmS.RetCode)
                 End If
+                frmS.Dispose()
             End If
         End If
 
@@ -133,6 +135,7 @@ Partial Public Class SessionHandlers
             Else
                 ErrorHandling(frmSt.RetCode)
             End If
+            frmSt.Dispose()
         Else
             Dim frmS As New frmSessionAdvanced2(mClassID, nBook, My.Resources.StartSession, False)
             If frmS.RetCode = 0 Then
@@ -144,6 +147,7 @@ Partial Public Class SessionHandlers
             Else
                 ErrorHandling(frmS.RetCode)
             End If
+            frmS.Dispose()
         End If
 
         Cursor.Current = Cursors.Default
@@ -207,6 +211,7 @@ Partial Public Class SessionHandlers
                             ErrorHandling(frmSt.RetCode)
                             retValue = False
                         End If
+                        frmSt.Dispose()
                     Else
                         Dim frmS As New frmSessionAdvanced2(mClassID, My.Resources.JoinSession, isUsingMedia)
                         If frmS.RetCode = 0 Then
@@ -221,6 +226,7 @@ Partial Public Class SessionHandlers
                             ErrorHandling(frmS.RetCode)
                             retValue = False
                         End If
+                        frmS.Dispose()
                     End If
                 Else
                     OnTaskListener.StartListening()
