@@ -21,9 +21,9 @@ Public Class SplashScreen
         m_Instance = Me
 
         With Screen.GetWorkingArea(Me.Bounds)
-            ' Working height 1040 and form height 300 give Top 370.
-            Me.Top = (.Height - Me.Bounds.Height) / 2
-            Me.Left = (.Width - Me.Bounds.Width) / 2
+            ' Working height 1040 and form height 300 give Top 370 below the working area's top.
+            Me.Top = .Top + (.Height - Me.Bounds.Height) / 2
+            Me.Left = .Left + (.Width - Me.Bounds.Width) / 2
         End With
 
     End Sub
