@@ -338,6 +338,7 @@ Public Class StartMenuBrowser
         '
         imgTree.Images.Add(ICONFOLDER.ToString(), imgStatic.Images(ICONFOLDER))
         imgTree.Images.Add(ICONFOLDEROPEN.ToString(), imgStatic.Images(ICONFOLDEROPEN))
+        imgTree.Images.Add(ICONFILEDEFAULT.ToString(), imgStatic.Images(ICONFILEDEFAULT))
     End Sub
 
     Private Sub LoadStartMenuDirectory()
