@@ -30,6 +30,7 @@ Public Class TaskPaneRedockedEventArgs
 
     Public Sub New(ByVal newControl As NordeDorControlType, ByVal collapse As Boolean)
         Control = newControl
+        Me.Collapse = collapse
     End Sub
 
 End Class
