@@ -79,7 +79,7 @@ Public Class ViewClass
 #End Region
 
     Public Overridable Function AlreadyEnrolled(ByVal ClassID As Guid) As Boolean
-        Return FindString("DCLASSID", "INCLASS", ClassID.ToString, ViewData)
+        Return ToFlag(FindString("DCLASSID", "INCLASS", ClassID.ToString, ViewData))
     End Function
 
     Public Overridable Sub BlockUser(ByVal UserName As String)
@@ -111,7 +111,7 @@ Public Class ViewClass
         Return NewListItem
     End Function
     Public Overridable Function GetClassUsingMedia(ByVal ClassID As Guid) As Boolean
-        Return ServerCon.User.bAllowMedia AndAlso FindString("DCLASSID", "USEMEDIA", ClassID.ToString, ViewData)
+        Return ServerCon.User.bAllowMedia AndAlso ToFlag(FindString("DCLASSID", "USEMEDIA", ClassID.ToString, ViewData))
     End Function
     Public Overridable Function GetClassSession(ByVal ClassID As Guid) As Boolean
         ' Only the text "1" counts as in session. A missing class or column yields an empty string
@@ -184,6 +184,9 @@ Public Class ViewClass
         Next
         Return String.Empty
     End Function
+    Protected Function ToFlag(ByVal Value As String) As Boolean
+        Return Value <> String.Empty AndAlso CBool(Value)
+    End Function
     Public Overridable Function GetClassName(ByVal ClassID As Guid) As String
         Return FindString("DCLASSID", "NAME", ClassID.ToString, ViewData)
     End Function
@@ -202,7 +205,7 @@ Public Class ViewClass
 
     End Function
     Public Overridable Function ModeratorPrivelages(ByVal ClassID As Guid) As Boolean
-        Return FindString("DCLASSID", "DCLASSUSERTYPEID", ClassID.ToString, ViewData)
+        Return ToFlag(FindString("DCLASSID", "DCLASSUSERTYPEID", ClassID.ToString, ViewData))
     End Function
     Public Overridable Function ReloadItems() As Integer
 
