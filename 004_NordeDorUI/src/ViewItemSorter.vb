@@ -47,7 +47,7 @@ Public Class viewItemSorter
             Dim comparison As Integer
             If sizeX > sizeY Then
                 comparison = 1
-            Else
+            ElseIf sizeX < sizeY Then
                 comparison = -1
             End If
             If m_order = SortOrder.Ascending Then
@@ -88,7 +88,7 @@ Public Class viewItemSorter
             Dim comparison As Integer
             If numX > numY Then
                 comparison = 1
-            Else
+            ElseIf numX < numY Then
                 comparison = -1
             End If
             If m_order = SortOrder.Ascending Then

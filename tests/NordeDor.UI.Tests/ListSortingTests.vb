@@ -18,5 +18,9 @@ Public Class ListSortingTests
         items = New ArrayList From {Item("big", "100 KB"), Item("small", "9 KB"), Item("mid", "20 KB")}
         items.Sort(New viewItemSorter With {.ColumnIndex = 1, .SortAs = SortType.SizeType, .Sorting = SortOrder.Ascending})
         Assert.Equal({"small", "mid", "big"}, items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+
+        ' Equal sizes compare as equal, so a sort never sees an item as less than itself.
+        Dim sizes As New viewItemSorter With {.ColumnIndex = 1, .SortAs = SortType.SizeType, .Sorting = SortOrder.Ascending}
+        Assert.Equal(0, sizes.Compare(Item("a", "5 KB"), Item("b", "5 KB")))
     End Sub
 End Class
