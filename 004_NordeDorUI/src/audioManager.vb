@@ -303,7 +303,6 @@ Public Class audioManager
       If audioFile.DoesExist Then
         Dim aNav As New PageNav(Guid.NewGuid, ServerCon.SessionDoc.Inboxes.dScroll.Book.GetPages(1).UniqueID, 1)
         ServerCon.SessionDoc.Inboxes.dScroll.addObject(aNav, ServerCon.SessionDoc.Inboxes.dScroll.activePage)
-        ServerCon.SessionDoc.Inboxes.dScroll.addObject(aNav, ServerCon.SessionDoc.Inboxes.dScroll.activePage)
 
         Dim myAudioEvent As New StartAudio(False, audioID)
         ' Elapsed time since the warm-up-adjusted start. A start of 10:00:00 shifted by 1.5 s,
@@ -376,6 +375,7 @@ Public Class audioManager
       If retVal = 0 Then
         ' Resets so the first seek error of this playback is shown to the user again.
         lastSeekAudioError = 0
+        If wmpPlayer IsNot Nothing Then wmpPlayer.controls.stop()
         wmpPlayer = New WMPLib.WindowsMediaPlayerClass()
         wmpPlayer.URL = audioFile.FileName
         wmpPlayer.controls.play()
