@@ -295,6 +295,7 @@ Public Class clsDemonstrationModeMonitor
         Else
             bmap = Nothing
             Log.WriteError("Errorneous call to CaptureCurrent for Monitor")
+            Return
         End If
 
         Dim doc As frmDocument = Nothing
