@@ -73,7 +73,7 @@ Public Class exceptionHandling
                 NordeDor.Common.Log.WriteFormatted("SINGLE INSTANCE EXCEPTION", _
                                                  String.Format("A signle-instance application exception has occurred. " & _
                                                                 "This instance of the NordeDor Client will silently close. " & _
-                                                                "CmdLine Args: {0}", My.Application.CommandLineArgs))
+                                                                "CmdLine Args: {0}", String.Join(" ", New System.Collections.Generic.List(Of String)(My.Application.CommandLineArgs).ToArray())))
                 NordeDor.Common.Log.WriteException(ex)
             ElseIf TypeOf ex Is ArgumentException AndAlso ex.Message = "Width must be non-negative." AndAlso _
                    ex.StackTrace.StartsWith("   at System.Windows.Rect.set_Width(Double value)" & Environment.NewLine & "   at MS.Internal.PtsHost.TextParaClient.RectanglesFromDcpRangeOfSimpleLine" & _
