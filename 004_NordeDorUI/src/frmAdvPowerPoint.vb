@@ -81,6 +81,11 @@ Partial Public Class frmAdvPowerPoint
             End Try
         ElseIf msg.ToLower = "exception" Then
             MessageBox.Show(Me, My.Resources.velravex.AnErrorHasOccured, My.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If (Not importTool Is Nothing) Then
+                importTool.ClosePowerPoint()
+                importTool.Dispose()
+                importTool = Nothing
+            End If
             Me.DialogResult = Windows.Forms.DialogResult.Cancel
         ElseIf msg.ToLower = "cancel" Then
             ' importTool is already Nothing if a "done" message was handled first.
@@ -205,12 +210,20 @@ Partial Public Class frmAdvPowerPoint
                 importTool.ImportPresentation()
             Else
                 MessageBox.Show(Me, Errors.getMessage(intErrorCode), My.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                importTool.ClosePowerPoint()
+                importTool.Dispose()
+                importTool = Nothing
                 Me.DialogResult = Windows.Forms.DialogResult.Cancel
             End If
 
         Catch ex As Exception
             MessageBox.Show(Me, My.Resources.velravex.ErrorOpeningPowerPointFile, My.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Log.WriteException(ex)
+            If (Not importTool Is Nothing) Then
+                importTool.ClosePowerPoint()
+                importTool.Dispose()
+                importTool = Nothing
+            End If
             Windows.Forms.Cursor.Current = Cursors.Default
             Me.DialogResult = Windows.Forms.DialogResult.Cancel
         End Try
