@@ -91,7 +91,6 @@ Public Class frmAttendanceSimple2
                         ret = ServerCon.Srv.SaveAttendanceDataSimple(ServerCon.User.gNodeID, gClassID, 1, _
                                                                       txtNotes.Text, retStr, _
                                                                       presentSet)
-                        MessageBox.Show(My.Resources.InfoWasSaved, My.Resources.Resources.RecordSaved, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Else
                         Exit Sub
                     End If
@@ -100,6 +99,7 @@ Public Class frmAttendanceSimple2
                 End If
                 If ret = 0 Then
                     lblStatus.Visible = True
+                    MessageBox.Show(My.Resources.InfoWasSaved, My.Resources.Resources.RecordSaved, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Else
                     Throw New Exception(NordeDor.Common.Errors.getMessage(ret))
                 End If
@@ -319,6 +319,7 @@ Public Class frmAttendanceSimple2
             End If
         Catch ex As Exception
             Log.WriteException(ex)
+            Throw
         End Try
     End Sub
 
@@ -430,6 +431,7 @@ Public Class frmAttendanceSimple2
             Me.ResumeLayout()
         Catch ex As Exception
             log.WriteException(ex)
+            Me.ResumeLayout()
             MessageBox.Show(String.Format("{0}{1}{2}", My.Resources.ErrorSettingAttendance, Environment.NewLine, My.Resources.IfProblemPersists), My.Resources.ErrorMsg, MessageBoxButtons.OK)
         End Try
     End Sub
@@ -510,9 +512,10 @@ Public Class frmAttendanceSimple2
                 gClassID = ServerCon.SessionX.ClassID
                 SetDeterminer()
             Else
-                ' do nothing.
+                ' Neither a session nor a monitor is open, so there is nothing to load.
+                Return False
             End If
-            ' With neither a session nor a monitor, gClassID is still Guid.Empty when this runs.
+            ' Only a session or a monitor reaches this point, and each has set gClassID.
             GetDatabaseData()
         Catch ex As Exception
             Log.WriteException(ex)
@@ -1047,6 +1050,7 @@ Public Class frmAttendanceSimple2
             Catch ex As Exception
                 Log.WriteException(ex)
                 Me.Close()
+                Return False
             End Try
             ' GetTempFileName creates a .tmp file. The .htm path is a separate file created by
             ' CreateText.
