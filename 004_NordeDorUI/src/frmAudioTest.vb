@@ -113,6 +113,7 @@ Public Class frmAudioTest
         currentStep = 0
         btnNext.Enabled = True
         ' Starting over discards the controller along with the previous recording.
+        mdiNORDEDOR.Instance.audioController.StopAudio()
         mdiNORDEDOR.Instance.audioController = New audioManager
     End Sub
 End Class
