@@ -80,7 +80,7 @@ Public Class frmAudioTransfer
                     Dim ts As New TimeSpan(0, 0, 0, 0, msTime)
                     ' Under a whole second rounds up, e.g. 400 ms shows as 0 min 1 s; otherwise
                     ' seconds are truncated, so 2500 ms shows 2 s.
-                    If ts.Milliseconds > 0 And ts.Seconds = 0 Then
+                    If ts.Milliseconds > 0 And ts.TotalSeconds < 1 Then
                         'Increment 1 second so remaider of 1 second to be greater
                         Dim incSecond As New TimeSpan(0, 0, 1)
                         ts = ts.Add(incSecond)
@@ -238,5 +238,9 @@ Public Class frmAudioTransfer
             End If
 
         End If
+    End Sub
+
+    Private Sub frmAudioTransfer_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        RemoveHandler Me.currentAudioFile.AudioEvent, AddressOf Me.audioEventCallback
     End Sub
 End Class
