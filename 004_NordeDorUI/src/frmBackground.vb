@@ -197,7 +197,9 @@ Public Class frmBackground
 
         ' Blank has no image file, so the preview is simply emptied.
         If Background.Equals(gBlank) Then
+            Dim oldImage As Image = pbPreview.Image
             pbPreview.Image = Nothing
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         Else
             Try
                 ' Guid.ToString gives the hyphenated form without braces. For example, gP_HL reads
@@ -207,7 +209,9 @@ Public Class frmBackground
                 ' and leaves the previous preview image in place. A failure inside SquishSignature
                 ' instead returns Nothing, which clears the preview.
                 oImage = SquishSignature(CShort(pbPreview.Width), CShort(pbPreview.Height), backFilename)
+                Dim oldImage As Image = pbPreview.Image
                 pbPreview.Image = oImage
+                If oldImage IsNot Nothing Then oldImage.Dispose()
             Catch ex As Exception
                 Log.WriteException(ex)
             End Try
@@ -223,9 +227,9 @@ Public Class frmBackground
     ''' </summary>
     Private Function SquishSignature(ByVal PicWidth As Short, ByVal PicHeight As Short, ByVal Source As String) As System.Drawing.Image
 
-        Dim flPic As System.Drawing.Bitmap
+        Dim flPic As System.Drawing.Bitmap = Nothing
         Dim flImg As System.Drawing.Bitmap
-        Dim flGph As System.Drawing.Graphics
+        Dim flGph As System.Drawing.Graphics = Nothing
         Try
             ' Throws for a missing or unreadable file. The Catch turns that into Nothing.
             flPic = New System.Drawing.Bitmap(Source)
@@ -249,6 +253,9 @@ Public Class frmBackground
         Catch ex As Exception
             Log.WriteException(ex)
             SquishSignature = Nothing
+        Finally
+            If flGph IsNot Nothing Then flGph.Dispose()
+            If flPic IsNot Nothing Then flPic.Dispose()
         End Try
     End Function
 
