@@ -270,6 +270,7 @@ Public Class frmBasicPartPanelManagement
         AddHandler mdiNORDEDOR.Instance.WindowsNeedClosing, AddressOf closewindow
         AddHandler mdiNORDEDOR.Instance.CloseSessionWindows, AddressOf closewindow
         AddHandler mdiNORDEDOR.Instance.WorkGroupsChanged, AddressOf handleWorkGroupsChange
+        AddHandler mdiNORDEDOR.Instance.UserNamePreferenceChanged, AddressOf UserNamePreferenceChangedHandler
     End Sub
 
     ' hand activation of form
@@ -788,7 +789,8 @@ Public Class frmBasicPartPanelManagement
                         ' The text must match the "lastname, firstname" form that
                         ' GeneratePartsList put in the list. Students with the same display name
                         ' are selected or cleared together.
-                        instructor("Selected") = connParts.CheckedItems.Contains(instructor("lastname").ToString() + ", " + instructor("firstname").ToString())
+                        instructor("Selected") = connParts.CheckedItems.Contains(IIf(instructor("lastname").Equals(String.Empty) And instructor("firstname").Equals(String.Empty),
+                                                    "None, None", instructor("lastname").ToString() + ", " + instructor("firstname").ToString()))
                     Else
                         instructor("Selected") = connParts.CheckedItems.Contains(instructor("DuserID"))
                     End If
@@ -1161,7 +1163,9 @@ Public Class frmBasicPartPanelManagement
             indx = PushedQueue.Count - 1
             While indx >= 0
                 If PushedQueue.Item(indx).User = userID Then
-                    lvSubmissions.Items(indx).Checked = True
+                    For Each lvi As ListViewItem In lvSubmissions.Items
+                        If lvi.SubItems(3).Text = indx.ToString Then lvi.Checked = True
+                    Next
                     Exit While
                 End If
                 indx = indx - 1
