@@ -122,6 +122,7 @@ Friend Class frmClock
                 minutesleft = minutesleft - 1
                 valueChangedAutomatically = True
                 adjMin.Value = minutesleft
+                adjSec.Value = secondsLeft
                 valueChangedAutomatically = False
             Else
                 secondsLeft = secondsLeft - 1
@@ -147,6 +148,7 @@ Friend Class frmClock
                 ' straight after it.
                 valueChangedAutomatically = True
                 adjMin.Value = minutesleft
+                adjSec.Value = secondsLeft
                 valueChangedAutomatically = False
             Else
                 secondsLeft = secondsLeft - 1
@@ -232,7 +234,7 @@ Friend Class frmClock
             Dim status As String = String.Empty
             Dim rtn As Integer = ServerCon.SessionX.SessionGetDuration(status)
             ' The second flag False tells clients the countdown is paused at the current value.
-            Dim cmd As New ShowTimer(True, False, minutesleft, secondsLeft, status)
+            Dim cmd As New ShowTimer(chkShowToPart.Checked, False, minutesleft, secondsLeft, status)
             ServerCon.SessionDoc.transmitCmd(cmd)
         End If
     End Sub
