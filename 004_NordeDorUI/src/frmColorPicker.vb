@@ -144,6 +144,7 @@ Public Class frmColorPicker
 
     Private Sub frmColorPicker_Closed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Closed
         m_Instance = Nothing
+        RemoveHandler mdiNORDEDOR.Instance.WindowsNeedClosing, AddressOf closewindow
     End Sub
 
     Private Sub color_SingleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pnlBlue.Click, pnlRed.Click, pnlFuscia.Click, pnlAqua.Click, pnlLime.Click, pnlYellow.Click, pnlGrey.Click, pnlTeal.Click, pnlOlive.Click, pnlSilver.Click, pnlWhite.Click, pnlPurple.Click, pnlBlack.Click, pnlNavy.Click, pnlGreen.Click, pnlMaroon.Click, pnlSeaGreen.Click, pnlGold.Click, pnlOrange.Click, pnlBrown.Click
