@@ -131,9 +131,10 @@ Public Class frmConfigProjector
 
 
                         newForm.moveMe()
-                        ' With no active MDI child this throws. The Catch below logs it, and the
-                        ' dialog still closes.
-                        newForm.theActiveDocument = mdiNORDEDOR.Instance.ActiveMdiChild.Text
+                        ' The active document name is passed only when an MDI child is open.
+                        If mdiNORDEDOR.Instance.ActiveMdiChild IsNot Nothing Then
+                            newForm.theActiveDocument = mdiNORDEDOR.Instance.ActiveMdiChild.Text
+                        End If
                         newForm.Show()
                         frmProjectorMode.returnNordeDor = True
                         frmProjectorMode.bReturnScreen = chgHold
@@ -161,7 +162,9 @@ Public Class frmConfigProjector
                         frmProjectorMode.bPrimary = Not (chgHold)
 
                         newForm.moveMe()
-                        newForm.theActiveDocument = mdiNORDEDOR.Instance.ActiveMdiChild.Text
+                        If mdiNORDEDOR.Instance.ActiveMdiChild IsNot Nothing Then
+                            newForm.theActiveDocument = mdiNORDEDOR.Instance.ActiveMdiChild.Text
+                        End If
                         newForm.Show()
                         frmProjectorMode.bReturnScreen = chgHold
 
@@ -195,7 +198,7 @@ Public Class frmConfigProjector
 
         ' This runs after the Catch, so the projector is hidden during a running demonstration
         ' broadcast whichever branch ran.
-        If (clsDemonstrationMode.Instance IsNot Nothing AndAlso clsDemonstrationMode.Instance.IsRunning) Then
+        If (clsDemonstrationMode.Instance IsNot Nothing AndAlso clsDemonstrationMode.Instance.IsRunning AndAlso frmProjectorMode.Instance IsNot Nothing) Then
             frmProjectorMode.Instance.Visible = False
             mdiNORDEDOR.Instance.ShowNotifyIcon(My.Resources.velravex.ProjectorHiddenWhileBroadcasting)
         End If
@@ -338,7 +341,7 @@ Public Class frmConfigProjector
             Try
                 Log.WriteError("Error in projector config with screen bounds:" + Screen.PrimaryScreen.Bounds.ToString())
             Catch ex2 As Exception
-                Log.WriteException(ex)
+                Log.WriteException(ex2)
             End Try
             Me.GroupBox1.Enabled = False
         End Try
