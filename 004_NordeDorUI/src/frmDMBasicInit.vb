@@ -80,7 +80,7 @@ Public Class frmDMBasicInit
                 dm = New DemoMode(CmdType.CI_START_DEMO_MODE, 500, 1000, width, height, User.strUserID, User.strUserID, iMiniScreenState)
                 SessionX.bDemonstrationRunning = True
             Else
-                dm = New DemoMode(CmdType.CI_START_RECEIVING_NODE, 500, 1000, width, height, dtParticipants.Rows(lbBroadcaster.SelectedIndex)("DUserID").ToString, User.strUserID, iMiniScreenState)
+                dm = New DemoMode(CmdType.CI_START_RECEIVING_NODE, 500, 1000, width, height, SelectedBroadcasterID(), User.strUserID, iMiniScreenState)
             End If
 
             ' The command goes to the session first. A moderator then also handles it locally
@@ -164,6 +164,10 @@ Public Class frmDMBasicInit
             If dtParticipants.Rows.Count = 0 Then
                 dtParticipants = Nothing
             End If
+            If lbBroadcaster.Items.Count = 0 Then
+                rbMod.Checked = True
+                rbPart.Enabled = False
+            End If
         Else
             rbLowBandwidth.Enabled = False
             rbHighBandwidth.Enabled = False
@@ -175,6 +179,17 @@ Public Class frmDMBasicInit
         End If
         
     End Sub
+
+    Private Function SelectedBroadcasterID() As String
+        Dim iIndex As Integer = lbBroadcaster.SelectedIndex
+        For Each dr As DataRow In dtParticipants.Rows
+            If Not dr("DUserID").Equals(User.strUserID) Then
+                If iIndex = 0 Then Return dr("DUserID").ToString
+                iIndex -= 1
+            End If
+        Next
+        Return Nothing
+    End Function
 
     ''' <summary>
     ''' The new value is ignored. The reload reads Preferences.StatusUseNames itself.
@@ -257,7 +272,7 @@ Public Class frmDMBasicInit
             End If
         End If
         dm = New DemoMode
-        Dim iMiniScreenState As Integer = CInt(rbLowBandwidth.Checked)
+        Dim iMiniScreenState As Integer = Math.Abs(CInt(rbLowBandwidth.Checked))
         Dim height As Integer = Screen.PrimaryScreen.Bounds.Height
         Dim width As Integer = Screen.PrimaryScreen.Bounds.Width
         If rbHighBandwidth.Checked Then
@@ -273,7 +288,7 @@ Public Class frmDMBasicInit
             dm = New DemoMode(CmdType.CI_START_DEMO_MODE, 400, 1000, width, height, User.strUserID, User.strUserID, iMiniScreenState)
             SessionX.bDemonstrationRunning = True
         Else
-            dm = New DemoMode(CmdType.CI_START_RECEIVING_NODE, 400, 1000, width, height, dtParticipants.Rows(lbBroadcaster.SelectedIndex)("DUserID").ToString, User.strUserID, iMiniScreenState)
+            dm = New DemoMode(CmdType.CI_START_RECEIVING_NODE, 400, 1000, width, height, SelectedBroadcasterID(), User.strUserID, iMiniScreenState)
 
         End If
 
