@@ -47,7 +47,7 @@ Public Class frmDMBroadcaster
         ' The toolbar hides itself first so that it is not part of the capture, and shows again
         ' afterwards.
         Me.Hide()
-        mdiNORDEDOR.Instance.Invalidate()
+        mdiNORDEDOR.Instance.Refresh()
         Threading.Thread.Sleep(100)
         clsDemonstrationMode.Instance.CaptureCurrent()
         Me.Show()

@@ -58,7 +58,7 @@ Public Class frmDMBroadcasterMonitor
         ' The panel is hidden and the UI thread paused 100 ms so the screen can repaint without
         ' this top-most panel before the capture.
         Me.Hide()
-        mdiNORDEDOR.Instance.Invalidate()
+        mdiNORDEDOR.Instance.Refresh()
         Threading.Thread.Sleep(100) 'wait a sec
         clsDemonstrationModeMonitor.Instance.CaptureCurrent()
         Me.Show()
