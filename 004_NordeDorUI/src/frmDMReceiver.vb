@@ -31,10 +31,13 @@ Public Class frmDMReceiver
             ' The current frame is redrawn at the new dimensions so it keeps showing until the
             ' next one arrives.
             Dim bmap As Bitmap = New Bitmap(wdth, ht)
-            Dim g As Graphics = Graphics.FromImage(bmap)
-            ' Reads through Instance, so Load must already have run.
-            g.DrawImage(Instance.theOnePic.Image, 0, 0, wdth, ht)
+            Using g As Graphics = Graphics.FromImage(bmap)
+                ' Reads through Instance, so Load must already have run.
+                g.DrawImage(Instance.theOnePic.Image, 0, 0, wdth, ht)
+            End Using
+            Dim oldImage As Image = theOnePic.Image
             theOnePic.Image = bmap
+            oldImage.Dispose()
         End If
 
         ResizeAndReposition()
