@@ -61,18 +61,18 @@ Partial Public Class frmDocument
     End Sub
 
     Private Sub frmDocument_MouseWheel(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
-        If (Me.Bounds.Contains(e.Location)) Then
+        If (Me.ClientRectangle.Contains(e.Location)) Then
             Dim click As Integer = 120
-            ' The total restarts at zero on every event, so only this event's delta is compared
-            ' with one 120-unit notch.
+            ' The total restarts at zero on every event, so only this event's delta decides
+            ' the direction.
             Dim total As Integer = 0
             total += e.Delta
             Try
                 ' Wheel paging is ignored during a replay or while synchronisation is locked.
                 If (Not (InActiveReplay)) And mdiNORDEDOR.MySynchState <> SynchState.synchLocked Then
-                    ' A delta of 120 or more turns back a page. Any other delta, including small
-                    ' positive ones, turns forward.
-                    If total >= click Then
+                    ' Any positive delta, including small ones, turns back a page. Any other delta
+                    ' turns forward.
+                    If total > 0 Then
                         NavigatePrevious()
                     Else
                         NavigateNext()
