@@ -404,11 +404,12 @@ Partial Public Class frmDocument
 
     Private Sub Inboxes_RequestInsertBackground()
 
-        Dim frmBackground As New frmBackground()
-        frmBackground.Owner = Me
-        ' ShowDialog blocks until the dialog closes, so the projector redraw below shows the
-        ' background as chosen.
-        frmBackground.ShowDialog()
+        Using frmBackground As New frmBackground()
+            frmBackground.Owner = Me
+            ' ShowDialog blocks until the dialog closes, so the projector redraw below shows the
+            ' background as chosen.
+            frmBackground.ShowDialog()
+        End Using
 
         If mdiNORDEDOR.Instance.isProjectorMode Then
             frmProjectorMode.Instance.redraw()
@@ -546,7 +547,7 @@ Partial Public Class frmDocument
     Private Sub Inboxes_PageChanging(ByVal currentPage As Integer)
         Try
             If mdiNORDEDOR.Instance.ActiveMdiChild Is Me Then
-                If currentPage >= 0 Or currentPage <= Inboxes.dScroll.Book.GetPages().Count Or Inboxes.dScroll.Book.GetPages(currentPage).IsDirty Then
+                If currentPage >= 1 AndAlso currentPage <= Inboxes.dScroll.Book.GetPages().Count AndAlso Inboxes.dScroll.Book.GetPages(currentPage).IsDirty Then
                     mdiNORDEDOR.Instance.imageCache.AddPageToQueue(Inboxes.dScroll.Book.GetPages(currentPage), currentPage, Me.MyFilmStrip.ID, CType(Me.Tag, Guid), Not Inboxes.dScroll.InSession)
                 End If
 
