@@ -326,9 +326,13 @@ Partial Public Class frmDocument
     Private Sub InboxEmbeddedPoll_Edit(ByRef d As DPoll, ByRef cancelled As Boolean)
         Dim f As New frmInsertPoll
         f.EmbeddedPoll_Edit(d)
-        f.ShowDialog()
-        ' d is replaced with the dialog's Poll however the dialog was closed.
-        d = f.Poll
+        If f.ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then
+            cancelled = True
+        Else
+            ' d is replaced with the dialog's Poll unless the dialog was cancelled.
+            d = f.Poll
+        End If
+        f.Dispose()
     End Sub
 
 #End Region
@@ -431,7 +435,7 @@ Partial Public Class frmDocument
 
 
 
-        If System.Environment.OSVersion.Version.Major >= 6 AndAlso System.Environment.OSVersion.Version.Minor >= 1 Then
+        If System.Environment.OSVersion.Version.Major > 6 OrElse (System.Environment.OSVersion.Version.Major = 6 AndAlso System.Environment.OSVersion.Version.Minor >= 1) Then
             'check if it is windows 7 or newer because vista seems to mess up
             'Update the privatenotepad
             mdiNORDEDOR.Instance.ExpandableNordeDorControls1.RefreshPrivateNotes()
