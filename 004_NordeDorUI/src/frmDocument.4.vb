@@ -677,7 +677,7 @@ Partial Public Class frmDocument
         End If
 
         If frmProjectorMode.Instance IsNot Nothing AndAlso frmProjectorMode.Instance.Inboxes IsNot Nothing AndAlso frmProjectorMode.Instance.Inboxes.activeRichTextBox IsNot Nothing Then
-            frmProjectorMode.Inboxes.activeRichTextBox.Focus()
+            frmProjectorMode.Instance.Inboxes.UnfocusActiveRichtTextBox()
         End If
 
     End Sub
