@@ -356,7 +356,7 @@ Public Sub insertNewPanelBefore()
     End If
     Inboxes.dScroll.insertNewPanelBefore(Inboxes.dScroll.activePage)
     MyFilmStrip.addImage(Guid.NewGuid, "", Inboxes.dScroll.activePage - 1)
-    mdiNORDEDOR.Instance.imageCache.AddPageToQueue(Inboxes.dScroll.Book.GetPages(Inboxes.ActivePage), Inboxes.ActivePage, MyFilmStrip.ID, Tag, Not Inboxes.dScroll.InSession)
+    mdiNORDEDOR.Instance.imageCache.AddPageToQueue(Inboxes.dScroll.Book.GetPages(Inboxes.dScroll.activePage - 1), Inboxes.dScroll.activePage - 1, MyFilmStrip.ID, Tag, Not Inboxes.dScroll.InSession)
     Inboxes.dScroll.JumpToPanel(Inboxes.dScroll.activePage - 1)
     UpdateFilmStrip()
 End Sub
