@@ -29,6 +29,7 @@ Partial Public Class frmDocument
     ''' state, Moderator, selection, sync lock and replay.
     ''' </summary>
     Public Sub EnableDocumentItems()
+        Dim bLayoutSuspended As Boolean = False
         Try
             Dim bCanInsert As Boolean
             Dim bCanToolToolbar As Boolean
@@ -46,6 +47,7 @@ Partial Public Class frmDocument
                 End If
                 .DotNetBarManager1.SuspendLayout = True
                 .RibbonControl1.SuspendLayout()
+                bLayoutSuspended = True
 
                 .bSave.Enabled = True
                 .bSave2.Enabled = True
@@ -282,6 +284,10 @@ Partial Public Class frmDocument
 
         Catch ex As Exception
             Log.WriteException(ex)
+            If bLayoutSuspended Then
+                mdiNORDEDOR.Instance.RibbonControl1.ResumeLayout(False)
+                mdiNORDEDOR.Instance.DotNetBarManager1.SuspendLayout = False
+            End If
             ' Any exception leaves the remaining items in their previous state. Inboxes,
             ' d_VerticalScroll and ChatControl are used without Nothing checks here.
             Exit Sub
@@ -300,6 +306,7 @@ Partial Public Class frmDocument
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub DisableDocumentItems()
+        Dim bLayoutSuspended As Boolean = False
         Try
             mdiNORDEDOR.Instance.barStatus.SuspendLayout()
             mdiNORDEDOR.Instance.RibbonControl1.SuspendLayout()
@@ -317,13 +324,16 @@ Partial Public Class frmDocument
                 ' Pending inbox edits are committed before the student margin leaves text mode and
                 ' is disabled.
                 CommitInboxChanges()
-                .StudentMargin.ExitTextMode()
-                .StudentMargin.IsEnabled = False
-                ' The margin is replaced with a fresh one built from the private-notes background.
-                mdiNORDEDOR.Instance.StudentMargin.dScroll.Margin = New ElviLio.Controls.Margin(mdiNORDEDOR.Instance.StudentMargin.dScroll.PrivateNotesBG)
+                If .StudentMargin IsNot Nothing Then
+                    .StudentMargin.ExitTextMode()
+                    .StudentMargin.IsEnabled = False
+                    ' The margin is replaced with a fresh one built from the private-notes background.
+                    mdiNORDEDOR.Instance.StudentMargin.dScroll.Margin = New ElviLio.Controls.Margin(mdiNORDEDOR.Instance.StudentMargin.dScroll.PrivateNotesBG)
+                End If
 
                 .DotNetBarManager1.SuspendLayout = True
                 .RibbonControl1.SuspendLayout()
+                bLayoutSuspended = True
 
                 .mnuSaveAs.Enabled = False
                 ' Save All and Close All stay available while any other notebook is still open.
@@ -459,6 +469,10 @@ Partial Public Class frmDocument
             End With
         Catch ex As Exception
             Log.WriteException(ex)
+            If bLayoutSuspended Then
+                mdiNORDEDOR.Instance.RibbonControl1.ResumeLayout(False)
+                mdiNORDEDOR.Instance.DotNetBarManager1.SuspendLayout = False
+            End If
             Exit Sub
         Finally
             mdiNORDEDOR.Instance.barStatus.ResumeLayout()
