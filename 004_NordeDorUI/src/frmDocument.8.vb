@@ -68,10 +68,9 @@ Partial Public Class frmDocument
         End If
         ' refresh private notes positions
         If e.Type = ScrollEventType.EndScroll Then
-            ' Private notes are refreshed only when the OS major version is 6 or more and the
-            ' minor version is 1 or more.
+            ' Private notes are refreshed only when the OS version is 6.1 or later.
             If Environment.OSVersion.Version.Major >= 6 Then
-                If Environment.OSVersion.Version.Minor >= 1 Then
+                If Environment.OSVersion.Version.Major > 6 OrElse Environment.OSVersion.Version.Minor >= 1 Then
                     mdiNORDEDOR.Instance.ExpandableNordeDorControls1.RefreshPrivateNotes()
                 End If
             End If
@@ -243,7 +242,7 @@ Partial Public Class frmDocument
 
                     ' refresh private notes positions
                     If Environment.OSVersion.Version.Major >= 6 Then
-                        If Environment.OSVersion.Version.Minor >= 1 Then
+                        If Environment.OSVersion.Version.Major > 6 OrElse Environment.OSVersion.Version.Minor >= 1 Then
                             mdiNORDEDOR.Instance.ExpandableNordeDorControls1.RefreshPrivateNotes()
                         End If
                     End If
@@ -254,7 +253,7 @@ Partial Public Class frmDocument
                 Else
                     ' refresh private notes positions
                     If Environment.OSVersion.Version.Major >= 6 Then
-                        If Environment.OSVersion.Version.Minor >= 1 Then
+                        If Environment.OSVersion.Version.Major > 6 OrElse Environment.OSVersion.Version.Minor >= 1 Then
                             mdiNORDEDOR.Instance.ExpandableNordeDorControls1.RefreshPrivateNotes()
                             pnlInboxContainer.Refresh()
                         End If
@@ -281,7 +280,7 @@ Partial Public Class frmDocument
                     End If
                 End If
 
-                If Not inboxIsVisible And Not ((scrollFractionOld > 1) And (scrollFractionOld < 0)) Then
+                If Not inboxIsVisible And Not ((scrollFractionOld > 1) Or (scrollFractionOld < 0)) Then
                     ' The pan is proportional to the fraction. With a height of 1500, a client
                     ' height of 900 and a fraction of 0.5, Y is -300 - 16 = -316.
                     Me.pnlInboxContainer.Location = New Point(Me.pnlInboxContainer.Location.X, -CInt((Me.pnlInboxContainer.Height - Me.ClientSize.Height) * scrollFractionOld) - HandrailMargin)
@@ -520,7 +519,7 @@ Partial Public Class frmDocument
             ' new page. For example, page 4 with onePanel 1000 gives 3000.
             e.NewValue = ((Inboxes.ActivePage - 1) * onePanel)
         ElseIf oldPage > Inboxes.ActivePage Then ' Scroll came from above and moved down to test page
-            Me.pnlInboxContainer.Location = New Point(Me.pnlInboxContainer.Location.X, Me.pnlInboxContainer.Height - Me.ClientSize.Height - 16)
+            Me.pnlInboxContainer.Location = New Point(Me.pnlInboxContainer.Location.X, -(Me.pnlInboxContainer.Height - Me.ClientSize.Height + 16))
             Me.pnlInboxContainer.Refresh()
             Me.updateCanvasVisibleArea()
             ' Moving backward sets the scroll value to the end of the new page. Page 2 with
@@ -762,6 +761,7 @@ Partial Public Class frmDocument
             nb = frmSave.OpenedNotebook
             PreparedFilmStripFill.SetPreparedNotes(nb)
         End If
+        frmSave.Dispose()
 
     End Sub
 
