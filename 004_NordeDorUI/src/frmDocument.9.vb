@@ -75,7 +75,7 @@ Partial Public Class frmDocument
 
         Inboxes.dScroll.insertNewPanelBefore(e.filmCell.PageNum)
         MyFilmStrip.addImage(Guid.NewGuid, "", e.filmCell.PageNum, True)
-        Inboxes.dScroll.JumpToPanel(e.filmCell.PageNum - 1)
+        Inboxes.dScroll.JumpToPanel(e.filmCell.PageNum)
         ' Every page is queued again because inserting shifts the page numbers of all later pages.
         UpdateFilmStrip()
     End Sub
@@ -164,7 +164,7 @@ Partial Public Class frmDocument
 #Region "Session Sending Methods"
 
     Private Sub Inboxes_editLabel(ByVal sAddress As String, ByVal sAlias As String, ByVal theColor As System.Drawing.Color, ByVal bUseToolTip As Boolean, gTag As Guid)
-        Dim frm As New frmSelectLink(sAddress, sAlias, theColor.Equals(Color.Blue), bUseToolTip) With {
+        Using frm As New frmSelectLink(sAddress, sAlias, theColor.Equals(Color.Blue), bUseToolTip) With {
             .Owner = mdiNORDEDOR.Instance
         }
         If frm.ShowDialog() = DialogResult.OK Then
@@ -176,6 +176,7 @@ Partial Public Class frmDocument
             End If
             Inboxes.applyLinkEdit(frmSelectLink.sLink, frmSelectLink.sAlias, newColor, frmSelectLink.UseTooltip, gTag)
         End If
+        End Using
     End Sub
 
 
