@@ -166,7 +166,12 @@ Public Class frmEnhancedScreenGrab
                 End If
 
             Else
-                frmSelectScreenShot.Instance.Close()
+                ' Hidden before the capture thread starts, so the toolbar is not in the image.
+                Me.Hide()
+
+                If frmSelectScreenShot.Instance IsNot Nothing Then
+                    frmSelectScreenShot.Instance.Close()
+                End If
 
                 'Cursor stuff
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
