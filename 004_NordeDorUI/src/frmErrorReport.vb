@@ -32,7 +32,7 @@ Public Class frmErrorReport
         ' First detail that part of the exception into the log file
         Dim errMesg As String
         If ex Is Nothing Then
-            errMesg = String.Format("Non-CLS-Complaint exception: Type={0}, String={1}", ex.GetType(), Me.ex.ToString())
+            errMesg = String.Format("Non-CLS-Complaint exception: Type={0}, String={1}", "Nothing", "Nothing")
         Else
             errMesg = Me.ex.Message + vbCr + vbCr + "Stack Trace:" + vbCr + Me.ex.StackTrace
         End If
@@ -41,7 +41,7 @@ Public Class frmErrorReport
         ' Now put the raw Exception into log as one big block (strings above probably won't be in-
         ' terprepted correctly by log analysis tool
         Common.Log.WriteFormatted("ERROR pt 2", "Raw exception follows")
-        Common.Log.WriteException(ex)
+        If ex IsNot Nothing Then Common.Log.WriteException(ex)
         ' First see if there's an issue with touching the LogSenderControl enough to get it
         '  to load and bind itself.
         Try
