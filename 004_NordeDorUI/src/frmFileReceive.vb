@@ -795,6 +795,11 @@ Partial Public Class frmFileReceive
                                         Me.lvFilesReceived.EndUpdate()
                                     End If
                                 End If
+                                ' A loop still exiting after a cancel is waited for before the
+                                ' group is queued, so it cannot dequeue and drop the group.
+                                If _FileDownloadThrd IsNot Nothing AndAlso _FileDownloadThrd.IsAlive AndAlso Not bFileDownloadInProgress Then
+                                    _FileDownloadThrd.Join()
+                                End If
                                 ' The group is queued even when the list has no rows or no group
                                 ' for this workstation.
                                 SynchronizedQueueEnqueueObj(mefilegroup)
@@ -804,6 +809,7 @@ Partial Public Class frmFileReceive
                                 If _FileDownloadThrd Is Nothing OrElse Not _FileDownloadThrd.IsAlive Then
                                     _FileDownloadThrd = New Thread(AddressOf LoopFileDownload)
                                     _FileDownloadThrd.Name = "Request Files Thread"
+                                    bFileDownloadInProgress = True
                                     _FileDownloadThrd.Start()
                                 End If
 
@@ -903,6 +909,7 @@ Partial Public Class frmFileReceive
                             If (newFile.Length > 0) Then
                                 FinalFileName = newFile
                                 Log.WriteFormatted("frmFileReceive", String.Format("WriteFileChunk() - Found an alternative name for the file: {0}", FinalFileName))
+                                InvokeUpdateFileTooltip(filedata.FileID, FinalFileName)
                             End If
 
                         Catch ex As Exception
@@ -941,6 +948,8 @@ Partial Public Class frmFileReceive
                         Else
                             AlternateFinalFileName = sSafeFileName + "_(0)"
                         End If
+
+                        AlternateFinalFileName = String.Format("{0}\{1}_{2}", sClassDirectory, AlternateFinalFileName, sReceivedFileName)
 
                         Log.WriteFormatted("frmFileReceive", String.Format("WriteFileChunk() - Preparing to move the downloaded file to final destination: {0}", AlternateFinalFileName))
                         Try
@@ -1690,7 +1699,7 @@ Partial Public Class frmFileReceive
 
         Public Overrides Function ToString() As String
             If _nOccuranceID > 0 Then
-                Return _sDUSERID + String.Format(sPrefixFormatString, _sDUSERID, _nOccuranceID)
+                Return String.Format(sPrefixFormatString, _sDUSERID, _nOccuranceID)
             Else
                 Return _sDUSERID
             End If
@@ -1720,20 +1729,29 @@ Partial Public Class frmFileReceive
                     Log.WriteException(ex)
                 End Try
 
-                If Not arr.Contains(sDUserID) Then
+                If Not ContainsPrefix(arr, sDUserID) Then
                     arr.Add(New WksPrefix(gWhoID, sDUserID, nOccuranceID))
                 Else
                     Dim sPrefix As String = String.Empty
                     Do
                         nOccuranceID += 1
                         sPrefix = String.Format(sPrefixFormatString, sDUserID, nOccuranceID)
-                    Loop While arr.Contains(sPrefix)
+                    Loop While ContainsPrefix(arr, sPrefix)
                     arr.Add(New WksPrefix(gWhoID, sDUserID, nOccuranceID))
                 End If
             Catch ex As Exception
                 Log.WriteException(ex)
             End Try
         End Sub
+
+        Private Shared Function ContainsPrefix(ByVal arr As ArrayList, ByVal sPrefix As String) As Boolean
+            For Each p As WksPrefix In arr
+                If p.ToString().Equals(sPrefix) Then
+                    Return True
+                End If
+            Next
+            Return False
+        End Function
 
         ''' <summary>
         ''' When nothing is found this returns an empty WksPrefix, not Nothing. Its WHOID is
