@@ -194,7 +194,7 @@ Public Class frmFileTransfer
                             End If
                         End If
                     Else
-                        If fiFileInfo.Length > nMaxFileLen Then
+                        If fiFileInfo.Length >= nMaxFileLen Then
                             If Not String.IsNullOrEmpty(MsgEx_MaxSize) Then
                                 If MsgEx_MaxSize.Length < 150 Then
                                     MsgEx_MaxSize = MsgEx_MaxSize & ", " & fiFileInfo.Name
@@ -249,7 +249,7 @@ Public Class frmFileTransfer
     Private Sub btnTransmit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTransmit.Click
         Try
             If rbLocCustom.Checked Then
-                If txtCustomLoc.Text = String.Empty Then
+                If txtCustomLoc.Text.Trim(" ") = String.Empty Then
                     MessageBox.Show(Me, My.Resources.velravex.InvalidCustomPath, My.Resources.velravex.InvalidPath, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     txtCustomLoc.Focus()
                     Return
@@ -259,8 +259,6 @@ Public Class frmFileTransfer
             'desktop and my documents locations are tracked by the radio buttons
             If rbLocCustom.Checked Then
                 If txtCustomLoc.Text <> String.Empty Then
-                    ' A custom path of only spaces leaves DestLoc at whatever the radio handlers
-                    ' last set.
                     If txtCustomLoc.Text.Trim(" ") <> String.Empty Then
                         DestLoc = txtCustomLoc.Text.ToString()
                     End If
@@ -488,18 +486,29 @@ Public Class frmFileTransfer
             ' passed in here.
             errorcode = _MCR.MCRSendFileGroup(MFG, lstMonitoredUsers, nSentBytes, nSentFileCount, bCancelled, 2, Guid.Empty)
             If Not (errorcode = 0) Then
-                MessageBox.Show(String.Format(My.Resources.velravex.ErrorDuringFileTransfer, errorcode), My.Resources.NordeDor, MessageBoxButtons.OK)
-                ' Setting DialogResult closes the form when it is shown as a dialog.
-                Me.DialogResult = Windows.Forms.DialogResult.OK
+                ShowTransferError(errorcode)
             End If
         Catch ex As Exception
             ' This fixed code marks an exception during sending, as opposed to an error code
             ' returned by MCRSendFileGroup.
             errorcode = 900006118
             Log.WriteException(ex, errorcode)
-            MessageBox.Show(String.Format(My.Resources.velravex.ErrorDuringFileTransfer, errorcode), My.Resources.NordeDor, MessageBoxButtons.OK)
-            Me.DialogResult = Windows.Forms.DialogResult.OK
+            ShowTransferError(errorcode)
         End Try
+    End Sub
+
+    Private Sub ShowTransferError(ByVal errorcode As Integer)
+        If Me.InvokeRequired Then
+            Try
+                Me.Invoke(New Action(Of Integer)(AddressOf ShowTransferError), errorcode)
+            Catch ex As InvalidOperationException
+                Log.WriteException(ex)
+            End Try
+            Return
+        End If
+        MessageBox.Show(Me, String.Format(My.Resources.velravex.ErrorDuringFileTransfer, errorcode), My.Resources.NordeDor, MessageBoxButtons.OK)
+        ' Setting DialogResult closes the form when it is shown as a dialog.
+        Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 
 
