@@ -144,7 +144,7 @@ Public Class frmInsertPoll
 
     Private Sub frmInsertPoll_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Above 96 DPI the form is resized so the buttons sit 20 px under the poll creator with 20
-        ' px below them; e.g. Bottom 300 and group height 50 give Height 390 and group Top 320.
+        ' px below them; e.g. Bottom 300 and group height 50 give client height 390 and group Top 320.
         If CDbl(NordeDor.ElviLio.InkSpaceConversion.DPI) > 96 Then
             ' This will make the button on the bottom not cut off the end of the websectino
             Dim topstart As Integer = PollCreator1.Bottom + 20
@@ -152,10 +152,10 @@ Public Class frmInsertPoll
             Dim currentheight As Integer = gbButtons.Height
             Dim bottomspace As Integer = 20
 
-            Me.Height = topstart + currentheight + bottomspace
+            Me.ClientSize = New System.Drawing.Size(Me.ClientSize.Width, topstart + currentheight + bottomspace)
 
-            gbButtons.Top = Me.Height - gbButtons.Height - bottomspace
-            gbButtons.Width = Me.Width - 2 * gbButtons.Left
+            gbButtons.Top = Me.ClientSize.Height - gbButtons.Height - bottomspace
+            gbButtons.Width = Me.ClientSize.Width - 2 * gbButtons.Left
         End If
     End Sub
 
