@@ -137,6 +137,12 @@ Partial Public Class frmJump
         Try
 
             partAnswerLv.Items.Clear()
+            ' Rows added below are compared using the type of the column being sorted.
+            If lvwColumnSorter.ColumnIndex = 1 Then
+                lvwColumnSorter.SortAs = SortType.StringType
+            ElseIf lvwColumnSorter.ColumnIndex = 2 Then
+                lvwColumnSorter.SortAs = SortType.DateType
+            End If
             If (Document IsNot Nothing) Then
                 Dim pnum As Integer
                 ' Pages are numbered from 1 to PageCount inclusive. Only pages with an owner get a
@@ -215,7 +221,11 @@ Partial Public Class frmJump
             End If
             theStr += name + ", "
         Next
-        ' This strips the trailing ", " before the closing bracket is added.
+        ' This strips the trailing ", " before the closing bracket is added. When no name was
+        ' appended, the " (" is stripped and no bracket is added.
+        If theStr.EndsWith(" (") Then
+            Return theStr.Remove(theStr.Length - 2, 2)
+        End If
         Return theStr.Remove(theStr.Length - 2, 2) + ")"
     End Function
 
@@ -345,7 +355,7 @@ Partial Public Class frmJump
         ' Sort the list
         partAnswerLv.Sort()
         ' After the sort, SortAs goes back to SizeType. Later comparisons use it until the next
-        ' header click.
+        ' header click or list refresh.
         lvwColumnSorter.SortAs = SortType.SizeType
     End Sub
 
