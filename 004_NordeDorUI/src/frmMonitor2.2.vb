@@ -153,6 +153,7 @@ Partial Public Class frmMonitor2
             dRet = 900006148
             Log.WriteException(ex, dRet)
         End Try
+        Return dRet
     End Function
 
     Private Sub SendRCPackCB(ByVal ai As IAsyncResult)
