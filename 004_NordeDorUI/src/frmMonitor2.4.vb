@@ -124,7 +124,7 @@ Partial Public Class frmMonitor2
                 Case "WksList_mnuOpenURL_Click"
                     iReturn = doOpenURLForm()
                 Case "WksList_mnuOpenApplications_Click"
-                    doOpenApplicationForm()
+                    iReturn = doOpenApplicationForm()
                 Case i.btnMoreOpenApp.GlobalName
                     iReturn = doOpenApplicationForm()
                 Case i.btnOpenURL.GlobalName
@@ -411,7 +411,7 @@ proc_Done:
                 Case NordeDor.ElviLio.Monitor.AttentionFlags.Release
                     message = String.Format(My.Resources.Resources.ReleasedAttentionMessageFromSomeWks, nameSelectedWorks)
                 Case NordeDor.ElviLio.Monitor.AttentionFlags.LockInput
-                    message = String.Format(My.Resources.Resources.AppliedAttentionMessageToSomeWks, nameSelectedWorks)
+                    message = My.Resources.rallevel.AppliedKeyboardMouse
                 Case NordeDor.ElviLio.Monitor.AttentionFlags.All
                     message = String.Format(My.Resources.Resources.AppliedAttentionMessageToSomeWks, ServerCon.Preferences.AttentionMessage, nameSelectedWorks)
             End Select
