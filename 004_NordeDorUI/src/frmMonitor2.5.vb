@@ -201,6 +201,7 @@ Partial Public Class frmMonitor2
             mdiNORDEDOR.Instance.WksStatusWindow.Invoke(d, args)
         Catch ex As Exception
             Log.WriteFormatted("MCR INITIALIZATION", "A Timing error occurred, everything is going to be OK!")
+            Log.WriteException(ex)
         End Try
     End Sub
 
