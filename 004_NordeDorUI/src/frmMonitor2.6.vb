@@ -109,6 +109,7 @@ Partial Public Class frmMonitor2
             WksDialog = New frmMonitorTakenWksDialog(_MCR2, myDataset)
             ' show this because the Taken Dialog overwrites the parent does not show 
             Dim foobar As DialogResult = WksDialog.ShowDialog(mdiNORDEDOR.Instance)
+            WksDialog.Dispose()
 
             If bTimerStopped Then
                 tmrInitialize.Start()
@@ -282,7 +283,7 @@ Partial Public Class frmMonitor2
                 End If
                 ServerCon.Preferences.AttentionMessage = clearedString
                 'Changes the Attention to the specified value.
-                ExecuteAttentionPlan(setAttentionForm.LockFlags)
+                ret = ExecuteAttentionPlan(setAttentionForm.LockFlags)
                 If Not ret = 0 Then Return ret
             End If
 
@@ -365,7 +366,7 @@ Partial Public Class frmMonitor2
 
             If AppPlan Is Nothing Or AppPlan = String.Format("*{0}", My.Resources.Resources.AllowAll) Then
                 If bmbi.Checked Then 'Last button state was on
-                    ExecuteAppBlockingPlan(selectedPolicy)
+                    retCode = ExecuteAppBlockingPlan(selectedPolicy)
                 Else 'Last button state was off
                     Dim appPolicy As ProgramBlockPolicy = Nothing '32445
                     If tmp.btnAppBlockDefault.Visible AndAlso Not String.IsNullOrEmpty(ServerCon.Preferences.DefaultAppBlockPlan) Then
@@ -459,7 +460,7 @@ Partial Public Class frmMonitor2
 
             If UrlPlan Is Nothing Or UrlPlan = String.Format("*{0}", My.Resources.Resources.AllowAll) Then
                 If bmbi.Checked Then 'Last button state was on
-                    ExecuteURLFilteringPlan(selectedPolicy, GlobalAppBlockPlan)
+                    retCode = ExecuteURLFilteringPlan(selectedPolicy, GlobalAppBlockPlan)
                 Else
                     Dim urlPolicy As UrlWhitelistPolicy = Nothing
 
