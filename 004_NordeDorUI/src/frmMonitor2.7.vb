@@ -423,7 +423,13 @@ Partial Public Class frmMonitor2
                                     For urlPlanIterator As Integer = 0 To ServerCon.Preferences.UrlWhitelist.Count - 1
                                         If ServerCon.Preferences.UrlWhitelist(urlPlanIterator).policyName = user.UrlPlanName Then
                                             Dim urlPlanTemp As UrlWhitelistPolicy = ServerCon.Preferences.UrlWhitelist(urlPlanIterator).Copy()
-                                            Dim appPlanTemp As ProgramBlockPolicy = ServerCon.Preferences.AppBlockPlans(urlPlanIterator).Copy()
+                                            Dim appPlanTemp As New ProgramBlockPolicy
+                                            For appBlockPlanIterator As Integer = 0 To ServerCon.Preferences.AppBlockPlans.Count - 1
+                                                If ServerCon.Preferences.AppBlockPlans(appBlockPlanIterator).policyName = user.AppPlanName Then
+                                                    appPlanTemp = ServerCon.Preferences.AppBlockPlans(appBlockPlanIterator).Copy()
+                                                    Exit For
+                                                End If
+                                            Next
 
                                             ' Only state 2 plans receive the exceptions. For other
                                             ' states, Exit Try leaves this user's plan unchanged
