@@ -399,7 +399,7 @@ Partial Public Class frmMonitor2
     End Sub
 
     Private Sub AsyncProcessing()
-        Do While Not KillAsync
+        Do While Not KillAsync AndAlso AsyncThread Is Thread.CurrentThread
             If AsyncQueue.Count > 0 Then
                 ProcessAsyncCommand()
             Else
