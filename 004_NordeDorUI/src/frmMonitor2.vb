@@ -219,6 +219,7 @@ Partial Public Class frmMonitor2
                 NordeDorMessageBox.DShow(mwoodsmall.ViewOneScreenAtATime, Resources.Monitor)
             End If
         End If
+        Return out
     End Function
 
     Public Function HandleBtnRSStop() As Integer
@@ -295,7 +296,7 @@ Partial Public Class frmMonitor2
             Log.WriteException(ex)
         End Try
 
-        Return 0
+        Return retCode
     End Function
 
     Public Function HandleVSAttentionToggle(ByVal whoid As Guid, Optional ByVal ClearPlan As Boolean = False) As Integer
@@ -482,9 +483,9 @@ Partial Public Class frmMonitor2
                     Me.oLastKeepAliveAck = Ack
 
                     ' Restart when the acknowledged keep-alive's TimeSent is older than (2 ×
-                    ' ___nRSKeepAliveThresh − 1) seconds before now. A threshold of 5 gives a
+                    ' ___nRSKeepAliveThresh − 1000) milliseconds before now. A threshold of 5000 gives a
                     ' 9-second allowance.
-                    If (DateTime.Now.AddSeconds(0 - (Me.___nRSKeepAliveThresh * 2 - 1)) > Me.oLastKeepAliveAck.keepAlive.TimeSent) Then
+                    If (DateTime.Now.AddMilliseconds(0 - (Me.___nRSKeepAliveThresh * 2 - 1000)) > Me.oLastKeepAliveAck.keepAlive.TimeSent) Then
                         ' Time between when we sent them & they responded is greater than our allowance.
                         bRestartNeeded = True
                     End If
@@ -749,11 +750,12 @@ Partial Public Class frmMonitor2
 
     Private Sub SetRSPending(ByVal wksid As Guid, Optional ByVal wks As NordeDorMonitorWksStatus.WksStatus = Nothing)
         SyncLock (Me.RSStateLock)
-            ' Fetches the workstation detail while holding the lock. Off the UI thread it goes
+            ' Fetches the workstation detail after releasing the lock. Off the UI thread it goes
             ' through InvokeGetWksDetail.
             Me.isRSPending = True
             Me.RSLastRequestId = wksid
             Me.RSLastRequestTime = DateTime.Now
+        End SyncLock
 
             Try
                 Dim tick As New ArrayList
@@ -775,7 +777,6 @@ Partial Public Class frmMonitor2
             Catch ex As Exception
                 Log.WriteException(ex)
             End Try
-        End SyncLock
         Me._MCR2.SetRCSpeed(600)
     End Sub
 
