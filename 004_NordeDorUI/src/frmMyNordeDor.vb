@@ -1166,6 +1166,7 @@ Private Sub HandlePostErrors(ByVal retCode As Int32, ByVal retMsg As String)
                 Me.Cursor = System.Windows.Forms.Cursors.Default
             ElseIf (str_CurrentPage <> "MyNordeDor_Classes.aspx") Then
                 str_CurrentPage = "MyNordeDor_Classes.aspx"
+                str_CurrentView = "CurrentClasses"
                 Me.RefreshMyNordeDor()
             End If
             NordeDor.Common.Log.WriteError(Errors.getMessage(retCode))
