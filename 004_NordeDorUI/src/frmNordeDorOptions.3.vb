@@ -76,7 +76,7 @@ Partial Public Class frmNordeDorOptions
             End If
         End If
 
-        If mdiNORDEDOR.Instance.StudentMargin IsNot Nothing Then
+        If mdiNORDEDOR.Instance.StudentMargin IsNot Nothing AndAlso cbDefaultPrivateNotesBackground.SelectedIndex <> -1 Then
             mdiNORDEDOR.Instance.SelectPrivateNotesBG(DirectCast(cbDefaultPrivateNotesBackground.SelectedItem, ComboItem).Text)
         End If
 
@@ -454,7 +454,7 @@ Partial Public Class frmNordeDorOptions
             lblComCheck.Text = My.Resources.CommTestFailWithValidationError
         End If
         btnTest.Enabled = False
-        lblComCheck.Enabled = False
+        lblComCheck.Enabled = True
         Cursor.Current = Cursors.Default
     End Sub
 
@@ -474,7 +474,7 @@ Partial Public Class frmNordeDorOptions
         Dim opendlg As New frmSave(frmSave.DLG_OPENTYPE.OPENTYPE)
         opendlg.Owner = DirectCast(Me.Parent, Form)
         opendlg.Text = My.Resources.SelectPreparedNotes
-        Dim parentform As Form = Me.Parent
+        Dim parentform As Form = Me.Owner
         ' The options form is detached from its owner while the modal picker is open and
         ' reattached afterward.
         Me.Owner = Nothing
@@ -487,6 +487,7 @@ Partial Public Class frmNordeDorOptions
             lblNote.Visible = True
             lblPreparedName.Text = _openedNotebook.PreparedNotesFileName
         End If
+        opendlg.Dispose()
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -570,6 +571,7 @@ Partial Public Class frmNordeDorOptions
         Dim f As New frmSendDiagnosticInfo()
         f.Owner = Me
         f.ShowDialog()
+        f.Dispose()
     End Sub
 
     Private Sub btnLogging_Click(sender As Object, e As EventArgs) Handles btnLogging.Click
@@ -579,6 +581,7 @@ Partial Public Class frmNordeDorOptions
         If (ServerCon.SignedOn) AndAlso (ServerCon.User.nDUserTypeID = 2) Then
             Dim f As New frmLoggingOverride()
             f.ShowDialog()
+            f.Dispose()
             Dim settings As NordeDorSettings = NordeDorSettings.Load()
             If Not settings.Logging Then
                 btnLogging.Text = My.Resources.Enable
@@ -620,6 +623,7 @@ Partial Public Class frmNordeDorOptions
 
         f.Owner = Me
         result = f.ShowDialog()
+        f.Dispose()
 
         ' A size of -1 is never stored. The new size is saved only if the settings validate;
         ' otherwise it stays in memory unsaved.
