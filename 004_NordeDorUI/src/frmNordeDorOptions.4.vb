@@ -37,8 +37,9 @@ Partial Public Class frmNordeDorOptions
                 End If
             End If
         End If
-        Dim atf As New frmAudioTest
-        atf.ShowDialog()
+        Using atf As New frmAudioTest
+            atf.ShowDialog()
+        End Using
     End Sub
 
 #End Region
