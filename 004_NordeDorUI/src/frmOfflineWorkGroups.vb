@@ -81,16 +81,22 @@ Public Class frmOfflineWorkGroups
             Me.GroupCreator1.UseNames = ServerCon.Preferences.StatusUseNames
             If mdiNORDEDOR.HasModClass Then
                 Me.GroupCreator1.loadWithoutGroups()
-                Me.FillClasses()
+                If Not Me.FillClasses() Then
+                    MessageBox.Show(My.Resources.SeeClientLogs, My.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+                    Me.Close()
+                    Exit Sub
+                End If
             Else
                 Log.WriteError("Attempt to create work groups when user has no classes.  Closing form.")
                 MessageBox.Show(My.Resources.velravex.MustBeModeratorToCreateWorkGroups, My.Resources.NordeDor, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                 Me.Close()
+                Exit Sub
             End If
         Else
             Log.WriteError("Attempt to create work groups when not signed on or without class.  Closing form.")
             MessageBox.Show(My.Resources.velravex.CannotCreateWorkGroupsWhileOffline, My.Resources.NordeDor, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
             Me.Close()
+            Exit Sub
         End If
         AddHandler mdiNORDEDOR.Instance.UserNamePreferenceChanged, AddressOf ChangeNameDisplay
         m_instance = Me
@@ -135,6 +141,7 @@ Public Class frmOfflineWorkGroups
 
         Catch ex As Exception
             Log.WriteException(ex)
+            Return False
         End Try
 
         Return True
