@@ -177,6 +177,7 @@ Public Class frmPalette
 
                 ' A folder with no images is dropped from the list. Selecting index 0 raises this
                 ' handler again and loads that entry.
+                customDIRS.Remove(CStr(cbPalettes.SelectedItem))
                 cbPalettes.Items.RemoveAt(cbPalettes.SelectedIndex)
                 If cbPalettes.Items.Count > 0 Then
                     cbPalettes.SelectedIndex = 0
