@@ -42,12 +42,12 @@ Public Class frmParticapantControl
     Private Sub frmParticapantControl_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' instance is Nothing before Load and again after Closing.
         m_Instance = Me
-        updateMe()
         ' The Closing handler removes these three handlers. Keep both lists in step, or the main
         ' window keeps calling a closed form.
         AddHandler mdiNORDEDOR.Instance.UserNamePreferenceChanged, AddressOf UserNamePreferenceChangedHandler
         AddHandler mdiNORDEDOR.Instance.WindowsNeedClosing, AddressOf closewindow
         AddHandler mdiNORDEDOR.Instance.CloseSessionWindows, AddressOf closewindow
+        updateMe()
     End Sub
 
 #End Region
@@ -132,6 +132,7 @@ Public Class frmParticapantControl
 
     Private Sub updateMe()
         clbParticipants.Items.Clear()
+        partList.Clear()
 
         Dim tResultSet As DataSet = New DataSet
         Dim tResult As Integer = ServerCon.Srv.GetSessionUsers(ServerCon.User.gNodeID, ServerCon.SessionX.ClassID, tResultSet, 16)
@@ -147,10 +148,10 @@ Public Class frmParticapantControl
                     tmpRow.userID = dtParticipants.Rows(row)("DUserID").ToString
                     ' IIf evaluates both branches. "None, None" appears only when both names are
                     ' empty, so LastName "Lee" with an empty FirstName gives "Lee, ".
-                    tmpRow.userName = IIf(String.IsNullOrEmpty(dtParticipants.Rows(row)("LastName")) And _
-                                          String.IsNullOrEmpty(dtParticipants.Rows(row)("FirstName")),
+                    tmpRow.userName = IIf(String.IsNullOrEmpty(dtParticipants.Rows(row)("LastName").ToString) And _
+                                          String.IsNullOrEmpty(dtParticipants.Rows(row)("FirstName").ToString),
                                           "None, None",
-                                           dtParticipants.Rows(row)("LastName") & ", " & dtParticipants.Rows(row)("FirstName"))
+                                           dtParticipants.Rows(row)("LastName").ToString & ", " & dtParticipants.Rows(row)("FirstName").ToString)
                     partList.Add(tmpRow)
 
                     ' A row starts checked when its RoleTypeID equals RoleType.Participant.
@@ -194,9 +195,9 @@ Public Class frmParticapantControl
         btnApply.Enabled = True
     End Sub
 
-    Private Sub clbParticipants_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles clbParticipants.SelectedIndexChanged
-        ' With CheckOnClick, clicking an item changes its check, so this event marks the list as
-        ' changed.
+    Private Sub clbParticipants_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles clbParticipants.SelectedIndexChanged, clbParticipants.Click, clbParticipants.KeyUp
+        ' With CheckOnClick, clicking an item or pressing space changes its check, so these events
+        ' mark the list as changed.
         btnApply.Enabled = True
     End Sub
 
