@@ -118,7 +118,7 @@ Public Class frmPlanDetailDialog
     Private Sub btnBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowse.Click
         Try
 
-            Dim dlg As New OpenFileDialog
+            Using dlg As New OpenFileDialog
             dlg.DereferenceLinks = True
             dlg.Filter = My.Resources.velravex.ExeFileType
             Dim dr As DialogResult = dlg.ShowDialog(Me)
@@ -158,6 +158,7 @@ Public Class frmPlanDetailDialog
             pl.Icon = ProgramBlockPolicy.getIconBytes(dlg.FileName)
             Dim strIconEncoding As String = Convert.ToBase64String(pl.Icon)
             lbException.Items.Add(pl)
+            End Using
         Catch ex As System.Exception
             Log.WriteException(ex)
         End Try
@@ -378,8 +379,8 @@ Public Class frmPlanDetailDialog
         ' Cloud listings carry only InternalName and Title. No icon bytes are set on them.
         For Each app As AppViewModel In bundle.Applications
             Dim pl As ProgramListing = New ProgramListing
-            pl.InternalName = app.InternalName
-            pl.Title = app.LocalizedName
+            pl.InternalName = If(ServerCon.Srv.ServerVersionNumber >= 5052100, app.InternalName, mdiNORDEDOR.GetCleanString(app.InternalName))
+            pl.Title = If(ServerCon.Srv.ServerVersionNumber >= 5052100, app.LocalizedName, mdiNORDEDOR.GetCleanString(app.LocalizedName))
             Dim strIconEncoding As Byte() = Convert.FromBase64String(ProgramBlockPolicy.strIconDefault)
             programListings.Add(pl)
         Next
