@@ -128,7 +128,7 @@ Public Class frmPolling
     End Function
 
     Protected Overrides Function GetPollAnswersIndividual() As Integer
-        ServerCon.SessionX.MCIndividual()
+        Return ServerCon.SessionX.MCIndividual()
     End Function
 
     Protected Overrides Sub HandleNonFrmDocument()

@@ -147,10 +147,10 @@ Public Class frmPollingMonitor
     End Property
 
     Protected Overrides Function GetPollAnswers50() As Integer
-        Global.NordeDor.UI.frmMonitor2.Instance.GetPollAnswers50()
+        Return Global.NordeDor.UI.frmMonitor2.Instance.GetPollAnswers50()
     End Function
     Protected Overrides Function GetPollAnswersIndividual() As Integer
-        Global.NordeDor.UI.frmMonitor2.Instance.GetPollAnswers()
+        Return Global.NordeDor.UI.frmMonitor2.Instance.GetPollAnswers()
     End Function
 
     Protected Overrides Function SendToServer(ByVal poll As NordeDor.ElviLio.DPoll) As Integer
