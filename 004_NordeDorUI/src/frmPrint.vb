@@ -131,6 +131,7 @@ Partial Public Class frmPrint
             p.Icon = mdiNORDEDOR.Instance.Icon
             p.WindowState = FormWindowState.Maximized
             p.ShowDialog()
+            p.Dispose()
 
             'Cleanup window after preview has been closed/cancelled
             hasMoreChatpages = False
@@ -288,7 +289,9 @@ Partial Public Class frmPrint
             ItemsToPrintIndex += 1
             clone.Dispose()
             clone = Nothing
-            g.DrawRectangle(New Pen(Color.Black, 0.5), New Rectangle(x, y, itemSize.Width - 1, itemSize.Height - 1))
+            Using borderPen As New Pen(Color.Black, 0.5)
+                g.DrawRectangle(borderPen, New Rectangle(x, y, itemSize.Width - 1, itemSize.Height - 1))
+            End Using
         ElseIf TypeOf arrItemsToPrint(ItemsToPrintIndex).theItem Is Margin Then
             Dim thisMargin As Margin = CType(itp.theItem, Margin)
             Dim thisPage As New Page(thisMargin.iList, thisMargin.TextModeContentsPart, thisMargin.TextModeContentsMod, thisMargin.TextModeContentsPartXaml, thisMargin.TextModeContentsModXaml, thisMargin.Background)
@@ -298,7 +301,9 @@ Partial Public Class frmPrint
             g.DrawString("Private Freehand " & itp.pageNumber, identifierFont, Brushes.Black, x, y - 15)
             ItemsToPrintIndex += 1
             bmp.Dispose()
-            g.DrawRectangle(New Pen(Color.Black, 0.5), New Rectangle(x, y, itemSize.Width - 1, itemSize.Height - 1))
+            Using borderPen As New Pen(Color.Black, 0.5)
+                g.DrawRectangle(borderPen, New Rectangle(x, y, itemSize.Width - 1, itemSize.Height - 1))
+            End Using
         ElseIf TypeOf arrItemsToPrint(ItemsToPrintIndex).theItem Is NordeDorResizableChatListBox Then
             Dim chatBounds As Rectangle = New Rectangle(x, y, itemSize.Width, itemSize.Height)
             ' The resume fields passed here are zeroed before the first page and after the last,
@@ -329,6 +334,7 @@ Partial Public Class frmPrint
             lastChatIndex = 0
             lastChatIsSplit = False
             lastChatLineNumber = 0
+            getItemsToPrint()
             Return False
         Else
             printedPageNum += 1
@@ -425,39 +431,38 @@ Partial Public Class frmPrint
             ' Connections is included so that printers shared from another machine are matched as
             ' well as local queues.
             Dim localQueueTypeArray As EnumeratedPrintQueueTypes() = {EnumeratedPrintQueueTypes.Local, EnumeratedPrintQueueTypes.Connections}
-            Dim queueCollection As PrintQueueCollection = New PrintQueueCollection
-            queueCollection = (New LocalPrintServer(PrintSystemDesiredAccess.EnumerateServer)).GetPrintQueues(localQueueTypeArray)
+            Using printServer As New LocalPrintServer(PrintSystemDesiredAccess.EnumerateServer), queueCollection As PrintQueueCollection = printServer.GetPrintQueues(localQueueTypeArray)
 
             Dim pq As System.Printing.PrintQueue
             For Each pq In queueCollection
                 If pq.FullName = strDefaultPrinter Then
                     ' Refresh updates the queue so that the status shown is current.
                     pq.Refresh()
-                    ' QueueStatus is a flags value, and each Case matches exactly. A status made
-                    ' of several flags falls through to Else and shows Idle.
-                    Select Case pq.QueueStatus
-                        Case PrintQueueStatus.None
+                    ' QueueStatus is a flags value, so each Case tests one flag in turn and the
+                    ' first flag that is set decides the text shown.
+                    Select Case True
+                        Case pq.QueueStatus = PrintQueueStatus.None
                             lblStatus.Text = My.Resources.welleto.Idle
-                        Case PrintQueueStatus.Busy
+                        Case (pq.QueueStatus And PrintQueueStatus.Busy) <> PrintQueueStatus.None
                             lblStatus.Text = My.Resources.welleto.Busy
-                        Case PrintQueueStatus.TonerLow
+                        Case (pq.QueueStatus And PrintQueueStatus.TonerLow) <> PrintQueueStatus.None
                             lblStatus.Text = My.Resources.welleto.LowInk
-                        Case PrintQueueStatus.NoToner
+                        Case (pq.QueueStatus And PrintQueueStatus.NoToner) <> PrintQueueStatus.None
                             lblStatus.Text = My.Resources.welleto.InkEmpty
-                        Case PrintQueueStatus.PaperOut
+                        Case (pq.QueueStatus And PrintQueueStatus.PaperOut) <> PrintQueueStatus.None
                             ' One job and several jobs use different resource strings.
                             If pq.NumberOfJobs = 1 Then
                                 lblStatus.Text = String.Format(My.Resources.welleto.OutOfPaperOne, Convert.ToString(pq.NumberOfJobs))
                             Else
                                 lblStatus.Text = String.Format(My.Resources.welleto.OutOfPaperMany, Convert.ToString(pq.NumberOfJobs))
                             End If
-                        Case PrintQueueStatus.Offline
+                        Case (pq.QueueStatus And PrintQueueStatus.Offline) <> PrintQueueStatus.None
                             lblStatus.Text = My.Resources.Offline
-                        Case PrintQueueStatus.Paused
+                        Case (pq.QueueStatus And PrintQueueStatus.Paused) <> PrintQueueStatus.None
                             lblStatus.Text = My.Resources.welleto.Paused
-                        Case PrintQueueStatus.Error
+                        Case (pq.QueueStatus And PrintQueueStatus.Error) <> PrintQueueStatus.None
                             lblStatus.Text = My.Resources.welleto.PrinterError
-                        Case PrintQueueStatus.NotAvailable
+                        Case (pq.QueueStatus And PrintQueueStatus.NotAvailable) <> PrintQueueStatus.None
                             lblStatus.Text = My.Resources.welleto.PrinterNotAvailable
                         Case Else
                             lblStatus.Text = My.Resources.welleto.Idle
@@ -471,6 +476,7 @@ Partial Public Class frmPrint
                     Return
                 End If
             Next
+            End Using
         Catch ex As Exception
             ' On failure the labels stay blank, and the dialog can still print.
             Log.WriteException(ex)
