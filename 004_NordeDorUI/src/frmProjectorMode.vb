@@ -144,7 +144,7 @@ Public Class frmProjectorMode
 
       ' Documents are found later by this title through mdiNORDEDOR.Document, and a lookup that
       ' fails makes most events do nothing.
-      If theActiveDocument Is Nothing Then theActiveDocument = mdiNORDEDOR.Instance.ActiveMdiChild.Text
+      If theActiveDocument Is Nothing AndAlso Not mdiNORDEDOR.Instance.ActiveMdiChild Is Nothing Then theActiveDocument = mdiNORDEDOR.Instance.ActiveMdiChild.Text
 
       'make sure the projector mode inbox updates
       AddHandler mdiNORDEDOR.Instance.ColorChanged, AddressOf MDIColorChanged
@@ -350,6 +350,7 @@ Public Class frmProjectorMode
       ' The dialog is owned by this window so it stays above the borderless full-screen form.
       frm.Owner = Me
       frm.ShowDialog()
+      frm.Dispose()
       redraw()
    End Sub
 
@@ -553,6 +554,7 @@ Public Class frmProjectorMode
       ed.ShowDialog()
       ' d is replaced by whatever Poll the dialog holds once it closes.
       d = ed.Poll
+      ed.Dispose()
    End Sub
    'know that people who aren't moderators can create polls!
    Private Sub InboxEmbeddedPoll_Launch(ByVal poll As ElviLio.DPoll)
@@ -566,7 +568,7 @@ Public Class frmProjectorMode
          Exit Sub
       End If
       ' A poll is sent only by the session moderator.
-      If ServerCon.SessionDoc.Moderator Then
+      If Not ServerCon.SessionDoc Is Nothing AndAlso ServerCon.SessionDoc.Moderator Then
          If frmPolling.Instance Is Nothing Then
             Dim x As frmPolling = New frmPolling
             x.btnStartOver.Visible = False
