@@ -19,6 +19,7 @@ Public Class frmRCReceiver
 
     Private _RcActive As Boolean = False
     Private _RcEvents As RcEventCollector = Nothing
+    Private _RcKeysDown As New List(Of Keys)
 
     Public Sub New()
         MyBase.New()
@@ -130,10 +131,13 @@ Public Class frmRCReceiver
             ' The old frame is stretched to the new size, so something is shown until the next
             ' frame is drawn.
             If (theOnePic.Image IsNot Nothing) Then
+                Dim oldImg As Image = theOnePic.Image
                 Dim bmp As New Bitmap(wdth, ht)
                 Dim g As Graphics = Graphics.FromImage(bmp)
-                g.DrawImage(theOnePic.Image, 0, 0, wdth, ht)
+                g.DrawImage(oldImg, 0, 0, wdth, ht)
+                g.Dispose()
                 theOnePic.Image = bmp
+                oldImg.Dispose()
             End If
 
             ResizeAndReposition()
@@ -334,7 +338,7 @@ Public Class frmRCReceiver
 #End Region
 
     Private Sub frmRCReceiver_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        CleanUp()
+        If Not e.Cancel Then CleanUp()
     End Sub
 
     Public Sub RestoreWindowPosition()
@@ -381,7 +385,9 @@ Public Class frmRCReceiver
             If Not e.Cancel Then
                 'It is ok to close the window.
                 _inTimer.Stop()
-                _inQueue.Clear()
+                SyncLock (_inQueue)
+                    _inQueue.Clear()
+                End SyncLock
                 'do not remove, required for cleaning up monitor window. 
                 m_Instance = Nothing
 
@@ -463,6 +469,7 @@ Public Class frmRCReceiver
                 Try
                     Dim fully As MonitorEventRCFrame = _inQueue.Dequeue()
                     Dim _NextScreen As Image = Nothing
+                    Dim prevScreen As Image = theOnePic.Image
 
                     If (theOnePic.Image IsNot Nothing) Then
                         ' handleFrame is given a copy of the shown image, not the image the
@@ -472,6 +479,7 @@ Public Class frmRCReceiver
 
                     _NextScreen = _demo.handleFrame(fully.rcFrame, _NextScreen)
                     theOnePic.Image = _NextScreen
+                    If (prevScreen IsNot Nothing AndAlso prevScreen IsNot _NextScreen) Then prevScreen.Dispose()
 
                     ' When the remote resolution changes, the frame just built is stretched to the
                     ' new size and the zoom and layout are worked out again.
@@ -708,6 +716,7 @@ Public Class frmRCReceiver
                 rciIn.k = kiIn
 
                 _RcEvents.AddInput(rciIn)
+                If Not _RcKeysDown.Contains(e.KeyCode) Then _RcKeysDown.Add(e.KeyCode)
                 ' The key is marked handled so it does not also act on this form or its ribbon
                 ' while it is being forwarded.
                 e.Handled = True
@@ -724,9 +733,9 @@ Public Class frmRCReceiver
         Dim rciIn As Interop.RCINPUT
         Dim kiIn As Interop.KEYBDINPUT
         Try
-            ' Alt and any Alt combination are dropped here, the same as in KeyDownHandler. This
-            ' keeps key-up events from going out for key-downs that were never sent.
-            If (_RcActive And e.KeyCode <> Keys.Alt And Not e.Alt) Then
+            ' Only keys whose key-down was forwarded get a key-up. This keeps key-up events from
+            ' going out for key-downs that were never sent.
+            If (_RcActive AndAlso _RcKeysDown.Remove(e.KeyCode)) Then
                 kiIn = New Interop.KEYBDINPUT
                 kiIn.dwExtraInfo = IntPtr.Zero
                 kiIn.dwFlags = 0
@@ -764,6 +773,7 @@ Public Class frmRCReceiver
         _rcTimer.Start()
         ' The lists are cleared before _RcActive is set, so capture starts with an empty batch.
         _RcEvents.ClearLists()
+        _RcKeysDown.Clear()
         _RcActive = True
     End Sub
 
@@ -895,7 +905,7 @@ Public Class frmRCReceiver
             frm.ShowDialog()
 
         Catch ex As Exception
-
+            Common.Log.WriteException(ex)
         End Try
 
     End Sub
@@ -917,7 +927,7 @@ Public Class frmRCReceiver
                 End If
             End If
         Catch ex As Exception
-            ' ignore the exception
+            Common.Log.WriteException(ex)
         End Try
     End Sub
 
