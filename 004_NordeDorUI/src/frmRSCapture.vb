@@ -62,6 +62,8 @@ Public Class frmRSCapture
             End If
         Catch ex As Exception
             NordeDor.Common.Log.WriteException(ex)
+            Me.Cursor = Cursors.Default
+            Exit Sub
         End Try
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
