@@ -77,8 +77,10 @@ Public Class frmReplay2
             Try
                 ' Lets a missing audio device turn audio off. audioHandlerAdded tells FormClosed
                 ' to remove the handler.
-                AddHandler mdiNORDEDOR.Instance.audioController.NoAudioDevice, AddressOf NoAudioDeviceFound
-                audioHandlerAdded = True
+                If Not audioHandlerAdded Then
+                    AddHandler mdiNORDEDOR.Instance.audioController.NoAudioDevice, AddressOf NoAudioDeviceFound
+                    audioHandlerAdded = True
+                End If
             Catch ex As Exception
                 Log.WriteException(ex)
             End Try
@@ -791,6 +793,7 @@ Public Class frmReplay2
             End If
         Else
             Log.WriteError("Error in audioJumpPanel: page not found.")
+            currentObj += 1
         End If
         With mdiNORDEDOR.Instance.StudentMargin
         End With
