@@ -39,10 +39,10 @@ Public Class frmReturnNBs
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
+        currentDoc = doc
         If Not FillClasses() Then
             Exit Sub
         End If
-        currentDoc = doc
     End Sub
 
     Private Sub frmReturnNBs_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -71,7 +71,7 @@ Public Class frmReturnNBs
 
         ' Reference comparison against the placeholder item, which carries Guid.Empty and is
         ' always added first.
-        If (Me.cbClass.SelectedItem Is Me.liSelectClass) Then
+        If Me.cbClass.SelectedItem Is Nothing OrElse (Me.cbClass.SelectedItem Is Me.liSelectClass) Then
             MessageBox.Show(My.Resources.velravex.PleaseSelectClass)
             Exit Sub
         ElseIf Me.txtName.Text.Trim = String.Empty Then
@@ -207,7 +207,7 @@ Public Class frmReturnNBs
         Dim ds As New DataSet
         Try
             RetCode = ServerCon.Srv.GetCVActiveClasses(ServerCon.User.gNodeID, ds)
-            ' Only a nonzero server code makes this return False.
+            ' A nonzero server code or an exception makes this return False.
             If RetCode <> 0 Then
                 Return False
             End If
@@ -236,6 +236,7 @@ Public Class frmReturnNBs
 
         Catch Ex As Exception
             NordeDor.Common.Log.WriteException(Ex)
+            Return False
         End Try
         Return True
     End Function
