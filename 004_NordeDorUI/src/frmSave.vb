@@ -217,7 +217,7 @@ Public Class frmSave
             pnlLocalMachine.BringToFront()
             lblFilters.Visible = True
             cbFilters.Visible = True
-            btnSave.Text = My.Resources.Resources.Save
+            btnSave.Text = If(_openType = DLG_OPENTYPE.SAVETYPE, My.Resources.Resources.Save, My.Resources.Resources.Open)
          End If
       Else
          DisableServer()
@@ -512,15 +512,15 @@ Public Class frmSave
       Else
          If NewValue = String.Empty Then
             txtFileName.Text = ""
-            ' This uses the _folder value from the previous selection, before it is updated for
-            ' this one.
-            btnSave.Enabled = Not _folder
+            ' The button is enabled only when the current selection is a folder or drive.
             _folder = isFolder
+            btnSave.Enabled = _folder
             If isFolder Then
                btnSave.Text = My.Resources.Resources.Open
                ToolTip1.SetToolTip(btnSave, My.Resources.eldemex.OpenSelectedDriveorFolder)
             End If
          Else
+            _folder = False
             txtFileName.Text = NewValue
             btnSave.Enabled = True
             btnSave.Text = My.Resources.Resources.Open
@@ -591,7 +591,7 @@ Public Class frmSave
                End If
                _ClassID = _doc.ClassID
                _ClassName = _doc.ClassName
-               txtFolder.Text = _doc.ClassName.Trim
+               txtFolder.Text = If(_doc.ClassName, String.Empty).Trim
             End If
             _view.DisplayItems(detailedClassView)
             Dim myEnglishDateTimeFormatInfo As New System.Globalization.DateTimeFormatInfo
@@ -696,7 +696,7 @@ Public Class frmSave
                 Else
                     Try
                         Dim dirInfo As FileInfo = New FileInfo(shortCut.TargetPath)
-                        If dirInfo.Attributes = FileAttributes.Directory Then
+                        If (dirInfo.Attributes And FileAttributes.Directory) = FileAttributes.Directory Then
                             ctrlLocalMachine.OpenSelectedItem()
                         End If
                     Catch fex As Exception
@@ -819,12 +819,12 @@ Public Class frmSave
                ' ".dyn" is moved to ".dyz" as well.
                Dim SaveFile As String = ctrlLocalMachine.FilePath & "\" & txtFileName.Text
                If SaveFile.ToLower.EndsWith(".dyn") Then
-                  SaveFile = SaveFile.Replace(".dyn", ".dyz")
+                  SaveFile = SaveFile.Substring(0, SaveFile.Length - 4) & ".dyz"
                ElseIf SaveFile.ToLower.EndsWith(".dyn") = False And SaveFile.ToLower.EndsWith(".dyz") = False Then
                   SaveFile &= ".dyz"
                End If
                ' With the legacy filter, the same name is saved as "D:\Class\Week1.dyn".
-               If Filter = FilterTypes.NordeDorLegacyFiles Then SaveFile = SaveFile.Replace(".dyz", ".dyn")
+               If Filter = FilterTypes.NordeDorLegacyFiles Then SaveFile = SaveFile.Substring(0, SaveFile.Length - 4) & ".dyn"
                ' Answering No leaves the dialog open so another name can be chosen.
                If IO.File.Exists(SaveFile) Then
                   If MessageBox.Show(Me, My.Resources.eldemex.FileAlreadyExists, _
@@ -1077,7 +1077,7 @@ Public Class frmSave
       Const VALID_ERROR_RANGE_into_UNICODE_after_BACKSLASH As Integer = 255
 
       For i = 0 To str.Length - 1
-         asc_Char = Microsoft.VisualBasic.Asc(str.Substring(i, 1))
+         asc_Char = Microsoft.VisualBasic.AscW(str.Substring(i, 1))
          If asc_Char < SPACE Or asc_Char > VALID_ERROR_RANGE_into_UNICODE_after_BACKSLASH Then
             Return i
          End If
