@@ -15,6 +15,8 @@ Public Class frmSelectLink
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
+        cbDefaultColor.Checked = DefaultColor
+        cbToolTip.Checked = UseTooltip
     End Sub
     Public Shared DefaultColor As Boolean = True
     Public Shared UseTooltip As Boolean = True
@@ -40,7 +42,7 @@ Public Class frmSelectLink
         If sAddress <> sAlias Then txtAlias.Text = sAlias
 
         cbDefaultColor.Checked = bDefaultColor
-        cbToolTip.Checked = UseTooltip
+        cbToolTip.Checked = bUseToolTip
 
     End Sub
 
@@ -138,10 +140,8 @@ Public Class frmSelectLink
     Private Sub frmSelectLink_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         ' Instance is Nothing except while the dialog is loaded, and Closing clears it again.
         m_Instance = Me
-        ' Load runs after the constructor, so the boxes end up showing the shared values saved by
-        ' the last OK, whatever the constructor set.
-        cbDefaultColor.Checked = DefaultColor
-        cbToolTip.Checked = UseTooltip
+        ' The checkboxes keep whatever the constructor set: the shared values saved by the last OK,
+        ' or the arguments passed in.
         txtWebPath.Select()
     End Sub
     Friend Shared ReadOnly Property Instance() As frmSelectLink
