@@ -229,6 +229,7 @@ Partial Public Class frmSelectScreenShot
 
             ' Crops the full-desktop bitmap to the selection. rect is in client coordinates, which
             ' equal bitmap coordinates because the overlay sits at the desktop origin.
+            Dim fullScreen As System.Drawing.Bitmap = screenshot
             screenshot = screenshot.Clone(rect, screenshot.PixelFormat)
             Try
                 ' A clipboard failure is not fatal. The crop is still inserted.
@@ -294,9 +295,13 @@ Partial Public Class frmSelectScreenShot
             End If
             currentSlideWhiteboard.localTool.activeGraphic = True
             currentSlideWhiteboard.insertImageBox(imageString, myPoint)
+            screenshot.Dispose()
             ' Closes the owning grab window as well as the overlay.
             frmEnhancedScreenGrab.Instance.Close()
             Me.Close()
+            ' The full-desktop bitmap is the overlay's BackgroundImage, so it is disposed only once
+            ' the overlay has closed and can no longer paint it.
+            fullScreen.Dispose()
 
         Catch ex As Exception
             ' On failure, the overlay drops always-on-top and closes so it doesn't keep covering
