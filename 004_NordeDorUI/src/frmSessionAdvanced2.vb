@@ -344,6 +344,7 @@ Public Class frmSessionAdvanced2
             ttPreparedNB.SetToolTip(txtPrepared, frmOpen.OpenedNotebook.PreparedNotesFileName)
             preparedNB = frmOpen.OpenedNotebook
         End If
+        frmOpen.Dispose()
 
         ' Set the Cursor icon to the default icon
         Cursor = Cursors.Default
@@ -665,7 +666,7 @@ Public Class frmSessionAdvanced2
 
     Private Sub cbUseMedia_EnabledChanged(sender As Object, e As EventArgs) Handles cbUseMedia.EnabledChanged
         lblUseMedia.Enabled = cbUseMedia.Enabled
-        lblUseMedia.ForeColor = IIf(lblAudioCapture.Enabled, Color.Black, Color.Gray)
+        lblUseMedia.ForeColor = IIf(lblUseMedia.Enabled, Color.Black, Color.Gray)
     End Sub
 
     Private Sub cbUseMedia_VisibleChanged(sender As Object, e As EventArgs) Handles cbUseMedia.VisibleChanged
@@ -688,6 +689,7 @@ Public Class frmSessionAdvanced2
             If (drStartAudio = Windows.Forms.DialogResult.OK) Then
                 recordingDevice = frmStartAudioSelect.recordingDevice
             End If
+            frmStartAudioSelect.Dispose()
             ' Refreshed even on Cancel, so the label always shows the device that will be used.
             lblDevice.Text = String.Format(My.Resources.UsingDevice, recordingDevice)
 
