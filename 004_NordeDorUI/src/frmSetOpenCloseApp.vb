@@ -328,8 +328,8 @@ Public Class frmSetOpenCloseApp
                         ' Select first item in the list.
                         If (Not bModifiedList) Then
                             If CloseForm AndAlso Not bDefaultSelected Then
-                                lvApps.Items(1).Selected = True
-                                lvApps.Items(1).Checked = True
+                                lvApps.Items(0).Selected = True
+                                lvApps.Items(0).Checked = True
                             ElseIf Not bDefaultSelected Then
                                 ' lvApps sorts ascending, so index 0 is the first item
                                 ' alphabetically, not the first one added.
@@ -441,7 +441,7 @@ Public Class frmSetOpenCloseApp
             If lvApps.SelectedItems.Count = 1 AndAlso Not lvApps.SelectedItems(0) Is Nothing Then
 
                 'A) Change "Make Default" button depending.
-                If lvApps.SelectedItems(0).Text.EndsWith(String.Format(" {0}", My.Resources.DefaultIdentifier)) Then
+                If lvApps.SelectedItems(0).Text.EndsWith(String.Format(My.Resources.DefaultIdentifier)) Then
                     'Make default button should be unclickable.
                     btnMakeDefault.Enabled = False
                 Else
