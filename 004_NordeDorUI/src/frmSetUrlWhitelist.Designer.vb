@@ -37,7 +37,7 @@ Partial Class frmSetUrlWhitelist
         'lbPlans
         '
         resources.ApplyResources(Me.lbPlans, "lbPlans")
-        Me.lbPlans.DrawMode = System.Windows.Forms.DrawMode.Normal
+        Me.lbPlans.DrawMode = System.Windows.Forms.DrawMode.OwnerDrawFixed
         Me.lbPlans.Name = "lbPlans"
         Me.lbPlans.Sorted = True
         '
