@@ -32,6 +32,7 @@ Public Class frmSetUrlWhitelist
             ' removed. A failure here is logged and the add still happens.
             For i = 0 To ServerCon.Preferences.UrlWhitelist.Count - 1
                 If (ServerCon.Preferences.UrlWhitelist(i).ToString() = frmEditPlan.policy.ToString()) Then
+                    lbPlans.Items.Remove(ServerCon.Preferences.UrlWhitelist(i))
                     ServerCon.Preferences.UrlWhitelist.RemoveAt(i)
                     Exit For
                 End If
