@@ -15,8 +15,8 @@ Friend Class frmSubmitMCAnswer
     ''' </summary>
     Dim radButtons As New List(Of RadioButton)
     ''' <summary>
-    ''' Stays Nothing until the first click; that click only clears every button and records the
-    ''' sender.
+    ''' Stays Nothing until the first click; that click clears every button, then checks and
+    ''' records the sender.
     ''' </summary>
     Dim lastChecked As RadioButton = Nothing
     ''' <summary>
@@ -103,6 +103,8 @@ Friend Class frmSubmitMCAnswer
                 aButton.Checked = False
             Next
             lastChecked = sender
+            lastChecked.Checked = True
+            btnOK.Enabled = True
             Exit Sub
         End If
         'uncheck radio button
