@@ -341,6 +341,7 @@ Public Class frmVisionMonitorStart2
             Me.ttPreparedNB.SetToolTip(Me.txtPrepared, xDialog.OpenedNotebook.PreparedNotesFileName)
             preparedNB = xDialog.OpenedNotebook
         End If
+        xDialog.Dispose()
         Cursor = Cursors.Default
     End Sub
 
@@ -473,9 +474,9 @@ Public Class frmVisionMonitorStart2
                                     mdiNORDEDOR.Instance.RelaunchMedia()
                                 End If
                             End If
-                        Else
-                            Me.DialogResult = DialogResult.Cancel
                         End If
+                    ElseIf bResult = DialogResult.Yes Then
+                        Me.DialogResult = DialogResult.Cancel
                     End If
                 Else
                     ' Preferences are saved only when the session actually starts.
@@ -758,6 +759,7 @@ Public Class frmVisionMonitorStart2
             End If
         Else
             cboLab.Enabled = False
+            RetCode = 0
         End If
 
         Return True
@@ -812,6 +814,7 @@ Public Class frmVisionMonitorStart2
             If devSelection = DialogResult.OK Then
                 recordingDevice = audioSelectInput.recordingDevice
             End If
+            audioSelectInput.Dispose()
             lblDevice.Text = String.Format(My.Resources.Resources.UsingDevice, recordingDevice)
         Else
             MessageBox.Show(Errors.getMessage(iValue), My.Resources.Resources.ErrorTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
