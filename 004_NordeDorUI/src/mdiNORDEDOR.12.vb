@@ -308,9 +308,11 @@ Partial Public Class mdiNORDEDOR
             ' The group is already compact, or it is empty: only the text setting is reapplied to
             ' the existing helper's buttons, without rebuilding the group.
             Try
-                For Each btn As ButtonItem In icViewMonitorResizeHelper1.SubItems
-                    ConvertLargeToSmallButton(btn, ShowText)
-                Next
+                If icViewMonitorResizeHelper1 IsNot Nothing Then
+                    For Each btn As ButtonItem In icViewMonitorResizeHelper1.SubItems
+                        ConvertLargeToSmallButton(btn, ShowText)
+                    Next
+                End If
             Catch ex As Exception
                 Log.WriteException(ex)
             End Try
