@@ -26,8 +26,8 @@ Partial Public Class mdiNORDEDOR
 
 
     Private Sub GrowWorkstation()
-        ' Grows only while rbApplications holds items.
-        If IsShrunken(rbWorkstation) AndAlso rbApplications.Items.Count > 0 Then
+        ' Grows only while rbWorkstation holds items.
+        If IsShrunken(rbWorkstation) AndAlso rbWorkstation.Items.Count > 0 Then
             Try
                 Dim bi As ButtonItem
                 For Each bi In icWorkstationResizeHelper.SubItems
