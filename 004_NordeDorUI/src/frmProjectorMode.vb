@@ -551,9 +551,12 @@ Public Class frmProjectorMode
    Private Sub InboxEmbeddedPoll_Edit(ByRef d As ElviLio.DPoll, ByRef cancelled As Boolean)
       Dim ed As frmInsertPoll = New frmInsertPoll()
       ed.EmbeddedPoll_Edit(d)
-      ed.ShowDialog()
-      ' d is replaced by whatever Poll the dialog holds once it closes.
-      d = ed.Poll
+      If ed.ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then
+         cancelled = True
+      Else
+         ' d is replaced with the dialog's Poll unless the dialog was cancelled.
+         d = ed.Poll
+      End If
       ed.Dispose()
    End Sub
    'know that people who aren't moderators can create polls!

@@ -65,6 +65,8 @@ Partial Public Class mdiNORDEDOR
                             ' with the book.
                             nb.fileName = Nothing
 
+                        ElseIf nb IsNot Nothing Then
+                            nb.Dispose()
                         End If
                     End If
 
@@ -86,7 +88,7 @@ Partial Public Class mdiNORDEDOR
     Public Sub DoAutoSave(state As Object)
         Try
             ' InAutoSave stops a second run from starting while one is in progress. It is set back
-            ' to False only at the end of this block.
+            ' to False at the end of this block, or in the handler below if the block throws.
             If Not InAutoSave Then
                 InAutoSave = True
                 NordeDor.Common.Log.WriteFormatted("Beginning Auto Save", String.Empty)
@@ -129,6 +131,7 @@ Partial Public Class mdiNORDEDOR
                 InAutoSave = False
             End If
         Catch ex As Exception
+            InAutoSave = False
             Log.WriteException(ex)
         End Try
     End Sub
@@ -304,9 +307,13 @@ Partial Public Class mdiNORDEDOR
     Private Sub StudentMarginEmbeddedPoll_Edit(ByRef d As NordeDor.ElviLio.DPoll, ByRef cancelled As Boolean)
         Dim frmPoll = New frmInsertPoll
         frmPoll.EmbeddedPoll_Edit(d)
-        frmPoll.ShowDialog()
-        ' The edited poll is handed back through the ByRef d.
-        d = frmPoll.Poll
+        If frmPoll.ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then
+            cancelled = True
+        Else
+            ' The edited poll is handed back through the ByRef d unless the dialog was cancelled.
+            d = frmPoll.Poll
+        End If
+        frmPoll.Dispose()
     End Sub
 
     Public Sub Enable_EmbeddedPollbar(showBar As Boolean, color As Color, fontSize As Integer)
@@ -552,6 +559,7 @@ Partial Public Class mdiNORDEDOR
             Dim bToolTip As Boolean = frmSelectLink.UseTooltip
             StudentMargin.applyLinkEdit(sLink, sMyAlias, sColor, bToolTip, gTagID)
         End If
+        frmHyperLink.Dispose()
     End Sub
     Private Sub StudentMargin_WebPanelVisibleChanged(ByVal isVisible As Boolean, ByVal isTag As Boolean, ByVal ptLocation As System.Windows.Point) Handles StudentMargin.WebPanelVisibleChanged
         If StudentMargin.Active() Then
