@@ -697,6 +697,7 @@ Partial Public Class frmDocument
                 Else
                     MessageBox.Show(Me, Errors.getMessage(frmVisionMon.RetCode), My.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
+                frmVisionMon.Dispose()
 
             Else
 
@@ -709,6 +710,7 @@ Partial Public Class frmDocument
                 Else
                     MessageBox.Show(Me, Errors.getMessage(frmSession.RetCode), My.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
+                frmSession.Dispose()
 
             End If
 

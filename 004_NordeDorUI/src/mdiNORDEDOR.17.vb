@@ -100,7 +100,7 @@ Partial Public Class mdiNORDEDOR
                     If d Is ServerCon.SessionDoc AndAlso isProjectorMode Then
                         frmProjectorMode.Instance.redraw()
                     End If
-                Else
+                ElseIf ServerCon.SessionDoc IsNot Nothing Then
                     For Each pded As Page In ServerCon.SessionDoc.Inboxes.dScroll.Book.GetPages()
                         If Not pded.IsDirty Then
                             pded.IsDirty = True
@@ -657,6 +657,8 @@ Partial Public Class mdiNORDEDOR
                         End If
                     Catch ex As Exception
                         Log.WriteException(ex)
+                    Finally
+                        If classStart IsNot Nothing Then classStart.Dispose()
                     End Try
                 Else
                     Dim student As frmSessionAdvanced2
@@ -689,6 +691,7 @@ Partial Public Class mdiNORDEDOR
                     Else
                         MessageBox.Show(Me, Errors.getMessage(student.RetCode), My.Resources.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
+                    student.Dispose()
                 End If
             End If
             ' Focus moves to the session document whenever one exists, even after a cancelled
