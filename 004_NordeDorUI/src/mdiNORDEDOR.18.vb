@@ -586,6 +586,7 @@ Partial Public Class mdiNORDEDOR
                 Else
                     MessageBox.Show(Me, Errors.getMessage(frmCreateSession.RetCode), My.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
+                frmCreateSession.Dispose()
             Else
                 Dim frmCreateSession As New frmSessionAdvanced2(abc, abc.PreparedNotesFileName, My.Resources.StartSession, False)
                 If frmCreateSession.RetCode = 0 Then
@@ -595,6 +596,7 @@ Partial Public Class mdiNORDEDOR
                 Else
                     MessageBox.Show(Me, Errors.getMessage(frmCreateSession.RetCode), My.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
+                frmCreateSession.Dispose()
 
             End If
 
@@ -641,7 +643,7 @@ Partial Public Class mdiNORDEDOR
                     ' Only bars in the list that are visible and tagged "UserHidden" are changed.
                     ' Their tag is cleared.
                     If TypeOf t.Tag Is String AndAlso t.Tag = "UserHidden" Then
-                        t.Visible = True
+                        t.Visible = False
                         t.Tag = Nothing
                     End If
                 End If
