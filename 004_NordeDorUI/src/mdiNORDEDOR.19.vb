@@ -229,6 +229,7 @@ Partial Public Class mdiNORDEDOR
                     Try
                         CType(frmFindURL.instance.ActiveControl, WebBrowser).Document.ExecCommand("Paste", False, Nothing)
                     Catch ex As Exception
+                        Log.WriteException(ex)
                     End Try
                 End If
             End If
@@ -482,7 +483,7 @@ Partial Public Class mdiNORDEDOR
             ' -1 stands for To Fit, matching the fit case set by SetZoom.
             If val = -1 Then 'ToFit
                 For j As Integer = 0 To i.Items.Count - 1
-                    If CType(i.Items(j), DevComponents.Editors.ComboItem).Text = "To Fit" Then
+                    If CType(i.Items(j), DevComponents.Editors.ComboItem).Text = My.Resources.eldemex.ToFit Then
                         i.SelectedIndex = j
                         Exit For
                     End If
