@@ -184,7 +184,7 @@ Partial Public Class mdiNORDEDOR
 
     Public Sub getIndividualGroup(ByVal userId As String) Handles StatusWindow.NewUserGroupStatus
 
-        Dim groupNum As Integer = 0
+        Dim groupNum As Integer = -1
         If ServerCon.groupList.Count > 0 Then
             For i As Integer = 0 To ServerCon.groupList.Count - 1
                 Dim ary As List(Of String) = ServerCon.groupList.Item(i)
@@ -193,7 +193,7 @@ Partial Public Class mdiNORDEDOR
                     Exit For
                 End If
             Next
-            If groupNum > 0 Then
+            If groupNum >= 0 Then
                 ' List index i is shown as group i + 1, so index 2 is reported as group 3.
                 StatusWindow.UpdateUserGroupNum(userId, groupNum + 1)
             End If
@@ -297,7 +297,7 @@ Partial Public Class mdiNORDEDOR
             canShowList = False
         End If
 
-        lblGroupMembers.Text = membersText
+        lblGroupMembers.Text = If(canShowList, membersText, "")
     End Sub
 
     Public Sub ExitGroupMode(ByVal showMsg As Boolean)
@@ -307,7 +307,7 @@ Partial Public Class mdiNORDEDOR
 
             ' Captured before setGroupInfo resets the group to 0 and groupList is cleared, so the
             ' exit notice reflects whether groups were active when this was called.
-            Dim wasInGroup As Boolean = InGM Or (Not ServerCon.SessionDoc Is Nothing AndAlso ServerCon.SessionX.Group > 0)
+            Dim wasInGroup As Boolean = InGM Or (Not ServerCon.SessionX Is Nothing AndAlso ServerCon.SessionX.Group > 0)
             setGroupInfo(0, Nothing, Nothing, False)
             ' setGroupInfo filled the caption from num 0; it is cleared here.
             GroupNum.Text = ""
@@ -587,7 +587,7 @@ Partial Public Class mdiNORDEDOR
                 Try
                     result = audioManager.SupportsRecording
                 Catch
-
+                    Throw
                 End Try
 
                 If result = 0 Then
