@@ -237,6 +237,8 @@ Partial Public Class mdiNORDEDOR
         Dim bSync As Commands.AutoSync
 
 
+        If ServerCon.SessionDoc Is Nothing Then Exit Sub
+
         If bFollowMeLock.Checked Then
             bSync = New Commands.AutoSync(False, False)
             ServerCon.SessionDoc.transmitCmd(bSync)
