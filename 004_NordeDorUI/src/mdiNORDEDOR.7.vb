@@ -285,8 +285,9 @@ Partial Public Class mdiNORDEDOR : Inherits DevComponents.DotNetBar.Office2007Ri
                 ' Audio and video are always removed, whatever keepPrivateObjects says.
                 items.RemoveAt(index)
                 index -= 1
+                If Not keepPrivateObjects And obj.isPrivate Then removedPrivate = True
             End If
-            If Not keepPrivateObjects And obj.isPrivate Then
+            If Not keepPrivateObjects And obj.isPrivate AndAlso Not (obj.MyType = ElviLio.NordeDorType.audio OrElse obj.MyType = ElviLio.NordeDorType.video) Then
                 items.RemoveAt(index)
                 index -= 1
                 removedPrivate = True
