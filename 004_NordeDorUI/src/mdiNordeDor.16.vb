@@ -471,7 +471,7 @@ Partial Public Class mdiNORDEDOR
                                             Else
 
                                                 destNb.Inboxes.dScroll.AddPage(incomingPage)
-                                                If frmBasicPartPanelManagement.totalPanelsReceived <= 50 Then
+                                                If frmBasicPartPanelManagement.totalPanelsReceived < 50 Then
                                                     destNb.MyFilmStrip.addImage(incomingPage.UniqueID, "", destNb.Inboxes.dScroll.Book.GetPages.Count, True)
                                                 Else
                                                     destNb.MyFilmStrip.addImage(incomingPage.UniqueID, "Resources.Refresh", destNb.Inboxes.dScroll.Book.GetPages.Count, True)
@@ -789,8 +789,8 @@ Partial Public Class mdiNORDEDOR
                             Exit Sub
                         End If
                         doForcedSave = True
-                        ' Random.Next excludes its upper bound, so the delay is 0 to 29999 ms.
-                        timForceSave.Interval = New Random().Next(0, 30000) '30 second spread to stop each machine from saving at exactly the same time
+                        ' Random.Next excludes its upper bound, so the delay is 1 to 29999 ms.
+                        timForceSave.Interval = New Random().Next(1, 30000) '30 second spread to stop each machine from saving at exactly the same time
                         timForceSave.Start()
 
                     Case NordeDorType.DefaultNotebookName
@@ -1516,8 +1516,13 @@ Partial Public Class mdiNORDEDOR
                         If ServerCon.GroupCommandAtJoin IsNot Nothing Then
                             ServerCon.groupList = frmGroupControl.nodesToUsers(ServerCon.GroupCommandAtJoin.GroupListAL)
 
-                            ' A remembered group command always puts the moderator in group mode.
-                            ServerCon.inGroup = True
+                            ' A remembered group command puts the moderator in group mode if any
+                            ' group has at least one user.
+                            Dim inGroupAtJoin As Boolean = False
+                            For Each lst As List(Of String) In ServerCon.groupList
+                                If lst.Count > 0 Then inGroupAtJoin = True
+                            Next
+                            ServerCon.inGroup = inGroupAtJoin
                             setGroupControl()
                             ServerCon.GroupCommandAtJoin = Nothing
 
@@ -1562,9 +1567,9 @@ Partial Public Class mdiNORDEDOR
                                 min = min - min2
                                 sec = sec - sec2
 
-                                ' The running timer is restored only when the hour parts are
-                                ' equal.
-                                If hour = 0 Then
+                                ' The running timer is restored whenever the elapsed time is not
+                                ' negative in hours.
+                                If hour >= 0 Then
                                     Dim time1 As TimeSpan = New TimeSpan(hour, min, sec)
                                     Dim time2 As TimeSpan = New TimeSpan(0, ServerCon.ShowTimerAtJoin.Minutes, ServerCon.ShowTimerAtJoin.Seconds)
                                     Dim time3 As TimeSpan = time2.Subtract(time1)
