@@ -158,6 +158,8 @@ Partial Public Class mdiNORDEDOR
 
             Me.bIsFullScreen = False
 
+            DotNetBarManager1.SuspendLayout = False
+
             ExpandableNordeDorControls1.UpdateButtonsAndText()
 
             If Not doc Is Nothing Then doc.Locked = False
@@ -523,6 +525,7 @@ Partial Public Class mdiNORDEDOR
         Dim frmBackground As New frmBackground
         frmBackground.Owner = Me
         frmBackground.ShowDialog()
+        frmBackground.Dispose()
         ' The projector view is redrawn whatever the background dialog returned.
         If isProjectorMode Then
             frmProjectorMode.Instance.redraw()
