@@ -82,6 +82,7 @@ Partial Public Class mdiNORDEDOR
         If frmReturnNBsTemp.RetCode = 0 Then
             frmReturnNBsTemp.ShowDialog(Me)
         End If
+        frmReturnNBsTemp.Dispose()
     End Sub
     Private Sub StartDemonstration()
         ' Only the moderator can start a demonstration. An existing setup window is shown again
@@ -154,6 +155,7 @@ Partial Public Class mdiNORDEDOR
                     doc.Inboxes.insertEmbeddedPoll(dlg.PollCreator1.GetPoll, GetPollSize())
                 End If
             End If
+            dlg.Dispose()
         Else
             ' Participants in the session document get nothing from this command.
             If ServerCon.SessionDoc.Moderator Then
