@@ -549,8 +549,8 @@ Partial Public Class mdiNORDEDOR
                         b.Image = IIf(Of Bitmap)(SyncContainer.SubItems.Count <= 2, My.Resources.Resources.synchronize_not24, My.Resources.Resources.synchronize_not161)
                         b.ImageSmall = My.Resources.Resources.synchronize_not161
                     End If
-                    i += 1
                 End If
+                i += 1
             Next
         End If
     End Sub
