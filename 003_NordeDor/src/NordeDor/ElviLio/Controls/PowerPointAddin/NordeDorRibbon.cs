@@ -137,7 +137,7 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
         #endregion
 
         int dPollCount = 0;
-        List<Microsoft.Office.Interop.PowerPoint.Shape> pollImages;
+        List<Microsoft.Office.Interop.PowerPoint.Shape> pollImages = new List<Microsoft.Office.Interop.PowerPoint.Shape>();
         string pollColor;
         float pollSize;
         private DPoint m_offset = new DPoint();
@@ -158,8 +158,8 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
             if (ConvertingPPt)
                 return;
 
-            // pollImages is created lazily here. The selection and font handlers call Add on it
-            // directly, so a poll has to be inserted first.
+            // pollImages is created with its field; this check only recreates it if it is
+            // missing.
             if (pollImages == null)
                 pollImages = new List<Microsoft.Office.Interop.PowerPoint.Shape>();
             try
@@ -350,12 +350,17 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
                             // The answer is measured with GDI+ on a 1x1 bitmap only to obtain a
                             // width; that width is then compared with the shape's width as
                             // returned by PowerPoint.
-                            SizeF size = grafics.MeasureString(maxAnswer, new System.Drawing.Font(fontName, fontSize));
-                            if (TextboxShape.Width < size.Width)
+                            SizeF size;
+                            using (System.Drawing.Font measureFont = new System.Drawing.Font(fontName, fontSize))
+                            {
+                                size = grafics.MeasureString(maxAnswer, measureFont);
+                            }
+                            float widthInPoints = size.Width * 72f / grafics.DpiX;
+                            if (TextboxShape.Width < widthInPoints)
                             {
                                 TextboxShape.TextFrame.AutoSize = PpAutoSize.ppAutoSizeNone;
                                 TextboxShape.LockAspectRatio = Office.MsoTriState.msoFalse;
-                                TextboxShape.Width = size.Width;
+                                TextboxShape.Width = widthInPoints;
                             }
                         }
                     }
@@ -575,7 +580,7 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
                                     }
                                     catch (Exception ex)
                                     {
-                                        ex.ToString();
+                                        Log.WriteException(ex);
                                     }
                                     break;
                                 }
@@ -665,7 +670,7 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
             }
             catch (Exception ex)
             {
-                ex.ToString();
+                Log.WriteException(ex);
             }
 
             try
@@ -811,7 +816,7 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
                 {
                     // The size tag must match an item's text exactly, so "24" matches but "24.5"
                     // does not.
-                    if (fontSize.Equals(item.ToString()))
+                    if (fontSize.Equals(item.Label))
                     {
                         FontDropDown.SelectedItem = item;
                     }
@@ -934,6 +939,7 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
                             }
                             finally
                             {
+                                ConvertingPPt = false;
                                 b_StartSession = false;
                             }
                                            
@@ -967,12 +973,12 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
                     Log.WriteFormatted("Import Event: ", "Launching to NordeDor with parameters: /p /s.");
                     // The path is quoted so that locations with spaces arrive as a single
                     // argument. /s is added only when a session should start.
-                    System.Diagnostics.Process p = Process.Start(nordeDorPath, "\"" + fileLocation + "\" /p /s");
+                    using (System.Diagnostics.Process p = Process.Start(nordeDorPath, "\"" + fileLocation + "\" /p /s")) { }
                 }
                 else
                 {
                     Log.WriteFormatted("Import Event: ", "Launching to NordeDor with parameters: /p.");
-                    System.Diagnostics.Process p = Process.Start(nordeDorPath, "\"" + fileLocation + "\" /p");
+                    using (System.Diagnostics.Process p = Process.Start(nordeDorPath, "\"" + fileLocation + "\" /p")) { }
                 }
 
             }
