@@ -212,17 +212,17 @@ namespace NordeDor.Audio
                 catch { }
 
                 // otherwise select the first one 
-                if (selectedDevice == null && devices.Count > 0)
+                if (selectedDevice == null && devices.Any(x => x.Category == EncoderDeviceCategory.Capture))
                 {
-                    // devices[0] is not filtered by category, so the fallback can be any audio
-                    // device.
-                    selectedDevice = devices[0];
+                    // The fallback is the first capture device in the list.
+                    selectedDevice = devices.First(x => x.Category == EncoderDeviceCategory.Capture);
                     selecteAudioDevice = selectedDevice.Name;
                 }
 
                 // have an audio device. Use it!
                 if (selectedDevice != null )
                 {
+                    error = false;
                     deviceSource = audioJob.AddDeviceSource(null, selectedDevice);
                     // Sets the mix level of input 0 to 100.
                     deviceSource.SetAudioInputMixLevel(0, 100);
@@ -230,8 +230,7 @@ namespace NordeDor.Audio
                 }
                 else
                 {
-                    // This flag is public and never cleared, so one failure keeps later Start
-                    // calls from adding an output file.
+                    // This flag is public and stays set until a later Start finds a device.
                     error = true;
                 }
 
@@ -285,15 +284,15 @@ namespace NordeDor.Audio
 
         public void Stop()
         {
-            // Nothing happens when the job is not capturing, so a job that never started is left
-            // undisposed.
-            if (audioJob != null && audioJob.IsCapturing)
+            // Encoding is stopped only when the job is capturing; the job is disposed either way.
+            if (audioJob != null)
             {
-                audioJob.StopEncoding();
+                if (audioJob.IsCapturing) { audioJob.StopEncoding(); }
                 audioJob.Dispose();
 
                 audioJob = null;
             }
+            deviceSource = null;
         }
         #endregion
     }
