@@ -56,6 +56,7 @@ Public Class audioManager
           result = 900000317    'Encountered an unexpected problem encoding
         End If
       End If
+      audiofilename.Stop()
 
       Dim devices As List(Of String)
 

@@ -87,12 +87,20 @@ namespace NordeDor.Audio
         {
             //return 0 if success, 900000xxx if failure.
             int retValue = 0;
+            if (encodingJob == null)
+            {
+                TryCreateNewEncoder();
+            }
             return retValue;
         }
 
         public void Stop()
         {
-    
+            if (encodingJob != null)
+            {
+                encodingJob.Dispose();
+                encodingJob = null;
+            }
         }
         #endregion
 
