@@ -220,7 +220,7 @@ namespace NordeDor.Common
                     // Cuts one character before the last occurrence of FileExt, e.g. "notepad.exe"
                     // with "exe" gives "notepad"; if FileExt is not found the index is -1,
                     // Substring throws and the whole FileName is returned.
-                    clean = FileName.Substring(0, FileName.LastIndexOf(FileExt) - 1);
+                    clean = string.IsNullOrEmpty(FileExt) ? FileName : FileName.Substring(0, FileName.LastIndexOf(FileExt) - 1);
                 }
                 catch { clean = FileName; }
                 return clean;
@@ -344,7 +344,7 @@ namespace NordeDor.Common
 
         public override int GetHashCode()
         {
-            return base.GetHashCode();
+            return StringComparer.InvariantCultureIgnoreCase.GetHashCode(this.AppPath ?? string.Empty);
         }
         #endregion
 
