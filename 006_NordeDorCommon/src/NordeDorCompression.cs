@@ -85,7 +85,7 @@ namespace NordeDor.Common
 		public string CompressEncryptFile(string strFileToCompress)
 		{	
 			FileInfo fileCompressed = new FileInfo(strFileToCompress);
-			string strEncFileToCompress = m_tmpDirectory + fileCompressed.Name.TrimEnd(fileCompressed.Extension.ToCharArray()) + ".lyz";
+			string strEncFileToCompress = m_tmpDirectory + Path.GetFileNameWithoutExtension(fileCompressed.Name) + ".lyz";
 			AesCryptoServiceProvider provider = new AesCryptoServiceProvider();
 			provider.Key = Convert.FromBase64String(m_KEY);
 			provider.IV = Convert.FromBase64String(m_IV);
@@ -131,7 +131,7 @@ namespace NordeDor.Common
                     using (BinaryReader binSource = new BinaryReader(fSource))
                     {
                         // When this using statement closes, the file is closed
-                        using (FileStream fTarget = new FileStream(strEncFileToCompress, FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.ReadWrite))
+                        using (FileStream fTarget = new FileStream(strEncFileToCompress, FileMode.Create, FileAccess.ReadWrite, FileShare.ReadWrite))
                         {
                             using (CryptoStream stream = new CryptoStream(fTarget, encryptor, CryptoStreamMode.Write))
                             {
@@ -156,7 +156,23 @@ namespace NordeDor.Common
 			{
 				Log.WriteException(ex);
 				ex.ToString();
+				try
+				{
+					if (!strFileToCompress.Equals(strOrigFilePath))
+					{
+						File.Delete(strFileToCompress);
+					}
+					File.Delete(strEncFileToCompress + ".tmp");
+				}
+				catch (Exception)
+				{
+				}
 				return string.Empty;
+			}
+			finally
+			{
+				encryptor.Dispose();
+				provider.Dispose();
 			}
 
 			return strEncFileToCompress;
@@ -165,7 +181,7 @@ namespace NordeDor.Common
 		public string DecompressEncryptFile(string strFileToDeCompress)
 		{
 			FileInfo fileCompressed = new FileInfo(strFileToDeCompress);
-			string strTargetFileUncompressed = m_tmpDirectory + fileCompressed.Name.TrimEnd(fileCompressed.Extension.ToCharArray()) + ".log";
+			string strTargetFileUncompressed = m_tmpDirectory + Path.GetFileNameWithoutExtension(fileCompressed.Name) + ".log";
 			AesCryptoServiceProvider provider = new AesCryptoServiceProvider();
 			provider.Key = Convert.FromBase64String(m_KEY);
 			provider.IV = Convert.FromBase64String(m_IV);
@@ -181,7 +197,7 @@ namespace NordeDor.Common
 					{
 						using (BinaryReader binTargetCompressed = new BinaryReader(stream))
 						{
-							using (FileStream ft = new FileStream(strTargetFileUncompressed + ".tmp", FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.ReadWrite))
+							using (FileStream ft = new FileStream(strTargetFileUncompressed + ".tmp", FileMode.Create, FileAccess.ReadWrite, FileShare.ReadWrite))
 							{
 								using (BinaryWriter binTarget = new BinaryWriter(ft))
 								{
@@ -205,7 +221,7 @@ namespace NordeDor.Common
                     {
                         using (BinaryReader b = new BinaryReader(stream))
                         {
-                            using (FileStream fss = new FileStream(strTargetFileUncompressed, FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.ReadWrite))
+                            using (FileStream fss = new FileStream(strTargetFileUncompressed, FileMode.Create, FileAccess.ReadWrite, FileShare.ReadWrite))
                             {
                                 using (BinaryWriter bb = new BinaryWriter(fss))
                                 {
@@ -226,8 +242,14 @@ namespace NordeDor.Common
             }
 			catch (Exception ex )
 			{
+				Log.WriteException(ex);
                 ex.ToString();
 				return string.Empty;
+			}
+			finally
+			{
+				decryptor.Dispose();
+				provider.Dispose();
 			}
 			return strTargetFileUncompressed;
 		}	
@@ -269,6 +291,7 @@ namespace NordeDor.Common
 			}
             catch (Exception ex )
 			{
+				Log.WriteException(ex);
                 ex.ToString();
 				return string.Empty;
 			}
@@ -346,6 +369,10 @@ namespace NordeDor.Common
 				{
 					byte[] bytes = new byte[100];	
 					nByte = gzCompressionStream.Read(bytes,0,100);
+					if (nByte == 0)
+					{
+						throw new EndOfStreamException();
+					}
 					// we may have less than a 100 bytes but not zero bytes so we need to
 					// calculate it this way because if we use the length from the input 
 					// buffer(bytes) we will get DupData written to the file.
@@ -355,13 +382,14 @@ namespace NordeDor.Common
 					}
 					else
 					{
-						fsCompressed.Write(bytes,0,100);
+						fsCompressed.Write(bytes,0,nByte);
 					}
 					nTotal+=nByte;
 				}
 			}
             catch (Exception ex )
 			{
+				Log.WriteException(ex);
                 ex.ToString();
 				return string.Empty;
 			}
