@@ -84,20 +84,26 @@ namespace NordeDor.Common
             crypText = null;
             try
             {
-                encryptor = provider.CreateEncryptor(arKey, arIv);
+                ICryptoTransform encryptor;
+                lock (provider)
+                {
+                    encryptor = provider.CreateEncryptor(arKey, arIv);
+                }
 
-                MemoryStream mem = new MemoryStream();
-                CryptoStream memry = new CryptoStream(mem, encryptor, CryptoStreamMode.Write);
-
-                byte[] arTempPlain = Encoding.UTF8.GetBytes(plainText);
-                memry.Write(arTempPlain, 0, arTempPlain.Length);
-                memry.FlushFinalBlock();
-                mem.Position = 0;
-                byte[] crypted = new byte[mem.Length];
-                mem.Read(crypted, 0, (int)mem.Length);
-                memry.Close();
-                mem.Close();
-                crypText = Convert.ToBase64String(crypted);
+                using (encryptor)
+                using (MemoryStream mem = new MemoryStream())
+                using (CryptoStream memry = new CryptoStream(mem, encryptor, CryptoStreamMode.Write))
+                {
+                    byte[] arTempPlain = Encoding.UTF8.GetBytes(plainText);
+                    memry.Write(arTempPlain, 0, arTempPlain.Length);
+                    memry.FlushFinalBlock();
+                    mem.Position = 0;
+                    byte[] crypted = new byte[mem.Length];
+                    mem.Read(crypted, 0, (int)mem.Length);
+                    memry.Close();
+                    mem.Close();
+                    crypText = Convert.ToBase64String(crypted);
+                }
 
 
                 return res;
@@ -115,20 +121,27 @@ namespace NordeDor.Common
 
             try
             {
-                decryptor = provider.CreateDecryptor(arKey, arIv);
+                ICryptoTransform decryptor;
+                lock (provider)
+                {
+                    decryptor = provider.CreateDecryptor(arKey, arIv);
+                }
 
                 byte[] crypted = Convert.FromBase64String(crypText);
-                MemoryStream mem = new MemoryStream();
-                CryptoStream memry = new CryptoStream(mem, decryptor, CryptoStreamMode.Write);
-                memry.Write(crypted, 0, crypted.Length);
-                memry.FlushFinalBlock();
-                mem.Position = 0;
-                byte[] plain = new byte[mem.Length];
-                mem.Read(plain, 0, (int)mem.Length);
-                memry.Close();
-                mem.Close();
-                string strText = Encoding.UTF8.GetString(plain);
-                plainText = strText;
+                using (decryptor)
+                using (MemoryStream mem = new MemoryStream())
+                using (CryptoStream memry = new CryptoStream(mem, decryptor, CryptoStreamMode.Write))
+                {
+                    memry.Write(crypted, 0, crypted.Length);
+                    memry.FlushFinalBlock();
+                    mem.Position = 0;
+                    byte[] plain = new byte[mem.Length];
+                    mem.Read(plain, 0, (int)mem.Length);
+                    memry.Close();
+                    mem.Close();
+                    string strText = Encoding.UTF8.GetString(plain);
+                    plainText = strText;
+                }
 
                 return res;
             }
