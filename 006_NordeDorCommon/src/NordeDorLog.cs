@@ -124,6 +124,7 @@ namespace NordeDor.Common
 					{
 						m_Logging = false;
 						bDisablePurging = true;
+						return;
 					}
 					else
 					{
