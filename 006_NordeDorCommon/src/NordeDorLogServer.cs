@@ -29,7 +29,7 @@ namespace NordeDor.Common
             {
                 this.Proxy = new System.Net.WebProxy(settings.ProxyAddress);
                 this.Proxy.Credentials = System.Net.CredentialCache.DefaultNetworkCredentials;
-                Log.WriteFormatted("ProxyAddress: ", this.Proxy.GetProxy(new Uri(this.Url)).AbsolutePath.ToString());
+                Log.WriteFormatted("ProxyAddress: ", this.Proxy.GetProxy(new Uri(this.Url)).ToString());
             }
             else if ( settings.ProxySetting == NordeDorSettings.PROXY_CONFIG.AUTO )
             {
