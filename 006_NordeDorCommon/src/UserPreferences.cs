@@ -1298,9 +1298,10 @@ namespace NordeDor.Common
             }
             catch (Exception ex)
             {
-                // The exception is swallowed, and the caller then reads whatever partial XML was
-                // written.
+                // The exception is passed on, so the caller logs it and returns null rather than
+                // any partial XML.
                 string Err = ex.Message;
+                throw;
             }
             finally
             {
