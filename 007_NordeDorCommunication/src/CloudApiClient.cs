@@ -25,16 +25,18 @@ namespace NordeDor.Communication
             request.Timeout = 30000;
             // GetResponse throws WebException for error statuses and timeouts, so those never
             // reach the status check.
-            WebResponse webResponse = request.GetResponse();
-            HttpWebResponse httpWebResponse = (HttpWebResponse)webResponse;
-            // Any other success status returns empty text.
-            if (httpWebResponse.StatusCode == HttpStatusCode.OK)
+            using (WebResponse webResponse = request.GetResponse())
             {
-                Stream receiveStream = webResponse.GetResponseStream();
-                StreamReader readStream = new StreamReader(receiveStream);
-                response = readStream.ReadToEnd();
-                readStream.Close();
-                webResponse.Close();
+                HttpWebResponse httpWebResponse = (HttpWebResponse)webResponse;
+                // Any other success status returns empty text.
+                if (httpWebResponse.StatusCode == HttpStatusCode.OK)
+                {
+                    Stream receiveStream = webResponse.GetResponseStream();
+                    StreamReader readStream = new StreamReader(receiveStream);
+                    response = readStream.ReadToEnd();
+                    readStream.Close();
+                    webResponse.Close();
+                }
             }
             return response;
         }
