@@ -829,7 +829,7 @@ namespace NordeDor.Communication
             TW.Writer.WriteAttributeString("NID", gNodeID.ToString());
             TW.Writer.WriteAttributeString("CID", gClassID.ToString());
             TW.Writer.WriteAttributeString("TYP", "2");
-            // The DateTime is sent as is, with no conversion to UTC, unlike CVAddClass.
+            // The DateTime is sent as is, with no conversion to UTC.
             TW.Writer.WriteAttributeString("EDT", endDate.ToString(ci));
             TW.Writer.WriteEndElement();
 
@@ -1092,11 +1092,10 @@ namespace NordeDor.Communication
                 TW.Writer.WriteAttributeString("NID", gNodeID.ToString());
                 TW.Writer.WriteAttributeString("NAM", strName);
                 TW.Writer.WriteAttributeString("DES", strDesc);
-                // ToUniversalTime treats a Local or Unspecified date as local time, and "d" keeps
-                // only the date part. Local midnight in a zone east of UTC therefore turns into
-                // the previous day; for example midnight at UTC+2 becomes 22:00 the day before.
-                TW.Writer.WriteAttributeString("STA", dStartDate.ToUniversalTime().ToString("d", ci));
-                TW.Writer.WriteAttributeString("END", dEndDate.ToUniversalTime().ToString("d", ci));
+                // The dates are sent as given with no time-zone conversion, and "d" keeps only
+                // the date part, so the calendar day the caller chose is the one sent.
+                TW.Writer.WriteAttributeString("STA", dStartDate.ToString("d", ci));
+                TW.Writer.WriteAttributeString("END", dEndDate.ToString("d", ci));
                 TW.Writer.WriteAttributeString("DEP", strDepartment);
                 TW.Writer.WriteAttributeString("COR", strCourse);
                 TW.Writer.WriteAttributeString("CRS", strCourseSection);
