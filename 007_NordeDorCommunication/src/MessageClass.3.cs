@@ -427,6 +427,7 @@ namespace NordeDor.Communication
                     {
                         retCode = (int)StatusCode.MallformedXmlException;
                         Log.WriteFormatted("Error: " + retCode.ToString(), err.Message);
+                        return retCode;
                     }
 
                     // The loop stops on the first chunk whose decoded length is below Len. For
@@ -540,6 +541,7 @@ namespace NordeDor.Communication
                     {
                         retCode = (int) StatusCode.MallformedXmlException;
                         Log.WriteFormatted("Error: " + retCode.ToString(), err.Message);
+                        return retCode;
                     }
 					
                     if( strString.Length < Len )
@@ -730,9 +732,10 @@ namespace NordeDor.Communication
             }
             catch (Exception err)
             {
-                // Exceptions here are logged and not rethrown. The method then returns whatever
-                // retCode the last completed step produced.
+                // Exceptions here are logged and not rethrown. The method then returns
+                // MallformedXmlException.
                 Log.WriteException(err);
+                retCode = (int)StatusCode.MallformedXmlException;
             }
 
             return retCode;
