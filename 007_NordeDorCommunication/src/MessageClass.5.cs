@@ -882,7 +882,7 @@ namespace NordeDor.Communication
 				// up.
 				nCurrDepth = dtr.Reader.Depth;
 										
-				while(dtr.Reader.Depth == nCurrDepth)
+				while(dtr.Reader.Depth == nCurrDepth && !dtr.Reader.EOF)
 				{
 					switch(dtr.Reader.Name)
 					{
