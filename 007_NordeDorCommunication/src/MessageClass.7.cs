@@ -1013,11 +1013,11 @@ namespace NordeDor.Communication
                     switch (outRes.Reader.Name)
                     {
                         case Config.DT_STR:
-                            // Convert.ToDateTime uses the current culture, while
+                            // This time is parsed with en-US rules, and
                             // SaveAttendanceTickAdvanced writes this time with en-US formatting.
                             // Both ends must agree on the format for the round trip to work.
                             dtstartTime =
-                                Convert.ToDateTime(outRes.Reader.Value);
+                                Convert.ToDateTime(outRes.Reader.Value, new CultureInfo("en-US"));
                             break;
                         case Config.MS_STR:
                             ms = Convert.ToInt32(outRes.Reader.Value);
