@@ -271,13 +271,15 @@ namespace NordeDor.Communication
 
                 Log.WriteFormatted("SENT TO SERVER", myReq.ContentLength + " bytes");
 
-                HttpWebResponse myResp = (HttpWebResponse)myReq.GetResponse();
-                StreamReader streamResp = new StreamReader(myResp.GetResponseStream());
-                strIn = streamResp.ReadToEnd();
-                Log.WriteFormatted("RECEIVED FROM SERVER", strIn);
+                using (HttpWebResponse myResp = (HttpWebResponse)myReq.GetResponse())
+                using (StreamReader streamResp = new StreamReader(myResp.GetResponseStream()))
+                {
+                    strIn = streamResp.ReadToEnd();
+                    Log.WriteFormatted("RECEIVED FROM SERVER", strIn);
 
-                streamResp.Close();
-                myResp.Close();
+                    streamResp.Close();
+                    myResp.Close();
+                }
 
             }//end try
             catch (WebException e)
@@ -400,6 +402,11 @@ namespace NordeDor.Communication
                 Log.WriteError("Attempted to send: " + System.Text.Encoding.UTF8.GetByteCount(strOut) + " bytes");
                 Log.WriteError( e.Message + " (InternalError: "+e.Status.ToString()+")" );
 
+                if (e.Response != null)
+                {
+                    e.Response.Close();
+                }
+
             }//end catch
             catch (Exception e)
             {
@@ -410,6 +417,16 @@ namespace NordeDor.Communication
             }
             finally
             {
+                if (StreamRequest != null)
+                {
+                    try
+                    {
+                        StreamRequest.Close();
+                    }
+                    catch (Exception)
+                    {
+                    }
+                }
                 if (myReq != null)
                 {
                     myReq = null;
