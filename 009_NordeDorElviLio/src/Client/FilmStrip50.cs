@@ -870,7 +870,10 @@ namespace NordeDor.ElviLio.Client
                     SetScroll();
                     setImgAndWorkingHeightAndWidth();
 
+                    Bitmap oldBgImage = bgImage;
                     bgImage = new Bitmap(this.workingWidth, this.workingHeight, PixelFormat.Format32bppArgb);
+                    if (oldBgImage != null)
+                        oldBgImage.Dispose();
                     // Cells start 8 pixels in. The +8 in every scroll Maximum and LargeChange
                     // matches this offset.
                     this.imgStart = 8;
@@ -973,8 +976,13 @@ namespace NordeDor.ElviLio.Client
                                 countG.DrawRectangle(borderPen, new Rectangle(this.imgStart, this.MARGIN,
                                     this.imgWidth, this.imgHeight));
                             }
+                            borderPen.Dispose();
                             #region page counter circle
-                            SizeF strLen = countG.MeasureString(string.Format(Resources.FilmstripPanelCount, (i + 1), ImageList.Count), new Font("Arial", 10));
+                            SizeF strLen;
+                            using (Font countFont = new Font("Arial", 10))
+                            {
+                                strLen = countG.MeasureString(string.Format(Resources.FilmstripPanelCount, (i + 1), ImageList.Count), countFont);
+                            }
                             // In prepared notes, a page already added gets a 16-pixel green band
                             // underneath with its number in white. Every other page shows a black
                             // number.
@@ -1175,6 +1183,7 @@ namespace NordeDor.ElviLio.Client
                         imgHeight -= 25;
                         vScrollBar1.Value = Math.Max(vScrollBar1.Minimum, Math.Min(vScrollBar1.Maximum, vScrollBar1.Value + vMax));
                         this.ReDraw();
+                        setImgAndWorkingHeightAndWidth();
                     }
                     tmp += placeHolder;
                 }
