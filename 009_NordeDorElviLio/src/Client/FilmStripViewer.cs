@@ -260,6 +260,8 @@ namespace NordeDor.ElviLio.Client
                     FilmStripViewerItem existing = (FilmStripViewerItem)Controls[indx - 1];
                     existing.Image = img;
                     existing.id = id;
+                    item.Dispose();
+                    return existing;
                 }
                 else
                 {
@@ -394,6 +396,7 @@ namespace NordeDor.ElviLio.Client
                     if (item.id.ToString() == itemId)
                     {
                         Controls.Remove(item);
+                        item.Dispose();
                         break;
                     }
                 }
@@ -450,6 +453,8 @@ namespace NordeDor.ElviLio.Client
 
         public void clearViewer()
         {
+            for (int i = Controls.Count - 1; i >= 0; --i)
+                Controls[i].Dispose();
             Controls.Clear();
             redraw();
         }
