@@ -140,6 +140,9 @@ namespace NordeDor.ElviLio.Client
 			InitializeComponent();
 			BuildContextMenus();
 			this.Size = new Size(120,90);
+			raise_mDown += new FilmStripViewerEventHandler(this._dummyHandlerForSelfEvents);
+			raise_sClick += new FilmStripViewerEventHandler(this._dummyHandlerForSelfEvents);
+			raise_dClick += new FilmStripViewerEventHandler(this._dummyHandlerForSelfEvents);
 			SizeAndPlace();		
 		}
 
@@ -282,7 +285,8 @@ namespace NordeDor.ElviLio.Client
 			InitializeComponent();
 			this._isPreparedNotes = isPN;
 			BuildContextMenus();
-			_nCaptionHeight = (int)this.CreateGraphics().MeasureString(NordeDor.ElviLio.Properties.Resources.CaptionHeightPlaceHolder, _caption.Font).Height;
+			using (Graphics gMeasure = this.CreateGraphics())
+				_nCaptionHeight = (int)gMeasure.MeasureString(NordeDor.ElviLio.Properties.Resources.CaptionHeightPlaceHolder, _caption.Font).Height;
 			// There is a 5 px margin around the picture and 20 more below it for the caption. For
 			// example, sz 100x75 gives a 110x105 control, and SizeAndPlace then puts the caption
 			// at top 77, left (110-36)/2 = 37.
@@ -417,6 +421,7 @@ namespace NordeDor.ElviLio.Client
                 _pictureBox.Bottom + 1,
                 _pictureBox.Right + 1,
                 _pictureBox.Bottom + 1);
+            p.Dispose();
 
             // Parent must be a FilmStripViewer. For the current panel of a normal strip, every
             // repaint also reassigns ActivePanel and scrolls to it, so Caption must then parse as
@@ -427,10 +432,12 @@ namespace NordeDor.ElviLio.Client
                 ((FilmStripViewer)this.Parent).ActivePanel = this;
                 ((FilmStripViewer)this.Parent).MakeActivePanelVisible(Int32.Parse(this.Caption));
             }
+            pGray.Dispose();
             if (Selected == true)
             {
                 Pen pBlue = new Pen(Brushes.Blue, 3);
                 g.DrawRectangle(pBlue, 2, 2, this.Width - 4, this.Height - 4);
+                pBlue.Dispose();
             }
             // The cast is only reached when _hasBeenInserted is true. In a prepared-notes strip, a
             // used panel gets a 12 px dark-green band near the bottom, and the caption turns white
@@ -439,6 +446,7 @@ namespace NordeDor.ElviLio.Client
             {
                 Pen pDGreen = new Pen(Brushes.DarkGreen, 12);
                 g.DrawLine(pDGreen, 5, this.Height - 17, this.Width - 3, this.Height - 17);
+                pDGreen.Dispose();
                 ((Label)_caption).ForeColor = Color.White;
             }
         }
