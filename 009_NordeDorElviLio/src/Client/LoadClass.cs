@@ -413,11 +413,20 @@ namespace NordeDor.ElviLio.Client
                             else if (s.Equals("i ")) //board index
                             {//board index processing
                                 // isNumeric is checked first, but Convert.ToInt32 can still throw
-                                // for a numeric string outside the Int32 range. No catch is shown
-                                // here.
+                                // for a numeric string outside the Int32 range. That case is
+                                // caught and reported like a non-numeric value.
                                 if (Common.Validate.isNumeric(sArg))
                                 {
-                                    BoardIndex = Convert.ToInt32(sArg);
+                                    try
+                                    {
+                                        BoardIndex = Convert.ToInt32(sArg);
+                                    }
+                                    catch
+                                    {
+                                        isError = true;
+                                        errorMsg = "Board index must be an integer.";
+                                        return;
+                                    }
                                 }
                                 else
                                 {
