@@ -75,13 +75,14 @@ namespace NordeDor.ElviLio.Client
                     spanPages = ps.spanPages;
                 }
 
-                // If Load throws, m_path is never set. saveSettings then passes an empty path to
-                // Serialize.
+                // If Load throws, m_path is set in the catch so that a later save still goes to
+                // thePath.
                 m_path = thePath;
             }
             catch (Exception e)
             {//if fail.  dump exception
                 Log.WriteException(e);
+                m_path = thePath;
             }
         }
 
