@@ -34,6 +34,7 @@ namespace NordeDor.ElviLio.Client
         /// GetStatusParticipants.
         /// </summary>
         private static bool _bInSession = false;
+        private static Thread _sessionOwner = null;
         private bool _bSuspend = false;
         public bool bSesDocCreated = false;
         public int Group = 0;
@@ -478,6 +479,7 @@ namespace NordeDor.ElviLio.Client
             string errMsg = "";
             StringBuilder sendBuffer = new StringBuilder();
             _bInSession = true;
+            _sessionOwner = Thread.CurrentThread;
             Queue objToSend = new Queue();
             while (this._bRun)
             {
@@ -678,8 +680,12 @@ namespace NordeDor.ElviLio.Client
                     }
                 }
             }
-            // _bInSession is static. Ending this loop marks every instance as out of session.
-            _bInSession = false;
+            // _bInSession is static. Ending this loop marks every instance as out of session,
+            // unless a newer session loop has started since.
+            if (Interlocked.CompareExchange<Thread>(ref _sessionOwner, null, Thread.CurrentThread) == Thread.CurrentThread)
+            {
+                _bInSession = false;
+            }
         }
 
         /// <summary>
@@ -915,6 +921,7 @@ namespace NordeDor.ElviLio.Client
                         {
                             Log.WriteError(retCode, "Error in Async SaveImage Attempt number" + fromQueue.Int_1.ToString());
                             fromQueue.Int_1++;
+                            Thread.Sleep(this._nEmptyInterval);
                             this.AsyncQueue.Enqueue(fromQueue);
                         }
                         else
