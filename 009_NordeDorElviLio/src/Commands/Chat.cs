@@ -241,7 +241,7 @@ namespace NordeDor.ElviLio.Commands
         {
             get
             {
-                if (this._message.Trim() == string.Empty)
+                if (this._message != null && this._message.Trim() == string.Empty)
                 {
                     return null;
                 }
