@@ -51,13 +51,14 @@ namespace NordeDor.ElviLio.Controls
 		{
 			exists = false;
 			audioID = aID;
-			// When the folder has to be created, the method returns before the file name is
-			// appended, so m_fileName stays the folder path.
+			// When the folder has to be created, the file name is appended before the method
+			// returns.
 			m_fileName = Environment.GetEnvironmentVariable("TEMP") +"\\NordeDor\\Audio\\";
 			if (!Directory.Exists(m_fileName))
 			{
 				Directory.CreateDirectory(m_fileName);
 				exists = false; 
+				m_fileName += aID.ToString()+".wma";
 				return;
 			}
 			m_fileName += aID.ToString()+".wma";
@@ -110,8 +111,9 @@ namespace NordeDor.ElviLio.Controls
 			DateTime transferStart  = DateTime.Now;
 			// Data is written to a ".part" file and copied to the final name only when the stream
 			// is closed in finally, so a reader never sees a half-written file under the final
-			// name unless the transfer fails partway without cancelling.
+			// name.
 			string tempFName = m_fileName+".part";
+			bool completed = false;
 			int[] nRate = new int[4];
 			try
 			{
@@ -197,9 +199,10 @@ namespace NordeDor.ElviLio.Controls
 						return;
 					}
 				}
-				if (retVal == 0)
+				if (retVal == 0 && !cancelTransfer)
 				{
 					exists = true;
+					completed = true;
 				}
 			}
 			catch(Exception excp)
@@ -218,15 +221,14 @@ namespace NordeDor.ElviLio.Controls
 				{ 
 					fStream.Close();
 					fStream.Dispose(); 
-					// Cancellation deletes the partial file; every other path that still holds the
-					// stream, including an exception, copies the partial data to the final name.
-					// CopyTo throws if the final file already exists.
-					if (cancelTransfer && File.Exists(tempFName))
-					{ File.Delete(tempFName); }
+					// Only a completed download is copied to the final name, replacing any
+					// existing file; cancellation and exceptions delete the partial file.
+					if (!completed)
+					{ if (File.Exists(tempFName)) { File.Delete(tempFName); } }
 					else
 					{
 						FileInfo tempFile = new FileInfo(tempFName);
-						tempFile.CopyTo(m_fileName);
+						tempFile.CopyTo(m_fileName, true);
 						tempFile.Delete();
 					}
 				}
@@ -251,6 +253,7 @@ namespace NordeDor.ElviLio.Controls
 			AudioEventData aed;
 			FileStream fStream = null;
 			BinaryReader strmReader = null;
+			bool errorRaised = false;
 			DateTime transferStart  = DateTime.Now;
 			int[] nRate = new int[4];
 			
@@ -339,6 +342,7 @@ namespace NordeDor.ElviLio.Controls
 									aed.EventType = AudioEventCode.Error;
 									aed.data = retVal;
 									RaiseAudioEvent(aed);
+									errorRaised = true;
 									break;
 								}
 							}
@@ -354,7 +358,7 @@ namespace NordeDor.ElviLio.Controls
 							aed.data = tSpan.TotalMilliseconds;
 							RaiseAudioEvent(aed);
 						}
-						else
+						else if (!errorRaised)
 						{
 							aed = new AudioEventData();
 							aed.EventType = AudioEventCode.Error;
