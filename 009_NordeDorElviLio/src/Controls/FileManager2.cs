@@ -497,7 +497,7 @@ namespace NordeDor.ElviLio.Controls
 
             try
             {
-                InputBox iX = new InputBox(Properties.Resources.CreateNewFolder, String.Format(Properties.Resources.NewFolderPrompt, strRoot), String.Empty);
+                using (InputBox iX = new InputBox(Properties.Resources.CreateNewFolder, String.Format(Properties.Resources.NewFolderPrompt, strRoot), String.Empty))
                 if (iX.ShowDialog(this) == DialogResult.OK)
                 {
                     // An empty name combines to strRoot itself, which exists, so nothing happens.
@@ -841,6 +841,8 @@ namespace NordeDor.ElviLio.Controls
             }
             try
             {
+                int intSerial = 0, intMaxLen = 0, intFlags = 0;
+                GetVolumeInformation(strNormDrive, strVolName, MAX_PATH, ref intSerial, ref intMaxLen, ref intFlags, maxFs, MAX_PATH);
                 if (strVolName.ToString() != "")
                 {
                     DriveData.strVolName = strVolName + " (" + VolumeName + ")";
@@ -901,10 +903,10 @@ namespace NordeDor.ElviLio.Controls
         }
         private void SetFilter(FilterTypes fltr)
         {
-            // Before Load the filter isn't stored either. Load calls this with the current filter
+            // Before Load the filter is only stored. Load calls this with the current filter
             // to produce the first listing.
-            if (_bLoading == true) return;
             _Filter = fltr;
+            if (_bLoading == true) return;
             ShowFiles(_strCurrentFolder, true);
         }
         private void SetListViewToNormal()
@@ -995,7 +997,7 @@ namespace NordeDor.ElviLio.Controls
             {
                 NordeDor.Common.Log.WriteException(ex);
                 _strCurrentFolder = Properties.Resources.MyComputer;
-                ShowNormalFiles(_strCurrentFolder, blnRefresh);
+                ShowTopLevel(_strCurrentFolder);
             }
 
             // Every navigation ends by reporting no selection, so listeners drop any file name
@@ -1278,11 +1280,11 @@ namespace NordeDor.ElviLio.Controls
                                 if (openF)
                                 {
                                     intImg = 7;
+                                    openF = false;
                                 }
                                 else
                                 {
                                     intImg = 6;
-                                    openF = false;
                                 }
                                 stamp = stamp + "\\" + words[j];
                                 comboItem = new NordeDorComboItem(words[j], imlTBButtons.Images[intImg], stamp, idx, null);
