@@ -152,11 +152,10 @@ namespace NordeDor.ElviLio.Controls
 							strSizeText = " GB";
 							strOutput = "F1";
 							break;
-						// Four or more divisions, one TB and up, fall here. The value is already
-						// divided, so it prints in TB-scale numbers but is labelled bytes.
+						// Four or more divisions, one TB and up, fall here and are shown in TB.
 						default:
-							dblSize = dblSizeInBytes;
-							strSizeText = " bytes";
+							dblSize = dblSizeTemp / Math.Pow(1024, 4);
+							strSizeText = " TB";
 							strOutput = "F1";
 							break;
 					}
@@ -201,8 +200,13 @@ namespace NordeDor.ElviLio.Controls
 				//
 				string path = Path.GetPathRoot(Path.GetFullPath(strPath));
 				// The root comes back as "C:\" and is passed to the API as "C:". A UNC root has no
-				// trailing backslash, so it is left as is.
-				if (path.EndsWith(@"\"))
+				// trailing backslash, and the API requires one, so it is added.
+				if (path.StartsWith(@"\\"))
+				{
+					if (!path.EndsWith(@"\"))
+						path += @"\";
+				}
+				else if (path.EndsWith(@"\"))
 					path = path.Substring(0, path.Length - 1);
 				ulong dblBytesAvailableToCaller = 0;
 				ulong dblTotalNumberOfBytes = 0;
@@ -230,7 +234,7 @@ namespace NordeDor.ElviLio.Controls
 		public static string GetFileType(string strExtension)
 		{
 			RegistryKey rk1;
-			RegistryKey rkSub;
+			RegistryKey rkSub = null;
 			string strFileType = "";
 			//
 			// If no extension, then we return "System File"
@@ -256,6 +260,7 @@ namespace NordeDor.ElviLio.Controls
 				// Get the type of extension
 				//
 				string strExtKey = rkSub.GetValue("").ToString();
+				rkSub.Close();
 				//
 				// Open the extension type subkey under classes root
 				//
@@ -277,6 +282,8 @@ namespace NordeDor.ElviLio.Controls
 			}
 			catch
 			{
+				if (rkSub != null)
+					rkSub.Close();
 				//
 				// Build a description from the extension
 				//
