@@ -244,7 +244,7 @@ namespace NordeDor.ElviLio.Controls
                 _supressLayoutChanges = value;
                 if (!_supressLayoutChanges && _layoutHasChanged)
                 {
-                    this.pnlOptions.Size = new System.Drawing.Size(this.Width - 10, pnlOptions.Height);
+                    this.pnlOptions.Size = new System.Drawing.Size(this.Width - 10 - (IsMonitorChat ? this.btnSave.Width : 0), pnlOptions.Height);
                     this.setWindow();
                     this.ResizeCboParts();
                     this.chatWindow.setScroll();
@@ -305,8 +305,8 @@ namespace NordeDor.ElviLio.Controls
             set
             {
                 _bActive = value;
-                this.btnSend.Enabled = this._chatEnabled && this.cboChatType.SelectedIndex != (int)SCode.None && IsActive;
-                this.txtMessage.Enabled = this._chatEnabled && this.cboChatType.SelectedIndex != (int)SCode.None && IsActive;
+                this.btnSend.Enabled = Moderator ? _inSession : this._chatEnabled && this.cboChatType.SelectedIndex != (int)SCode.None && IsActive;
+                this.txtMessage.Enabled = Moderator ? _inSession : this._chatEnabled && this.cboChatType.SelectedIndex != (int)SCode.None && IsActive;
                 this.chatWindow.Invalidate();
             }
         }
@@ -400,7 +400,9 @@ namespace NordeDor.ElviLio.Controls
                     }
                     break;
                 case (int)SCode.None:
-                    this.ChatEnabled = false;
+                    this._chatEnabled = false;
+                    this.btnSend.Enabled = Moderator && _inSession;
+                    this.txtMessage.Enabled = Moderator && _inSession;
                     if (_LastChatType != (int)SCode.None)
                     {
                         if (!_initialStatusMsgBlocked && this.ChatMessages.Count > 0)
@@ -1018,7 +1020,7 @@ namespace NordeDor.ElviLio.Controls
                 {
                     if (!chatWindow.SelectedChat.ReceiverName.Equals(""))
                     {
-                        userIDName = chatWindow.SelectedChat.ReceiverName;
+                        userIDName = useFullName ? chatWindow.SelectedChat.ReceiverFullName : chatWindow.SelectedChat.ReceiverName;
                     }
                 }
                 else

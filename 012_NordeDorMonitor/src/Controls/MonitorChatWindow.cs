@@ -878,18 +878,18 @@ namespace NordeDor.Monitor.Controls
                         break;
                 }
                 // A reply to your own message targets its receiver, and a reply to anyone else's
-                // targets its sender. Matching is by user name. With useFullName on, the combo
-                // holds full names, so the lookup finds nothing and no participant is selected.
+                // targets its sender. Matching is by user name, or by full name when the combo
+                // holds full names.
                 if (this.chatWindow.SelectedChat.SenderName.Equals(this.UserName))
                 {
                     if (!this.chatWindow.SelectedChat.ReceiverName.Equals(""))
                     {
-                        changingTo = this.chatWindow.SelectedChat.ReceiverName;
+                        changingTo = useFullName ? this.chatWindow.SelectedChat.ReceiverFullName : this.chatWindow.SelectedChat.ReceiverName;
                     }
                 }
                 else
                 {
-                    changingTo = this.chatWindow.SelectedChat.SenderName;
+                    changingTo = useFullName ? this.chatWindow.SelectedChat.SenderFullName : this.chatWindow.SelectedChat.SenderName;
                 }
             }
             else
