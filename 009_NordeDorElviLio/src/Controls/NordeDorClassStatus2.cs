@@ -573,7 +573,7 @@ namespace NordeDor.ElviLio.Controls
                 else if (su.UpType == NordeDor.ElviLio.Commands.UpdateType.OnTask)
                 {
                     //update onTaskStatus object for corresponding user
-                    uStatus u = Instance.AllUsers.Find(delegate(uStatus l) { return (l.userID == su.UserID); });
+                    uStatus u = allUsers.Find(delegate(uStatus l) { return (l.userID == su.UserID); });
                     if (u.onTaskStatus != null)
                     {
                         u.onTaskStatus.OnTask = su.OnTaskStatus.OnTask;
@@ -815,7 +815,7 @@ namespace NordeDor.ElviLio.Controls
             else
             {
                 grpKey.Height = newKeyHeight;
-                grpKey.Top = this.Bottom - 8 - newKeyHeight;
+                grpKey.Top = this.Height - 8 - newKeyHeight;
                 grpKey.Left = this.Width - grpKey.Width - 8;
 
                 //position the chart togehter with key
@@ -845,7 +845,19 @@ namespace NordeDor.ElviLio.Controls
         {
             try
             {
+                List<Control> oldKey = new List<Control>();
+                List<Font> oldFonts = new List<Font>();
+                foreach (Control c in grpKey.Controls)
+                {
+                    oldKey.Add(c);
+                    if (c.Font != grpKey.Font)
+                        oldFonts.Add(c.Font);
+                }
                 grpKey.Controls.Clear();
+                foreach (Control c in oldKey)
+                    c.Dispose();
+                foreach (Font f in oldFonts)
+                    f.Dispose();
                 int row = 0;
                 int x = 8;
                 for (int i = 0; i < stat.Statuses.Count; i++)
@@ -1173,14 +1185,8 @@ namespace NordeDor.ElviLio.Controls
 
             //enable "Get Submissions" only if some one panels to submit
             cxMnu.MenuItems[(int)EmpcxmMembers.retrieve].Enabled = hasPanels;
-            if (isControlled)
-            {
-                mnuRemoveControl.Enabled = true;
-            }
-            else
-            {
-                mnuGiveControl.Enabled = true;
-            }
+            mnuRemoveControl.Enabled = isControlled && !inGroups;
+            mnuGiveControl.Enabled = !isControlled && !inGroups;
             _giveControl = !isControlled;
 
             mnuPutInGroup.Text = NordeDor.ElviLio.Properties.Resources.ManageWorkGroups;
@@ -1536,25 +1542,40 @@ namespace NordeDor.ElviLio.Controls
                             if (current < 360)
                             {
                                 extra = 360 - runningCount - current;
-                                g.FillPie(new SolidBrush(System.Drawing.Color.FromName(myStatuses.Statuses[i].StatusColor)), 3, 3, picPie.Width - 8, picPie.Height - 8, runningCount, current + extra);
-                                g.DrawPie(new Pen(Color.Black, 1), 3, 3, picPie.Width - 8, picPie.Height - 8, runningCount, current + extra);
+                                using (SolidBrush brush = new SolidBrush(System.Drawing.Color.FromName(myStatuses.Statuses[i].StatusColor)))
+                                using (Pen pen = new Pen(Color.Black, 1))
+                                {
+                                    g.FillPie(brush, 3, 3, picPie.Width - 8, picPie.Height - 8, runningCount, current + extra);
+                                    g.DrawPie(pen, 3, 3, picPie.Width - 8, picPie.Height - 8, runningCount, current + extra);
+                                }
                             }
                             else
                             {
-                                g.FillEllipse(new SolidBrush(System.Drawing.Color.FromName(myStatuses.Statuses[i].StatusColor)), 3, 3, picPie.Width - 8, picPie.Height - 8);
-                                g.DrawEllipse(new Pen(Color.Black, 1), 3, 3, picPie.Width - 8, picPie.Height - 8);
+                                using (SolidBrush brush = new SolidBrush(System.Drawing.Color.FromName(myStatuses.Statuses[i].StatusColor)))
+                                using (Pen pen = new Pen(Color.Black, 1))
+                                {
+                                    g.FillEllipse(brush, 3, 3, picPie.Width - 8, picPie.Height - 8);
+                                    g.DrawEllipse(pen, 3, 3, picPie.Width - 8, picPie.Height - 8);
+                                }
                             }
 
                             runningCount = runningCount + current;
                             about += myStatuses.Statuses[i].StatusName + ": " + System.Convert.ToString(System.Convert.ToInt32(percentages[i] * 100)) + " %" + Environment.NewLine;
                         }
                     }
+                    g.Dispose();
+                    Image oldImage = picPie.Image;
                     picPie.Image = bm;
+                    if (oldImage != null)
+                        oldImage.Dispose();
                     TipUpdate(about);
                 }
                 else
                 {
+                    Image oldImage = picPie.Image;
                     picPie.Image = new Bitmap(picPie.Width, picPie.Height);
+                    if (oldImage != null)
+                        oldImage.Dispose();
                 }
             }
             catch (Exception ex)
@@ -1715,9 +1736,9 @@ namespace NordeDor.ElviLio.Controls
                     userList.Columns.RemoveAt(IDColumn);
 
                     iconColumn--;
-                    IDColumn = -2;
                     if (sortColumn > IDColumn)
                         sortColumn--;
+                    IDColumn = -2;
                 }
                 timForceRefresh.Stop();
                 RefreshList();
@@ -1867,7 +1888,8 @@ namespace NordeDor.ElviLio.Controls
                     statusColumn = 0;
                     IDColumn++;
                     iconColumn++;
-                    sortColumn++;
+                    if (sortColumn != -1)
+                        sortColumn++;
                     userList.Columns.Insert(statusColumn, statusColumnStorage);
                 }
                 else
@@ -1879,7 +1901,8 @@ namespace NordeDor.ElviLio.Controls
                     statusColumn = -2;
                     IDColumn--;
                     iconColumn--;
-                    sortColumn--;
+                    if (sortColumn != -1)
+                        sortColumn--;
                 }
                 timForceRefresh.Stop();
                 RefreshList();
