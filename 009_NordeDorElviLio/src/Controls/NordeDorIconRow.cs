@@ -61,6 +61,10 @@ namespace NordeDor.ElviLio.Controls
 
 		public void RemoveIcons()
 		{
+			for (int i = Controls.Count - 1; i >= 0; i--)
+			{
+				Controls[i].Dispose();
+			}
 			Controls.Clear();
 			numIcons = 0;
 		}
@@ -90,11 +94,11 @@ namespace NordeDor.ElviLio.Controls
 			L.Text = string.Format(Resources.TextInsideParens, CountVal.ToString());
 			L.AutoSize = true;
 			L.Location = new Point((int)(iconSize.Width * 1.3) * numIcons, 0);
+			L.Tag = numIcons;
 			numIcons++;
 			L.DoubleClick += new System.EventHandler(this.P_DoubleClick);
 			L.MouseUp += new MouseEventHandler(this.P_MouseUp);
 			L.Click += new EventHandler(this.P_Click);
-			L.Tag = numIcons;
 			// Labels keep the current width and turn on AutoSize so the row grows to fit the label
 			// text.
 			Size = new Size(Width, iconSize.Height);
@@ -112,11 +116,11 @@ namespace NordeDor.ElviLio.Controls
 				groupNumLabel.Text = groupNum.ToString();
 				groupNumLabel.AutoSize = true;
 				groupNumLabel.Location = new Point((int)(iconSize.Width * 1.3) * numIcons, 0);
+				groupNumLabel.Tag = numIcons;
 				numIcons++;
 				groupNumLabel.DoubleClick += new System.EventHandler(this.P_DoubleClick);
 				groupNumLabel.MouseUp += new MouseEventHandler(this.P_MouseUp);
 				groupNumLabel.Click += new EventHandler(this.P_Click);
-				groupNumLabel.Tag = numIcons;
 				Size = new Size(Width, iconSize.Height);
 				AutoSize = true;
 				Controls.Add(groupNumLabel);
