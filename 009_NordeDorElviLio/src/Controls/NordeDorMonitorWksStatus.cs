@@ -805,6 +805,7 @@ namespace NordeDor.ElviLio.Controls
             {
                 System.Drawing.Graphics g = System.Drawing.Graphics.FromHwnd(this.Handle);
                 dpi = (int)g.DpiX;
+                g.Dispose();
                 if (dpi > 96)
                 {
                     scale = dpi / 96f;
@@ -1597,7 +1598,7 @@ namespace NordeDor.ElviLio.Controls
                         {
                             toRemove.Add(second);
                         }
-                        else if (first.WksUserID == second.WksUserID)
+                        else if (!string.IsNullOrEmpty(first.WksUserID) && first.WksUserID == second.WksUserID)
                         {
                             if (first.WksType == WORKSTATIONTYPE.ADHOC && second.WksType == WORKSTATIONTYPE.ADHOC)
                             {
@@ -1800,7 +1801,10 @@ namespace NordeDor.ElviLio.Controls
                     textColor = Color.White;
                     e.Graphics.FillRectangle(SystemBrushes.Highlight, e.Bounds);
                 }
-                e.Graphics.DrawString(e.Item.Text, e.Item.Font, new SolidBrush(textColor), new Point(e.Bounds.X, e.Bounds.Y));
+                using (SolidBrush textBrush = new SolidBrush(textColor))
+                {
+                    e.Graphics.DrawString(e.Item.Text, e.Item.Font, textBrush, new Point(e.Bounds.X, e.Bounds.Y));
+                }
             }
             catch (Exception ex)
             {
@@ -1894,7 +1898,7 @@ namespace NordeDor.ElviLio.Controls
             {
                 foreach (ListViewItem item in dlvWks.SelectedItems)
                 {
-                    if (!(item.Tag == null) & item.Tag.GetType() == typeof(WksStatus))
+                    if (!(item.Tag == null) && item.Tag.GetType() == typeof(WksStatus))
                     {
                         arr.Add(item.Tag);
                     }
@@ -2480,6 +2484,8 @@ namespace NordeDor.ElviLio.Controls
             private int _typecol;
             private int _statuscol;
             private ArrayList _controls;
+            private Font _italicfont;
+            private Font _italicbase;
             #endregion
 
             #region Constructors
@@ -2505,6 +2511,16 @@ namespace NordeDor.ElviLio.Controls
                 this.DrawSubItem += new DrawListViewSubItemEventHandler(this_DrawSubItem);
                 this.MouseMove += new MouseEventHandler(this_MouseMove);
                 this.ColumnClick += new ColumnClickEventHandler(this_ColumnClick);
+            }
+
+            protected override void Dispose(bool disposing)
+            {
+                if (disposing && _italicfont != null)
+                {
+                    _italicfont.Dispose();
+                    _italicfont = null;
+                }
+                base.Dispose(disposing);
             }
 
             #endregion
@@ -2580,6 +2596,7 @@ namespace NordeDor.ElviLio.Controls
                         this.SuspendLayout();
                         this.Controls.Remove(control);
                         control.Dispose();
+                        this.ResumeLayout();
                         break;
                     }
                 }
@@ -2734,7 +2751,8 @@ namespace NordeDor.ElviLio.Controls
                             valueFont = new Font(e.SubItem.Font, FontStyle.Bold);
                             width = Convert.ToInt32(e.Graphics.MeasureString(textValue, valueFont).Width);
                             x = e.Bounds.X + width + 12;
-                            e.Graphics.DrawString("", valueFont, new SolidBrush(Color.Black), (float)(e.Bounds.X + 11), (float)e.Bounds.Y);
+                            e.Graphics.DrawString("", valueFont, Brushes.Black, (float)(e.Bounds.X + 11), (float)e.Bounds.Y);
+                            valueFont.Dispose();
                         }
                         return;
                     }
@@ -2747,7 +2765,16 @@ namespace NordeDor.ElviLio.Controls
                     if (e.Item.Group != this.Groups[0])
                     {
                         colValue = Color.Gray;
-                        fontValue = new Font(e.SubItem.Font, FontStyle.Italic);
+                        if (_italicfont == null || !e.SubItem.Font.Equals(_italicbase))
+                        {
+                            if (_italicfont != null)
+                            {
+                                _italicfont.Dispose();
+                            }
+                            _italicbase = e.SubItem.Font;
+                            _italicfont = new Font(e.SubItem.Font, FontStyle.Italic);
+                        }
+                        fontValue = _italicfont;
                     }
 
                     if (this.SelectedItems.Contains(e.Item))
@@ -2769,6 +2796,7 @@ namespace NordeDor.ElviLio.Controls
                             width = 1;
                         }
 
+                        SolidBrush textBrush = new SolidBrush(colValue);
                         if (width > this.Columns[this._primarycol].Width)
                         {
                             double key = (double)this.Columns[this._primarycol].Width / (double)width;
@@ -2778,12 +2806,13 @@ namespace NordeDor.ElviLio.Controls
                             {
                                 num2 = num;
                             }
-                            e.Graphics.DrawString(e.SubItem.Text.Substring(0, num - num2) + "...", fontValue, new SolidBrush(colValue), (float)x, (float)y);
+                            e.Graphics.DrawString(e.SubItem.Text.Substring(0, num - num2) + "...", fontValue, textBrush, (float)x, (float)y);
                         }
                         else
                         {
-                            e.Graphics.DrawString(e.SubItem.Text, fontValue, new SolidBrush(colValue), (float)x, (float)y);
+                            e.Graphics.DrawString(e.SubItem.Text, fontValue, textBrush, (float)x, (float)y);
                         }
+                        textBrush.Dispose();
                         return;
                     }
 
@@ -2795,7 +2824,8 @@ namespace NordeDor.ElviLio.Controls
                     }
 
                     x = subItem.DoDraw(e, x, this.Columns[e.ColumnIndex] as NordeDorColumnHeader);
-                    e.Graphics.DrawString(e.SubItem.Text, e.SubItem.Font, new SolidBrush(e.SubItem.ForeColor), (float)x, (float)y);
+                    using (SolidBrush foreBrush = new SolidBrush(e.SubItem.ForeColor))
+                        e.Graphics.DrawString(e.SubItem.Text, e.SubItem.Font, foreBrush, (float)x, (float)y);
                 }
                 catch (Exception ex)
                 {
