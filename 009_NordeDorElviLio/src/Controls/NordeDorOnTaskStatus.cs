@@ -243,14 +243,8 @@ namespace NordeDor.ElviLio.Controls {
             SuspendLayout();
             userList.ListViewItemSorter = null;
             if (status.onTaskStatus != null && status.onTaskStatus.Listening) {
-                ListViewItem lvi;
-                if (!m_showNames) {
-                    lvi = userList.FindItemWithText(status.userID);
-                } else {
-                    // Lookup text comes from NameConcat while new rows use DisplayName, so both
-                    // must give the same text for a row to be found.
-                    lvi = userList.FindItemWithText(string.Format(Properties.Resources.NameConcat, status.lname, status.fname));
-                }
+                // Rows are found through the user ID in Tag, whatever text they show.
+                ListViewItem lvi = FindUserRow(status.userID);
 
                 if (lvi != null) {
                     // ResumeLayout here keeps Suspend/Resume balanced on the early return.
@@ -259,6 +253,7 @@ namespace NordeDor.ElviLio.Controls {
                     return;
                 }
 
+                usersNotSendingDataList.Remove(status.userID);
                 lvi = new ListViewItem(new[]
                 {
                     DisplayName(status)
@@ -302,12 +297,7 @@ namespace NordeDor.ElviLio.Controls {
         /// </summary>
         private void UserDelete(uStatus status) {
             userList.ListViewItemSorter = null;
-            ListViewItem lvi;
-            if (!m_showNames) {
-                lvi = userList.FindItemWithText(status.userID);
-            } else {
-                lvi = userList.FindItemWithText(string.Format(Properties.Resources.NameConcat, status.lname, status.fname));
-            }
+            ListViewItem lvi = FindUserRow(status.userID);
 
             if (lvi != null) {
                 var embedded = (NordeDorIconRow) userList.GetEmbeddedControl(lvi);
@@ -335,12 +325,7 @@ namespace NordeDor.ElviLio.Controls {
         private void UserUpdate(uStatus status) {
             userList.ListViewItemSorter = null;
             if (status.userID != null) {
-                ListViewItem lvi;
-                if (!m_showNames) {
-                    lvi = userList.FindItemWithText(status.userID);
-                } else {
-                    lvi = userList.FindItemWithText(string.Format(Properties.Resources.NameConcat, status.lname, status.fname));
-                }
+                ListViewItem lvi = FindUserRow(status.userID);
 
                 if (lvi != null) {
                     if (status.onTaskStatus != null && status.onTaskStatus.Listening) {
@@ -410,7 +395,7 @@ namespace NordeDor.ElviLio.Controls {
                 }
 
                 if (usersNotSendingDataList.Count > 0) {
-                    lblNumNotIn.Text = string.Format(strVertNoInfo, usersNotSendingDataList.Count);
+                    lblNumNotIn.Text = string.Format(IsVertical ? strVertNoInfo : strHorNoInfo, usersNotSendingDataList.Count);
                 } else {
                     lblNumNotIn.Text = string.Empty;
                 }
@@ -474,6 +459,23 @@ namespace NordeDor.ElviLio.Controls {
             return sb.ToString();
         }
 
+        private ListViewItem FindUserRow(string userID) {
+            foreach (ListViewItem item in userList.Items) {
+                if (userID == item.Tag as string) {
+                    return item;
+                }
+            }
+            return null;
+        }
+
+        private void SetChartImage(Bitmap chart) {
+            Image old = otamPicBox.Image;
+            otamPicBox.Image = chart;
+            if (old != null && old != chart) {
+                old.Dispose();
+            }
+        }
+
         /// <summary>
         /// Returns [on-task share, off-task share] of Listening users, each 0..1. Others are
         /// ignored. Example: 4 Listening, 3 on task gives [0.75, 0.25]. RedrawChart calls this only
@@ -485,7 +487,7 @@ namespace NordeDor.ElviLio.Controls {
             try {
                 int cListening = 0;
                 for (int i = 0; i < allUsers.Count; i++) {  //loop throught and count all that are ontask
-                    if (allUsers[i].onTaskStatus.Listening) {
+                    if (allUsers[i].onTaskStatus != null && allUsers[i].onTaskStatus.Listening) {
                         cListening++;
                         if (allUsers[i].onTaskStatus.OnTask) {
                             ret[0]++;
@@ -544,7 +546,7 @@ namespace NordeDor.ElviLio.Controls {
                     if (NordeDorClassStatus2.Instance != null) {
                         var allusers = NordeDorClassStatus2.Instance.AllUsers;
                         for (int i = 0; i < allusers.Count; i++) {  //loop throught and count all that are ontask
-                            if (allusers[i].onTaskStatus.Listening) {
+                            if (allusers[i].onTaskStatus != null && allusers[i].onTaskStatus.Listening) {
                                 count++;
                                 if (allusers[i].onTaskStatus.OnTask) {
                                     users[0]++;
@@ -559,8 +561,10 @@ namespace NordeDor.ElviLio.Controls {
                     // and stop.
                     if (count <= 0) {
                         var outerRect = new Rectangle(2, 0, otamPicBox.Width - 16, otamPicBox.Height - 2);
-                        g.DrawRectangle(new Pen(Brushes.Black, 1), outerRect);
-                        otamPicBox.Image = chart;
+                        using (var outline = new Pen(Brushes.Black, 1)) {
+                            g.DrawRectangle(outline, outerRect);
+                        }
+                        SetChartImage(chart);
                         lblOffTaskPerc.Text = string.Format(Properties.Resources.PALUsersActiveFormat, 0, 0, 0);
                         if (TipUpdate != null) {
                             TipUpdate(string.Format(Properties.Resources.ActiveFormat, lblOffTaskPerc.Text));
@@ -583,11 +587,15 @@ namespace NordeDor.ElviLio.Controls {
                         otamPicBox.Height/2);
 
 
-                    g.FillRectangle(new SolidBrush(Color.FromArgb(255, 77, 157, 35)), onRect);
-                    g.FillRectangle(new SolidBrush(Color.FromArgb(30, 255, 255, 255)), onRectHighlight);
+                    using (var onBrush = new SolidBrush(Color.FromArgb(255, 77, 157, 35)))
+                    using (var offBrush = new SolidBrush(Color.FromArgb(255, 174, 0, 0)))
+                    using (var highlightBrush = new SolidBrush(Color.FromArgb(30, 255, 255, 255))) {
+                        g.FillRectangle(onBrush, onRect);
+                        g.FillRectangle(highlightBrush, onRectHighlight);
 
-                    g.FillRectangle(new SolidBrush(Color.FromArgb(255, 174, 0, 0)), offRect);
-                    g.FillRectangle(new SolidBrush(Color.FromArgb(30, 255, 255, 255)), offRectHilight);
+                        g.FillRectangle(offBrush, offRect);
+                        g.FillRectangle(highlightBrush, offRectHilight);
+                    }
 
                     lblOffTaskPerc.Text = string.Format(Properties.Resources.PALUsersActiveFormat,
                         users[0].ToString(),
@@ -598,7 +606,7 @@ namespace NordeDor.ElviLio.Controls {
                         TipUpdate(string.Format(Properties.Resources.ActiveFormat, lblOffTaskPerc.Text));
                     }
 
-                    otamPicBox.Image = chart;
+                    SetChartImage(chart);
                 }
             } catch (Exception e) {
                 Log.WriteException(e);
