@@ -104,6 +104,13 @@ namespace NordeDor.ElviLio.Controls
             {
                 this.components.Dispose();
             }
+            if (disposing)
+            {
+                this.fontUserID.Dispose();
+                this.fontMessage.Dispose();
+                this.fontQuote.Dispose();
+                this.CopyMenu.Dispose();
+            }
             base.Dispose(disposing);
         }
         /// <summary>
@@ -304,7 +311,7 @@ namespace NordeDor.ElviLio.Controls
                 try
                 {
                     int num = this._myMessageList.IndexOf(value);
-                    if (num > 0)
+                    if (num >= 0)
                     {
                         this._selectedIndex = num;
                     }
@@ -556,6 +563,7 @@ namespace NordeDor.ElviLio.Controls
                 Rectangle bounds2 = e.Bounds;
                 Brush brush4 = new SolidBrush(Color.LightGray);
                 e.Graphics.FillRectangle(brush4, e.Bounds);
+                brush4.Dispose();
                 // The notice wraps to the control width less 30 px and is drawn from the left
                 // edge.
                 System.Drawing.Size layoutArea2 = new System.Drawing.Size(this.Width - 30, this.fontMessage.Height);
@@ -888,6 +896,10 @@ namespace NordeDor.ElviLio.Controls
             for (int i = 0; i < this.ChatList.Count; i++)
             {
                 Chat chat = this.ChatList[i];
+                if (chat.SendCode == NordeDor.ElviLio.Commands.SCode.NoSend)
+                {
+                    continue;
+                }
                 string empty = string.Empty;
                 if (chat.SendCode == NordeDor.ElviLio.Commands.SCode.Target)
                 {
