@@ -141,8 +141,8 @@ namespace NordeDor.ElviLio.Controls
             get
             {
                 // A thread blocked in a network call or a message box reports WaitSleepJoin rather
-                // than Running, so this can be false while image work is still pending.
-                return (this.m_ImgThread != null && this.m_ImgThread.ThreadState == ThreadState.Running);
+                // than Running, so liveness is checked instead of the Running state.
+                return (this.m_ImgThread != null && this.m_ImgThread.IsAlive);
             }
         }
 
@@ -421,7 +421,9 @@ namespace NordeDor.ElviLio.Controls
                         // closing it and decompressing the file again from the start.
                         if (tmpStrm.GetType() == typeof(GZipStream)) // compressed file
                         {
+                            Stream sniffBase = ((GZipStream)tmpStrm).BaseStream;
                             tmpStrm.Close();
+                            sniffBase.Close();
                             tmpStrm = DecompressFile(fileName);
                             fs = (FileStream)((GZipStream)tmpStrm).BaseStream;
                         }
@@ -456,6 +458,10 @@ namespace NordeDor.ElviLio.Controls
                             tmpString.Append(sr.ReadToEnd());
                             tmpStrm.Close();
                             sr.Close();
+                            if (fs != null)
+                            {
+                                fs.Close();
+                            }
                             string tmpFile = tmpString.ToString();
                             // An empty body is reported as incompatible rather than being passed
                             // to LoadXml.
@@ -481,6 +487,11 @@ namespace NordeDor.ElviLio.Controls
                         {
                             this.m_RetCode = Errors.DK_ERR_INCOMPATIBLE;
                             Log.WriteError("Notebook does not contain <NORDEDOR_NB50 or <NORDEDOR_NOTE");
+                            tmpStrm.Close();
+                            if (fs != null)
+                            {
+                                fs.Close();
+                            }
                         }
                     }
                 } //  local open - end
@@ -613,6 +624,7 @@ namespace NordeDor.ElviLio.Controls
                 if (fs.Length == 0)
                 {
                     this.m_RetCode = Errors.DK_ERR_NBFILE_EMPTY;
+                    fs.Close();
                     return null;
                 }
                 byte[] gzipStreamTest = new byte[100];
@@ -758,7 +770,7 @@ namespace NordeDor.ElviLio.Controls
             int retCode = Errors.DK_ERR_NONE;
             if (DoNotThread)
             {
-               this.StoreImagesToDB();
+               retCode = this.StoreImagesToDB();
             }
             else
             {
@@ -865,7 +877,7 @@ namespace NordeDor.ElviLio.Controls
                                                     if (newGuid != this.m_ImageList[i])
                                                     {
                                                         this.StoreImage(newGuid.ToString(), ref imgData);
-                                                        this.m_DBImageList.Add(newGuid);
+                                                        this.m_DBImageList[this.m_DBImageList.Count - 1] = newGuid;
                                                         this.m_ImagesRemaining = this.m_ImageList.Count - (i + 1);
                                                         continue;
                                                     }
@@ -1170,8 +1182,8 @@ namespace NordeDor.ElviLio.Controls
             }
             if (this.m_NoteBook != null)
             {
-                // An empty page list is set to null so no DATA element is written, and it stays
-                // null after the save.
+                // An empty page list is set to null so no DATA element is written, and an empty
+                // list is put back after serialization.
                 if (this.m_NoteBook.Count == 0)
                 {
                     this.m_NoteBook = null;
@@ -1185,6 +1197,10 @@ namespace NordeDor.ElviLio.Controls
             args.Type = NordeDorArgType.SerializeString;
             args.Data = string.Empty;
             this.m_RetCode = Serialize(args);
+            if (this.m_NoteBook == null)
+            {
+                this.m_NoteBook = new List<Page>();
+            }
             if (this.m_RetCode != Errors.DK_ERR_NONE)
             {
                 return this.m_RetCode;
@@ -1231,7 +1247,19 @@ namespace NordeDor.ElviLio.Controls
             args.Type = NordeDorArgType.SerializeString;
             args.Data = string.Empty;
             this.m_RetCode = Serialize(args);
+            if (this.m_NoteBook == null)
+            {
+                this.m_NoteBook = new List<Page>();
+            }
+            if (this.m_RetCode != Errors.DK_ERR_NONE)
+            {
+                return this.m_RetCode;
+            }
             this.m_RetCode = ServerConnection.srv.SaveAMNoteBook(ServerConnection.NodeID, this.m_ClassID, userID, this.fileName, args.Data, 0, imgList);
+            if (this.m_RetCode != Errors.DK_ERR_NONE)
+            {
+                return this.m_RetCode;
+            }
 
             this.isModified = false;
             this.hasBeenSaved = true;
@@ -1322,6 +1350,10 @@ namespace NordeDor.ElviLio.Controls
                 args.Type = NordeDorArgType.SerializeFile;
                 args.Data = fileName;
                 this.m_RetCode = Serialize(args);
+                if (this.m_NoteBook == null)
+                {
+                    this.m_NoteBook = new List<Page>();
+                }
                 if (this.m_RetCode != Errors.DK_ERR_NONE)
                 {
                     return this.m_RetCode;
@@ -1332,9 +1364,9 @@ namespace NordeDor.ElviLio.Controls
             }
             catch (Exception ex)
             {
-                // Exceptions are logged, not rethrown, and the caller gets whatever RetCode last
-                // held.
+                // Exceptions are logged, not rethrown, and the caller gets DK_ERR_INCOMPATIBLE.
                 Log.WriteException(ex);
+                this.m_RetCode = Errors.DK_ERR_INCOMPATIBLE;
             }
             return this.m_RetCode;
         }

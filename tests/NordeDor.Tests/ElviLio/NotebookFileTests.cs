@@ -85,6 +85,15 @@ namespace NordeDor.Tests.ElviLio
         }
 
         [Fact]
+        public void EmptyNotebook_TakesPagesAfterSave()
+        {
+            NoteBook nb = new NoteBook(Version, Guid.Empty);
+            Assert.Equal(Errors.DK_ERR_NONE, nb.Save(Path.Combine(dir, "empty.dyz")));
+            nb.AddObject(1, new Circle(Guid.NewGuid(), 1, new DPoint(40, 50), 1024, 768, Color.Blue, 2, 96));
+            Assert.Single(nb.NBData);
+        }
+
+        [Fact]
         public void PlainXmlFile_LoadsBackEqual()
         {
             NoteBook nb = MakeNotebook();
