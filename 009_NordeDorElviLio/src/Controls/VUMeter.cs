@@ -170,6 +170,7 @@ namespace NordeDor.ElviLio.Controls
                 if (_recorderBuffer != null)
                 {
                     Marshal.Copy(data, _recorderBuffer, 0, size);
+                    Array.Clear(_recorderBuffer, size, _recorderBuffer.Length - size);
                     int m = 0;
 
                     // m starts at 0, and Process raises it to the largest absolute sample value.
