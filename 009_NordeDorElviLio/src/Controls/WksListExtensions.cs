@@ -54,11 +54,10 @@ namespace NordeDor.ElviLio.Controls
             {
                 WksStatus wk = list[x];
                 // An empty Guid on the search item never matches by id, so two items that both
-                // lack an id are not treated as equal. An empty WksName is skipped the same way,
-                // but the user id check has no such guard and runs even when both ids are empty.
+                // lack an id are not treated as equal. An empty WksName or WksUserID is skipped the same way.
                 if ((baseWk.UniqueID != System.Guid.Empty && wk.UniqueID == baseWk.UniqueID)
                     || (UseWksName && !string.IsNullOrEmpty(baseWk.WksName) && (wk.WksName == baseWk.WksName))
-                    || ((UseName == null || UseName(wk)) && (baseWk.WksUserID == wk.WksUserID)))
+                    || ((UseName == null || UseName(wk)) && !string.IsNullOrEmpty(baseWk.WksUserID) && (baseWk.WksUserID == wk.WksUserID)))
                 {
                     return x;
                 }
