@@ -422,9 +422,16 @@ namespace NordeDor.ElviLio
 
         public override int GetHashCode()
         {
-            // Uses reference identity, so two polls that Equals calls equal can have different
-            // hash codes.
-            return base.GetHashCode();
+            // Built from the same fields Equals compares, so equal polls give equal hash codes.
+            unchecked
+            {
+                int hash = 17;
+                hash = hash * 31 + (m_question == null ? 0 : m_question.GetHashCode());
+                hash = hash * 31 + b_anonymous.GetHashCode();
+                hash = hash * 31 + (m_CorrectAnswer == null ? 0 : m_CorrectAnswer.GetHashCode());
+                hash = hash * 31 + this.Count;
+                return hash;
+            }
         }
 
         #endregion
