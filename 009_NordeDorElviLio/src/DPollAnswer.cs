@@ -76,7 +76,12 @@ namespace NordeDor.ElviLio
 
             // Compares only by rank, e.g. "T" (5) comes before "Z" (9); two unknown answers count
             // as equal.
-            return order.IndexOf(ShortAnswer).CompareTo(order.IndexOf(d.ShortAnswer));
+            return Rank(ShortAnswer).CompareTo(Rank(d.ShortAnswer));
+        }
+
+        private static int Rank(String s)
+        {
+            return s == "" ? -1 : order.IndexOf(s);
         }
     }
 }
