@@ -611,9 +611,18 @@ namespace NordeDor.ElviLio.Graphics
                 // read.
                 using (FileStream fs = new FileStream(m_ImgLocation + imgID.ToString(), FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
                 {
-                    // The Bitmap is built while the stream is open, and the stream is closed right
-                    // after.
-                    ret = new Bitmap(fs);
+                    // The file is read into memory, and the Bitmap keeps its own memory stream, so
+                    // the file stream can be closed right after.
+                    byte[] buf = new byte[fs.Length];
+                    int n = 0;
+                    while (n < buf.Length)
+                    {
+                        int r = fs.Read(buf, n, buf.Length - n);
+                        if (r <= 0)
+                            break;
+                        n += r;
+                    }
+                    ret = new Bitmap(new MemoryStream(buf, 0, n));
                 }
             }
 
@@ -743,19 +752,33 @@ namespace NordeDor.ElviLio.Graphics
             // imgID must be set before this call, or the file gets the name of the empty GUID.
             if (!IsCached)
             {
+                bool writeFailed = false;
                 using (FileStream fs = new FileStream(FilePath, FileMode.Create, FileAccess.Write, FileShare.ReadWrite))
                 {
                     try
                     {
                         fs.Write(imgData, 0, imgData.Length);
+                        fs.Flush();
                     }
                     catch (Exception e)
                     {
+                        writeFailed = true;
                         Log.WriteException(e);
                     }
                     finally
                     {
                         fs.Close();
+                    }
+                }
+                if (writeFailed)
+                {
+                    try
+                    {
+                        File.Delete(FilePath);
+                    }
+                    catch (Exception e)
+                    {
+                        Log.WriteException(e);
                     }
                 }
             }
