@@ -47,6 +47,7 @@ namespace NordeDor.ElviLio.Graphics
             m_IsColor = false;
             m_IsThick = false;
             MyType = NordeDorType.Pen;
+            this.Data = data;
         }
         public Pen(Guid uniqueID, int UType, int parentWidth, int parentHeight, byte[] data, bool isPriv, float DPI)
             : base(uniqueID, UType, parentWidth, parentHeight, isPriv, DPI)
