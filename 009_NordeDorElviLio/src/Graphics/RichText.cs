@@ -238,7 +238,10 @@ namespace NordeDor.ElviLio.Graphics
                 }
                 if (richTextBox1 == null)
                 {
-                    richTextBox1 = new RichTextBox();
+                    using (RichTextBox r = new RichTextBox())
+                    {
+                        return RichText.stripTabs(rtfIn, width, height, false, scale, r);
+                    }
                 }
                 richTextBox1.Rtf = rtfIn;
                 richTextBox1.Width = width;
@@ -380,8 +383,8 @@ namespace NordeDor.ElviLio.Graphics
         }
         private static void Cache(byte[] imgData, string filepath)
         {
-            // An existing file is never overwritten. A failed write can leave a short or empty
-            // file, which is then treated as cached.
+            // An existing file is never overwritten. A failed write removes the partial file so
+            // it is not treated as cached.
             if (!File.Exists(filepath))
             {
                 using (FileStream fs = new FileStream(filepath, FileMode.Create, FileAccess.Write, FileShare.ReadWrite))
@@ -393,6 +396,8 @@ namespace NordeDor.ElviLio.Graphics
                     catch (Exception ex)
                     {
                         Log.WriteException(ex);
+                        fs.Close();
+                        File.Delete(filepath);
                     }
                     finally { fs.Close(); }
                 }
