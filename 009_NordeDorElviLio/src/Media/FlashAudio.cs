@@ -78,6 +78,7 @@ namespace NordeDor.ElviLio.Media
 		public int StartListener(Guid sessionid, ref string sAppName) 
 		{
 			sAppName = "NordeDor Audio Receiver";
+			isSender = false;
 			return launchExecutable("NordeDorReceiver.exe");
 		}
 
@@ -88,7 +89,9 @@ namespace NordeDor.ElviLio.Media
 		public int StartSender(Guid sessionid, ref string sAppName)
 		{
 			sAppName = "NordeDor Audio Broadcaster";
-			return launchExecutable("NordeDorSender.exe");
+			int iResult = launchExecutable("NordeDorSender.exe");
+			isSender = (iResult == 0);
+			return iResult;
 		}
 
 		/// <summary>
