@@ -190,6 +190,7 @@ namespace NordeDor.ElviLio.Monitor
                     if (key.ToString() == itemId)
                     {
                         this._images.Remove(thumb);
+                        this.selectedValues.Remove(thumb.Value);
                         this.Controls.Remove(thumb);
                         thumb.Dispose();
                         break;
@@ -274,7 +275,7 @@ namespace NordeDor.ElviLio.Monitor
                 if (image.LastRefreshed.CompareTo(dtCutoff) < 0)
                 {
                     //if its in the visible area, add it to the list
-                    if (!bGetOnlyVisible || (image.Bottom > this.Top && image.Top < this.Height))
+                    if (!bGetOnlyVisible || (image.Bottom > 0 && image.Top < this.Height))
                     {
                         lsIDsRefreshedBeforeCutoff.Add(image.Value);
                     }
@@ -362,8 +363,13 @@ namespace NordeDor.ElviLio.Monitor
                  // Without a handle, Invoke cannot marshal, so nothing is cleared in that state.
                  if (IsHandleCreated)
                 {
-                    // Removes every child control from the form first. The item objects are then
-                    // disposed from the list one by one.
+                    if (InvokeRequired)
+                    {
+                        this.Invoke(new System.Threading.ThreadStart(clearViewer));
+                        return;
+                    }
+                    // Removes every child control except the spacers from the form first. The item
+                    // objects are then disposed from the list one by one.
                     this.Invoke(new System.Threading.ThreadStart(clearControls));
                     while (_images.Count > 0)
                     {
@@ -378,6 +384,7 @@ namespace NordeDor.ElviLio.Monitor
                     }
 
                     _images.Clear();
+                    selectedValues.Clear();
 
                     this.redraw();
                     
@@ -411,6 +418,8 @@ namespace NordeDor.ElviLio.Monitor
         private void clearControls()
         {
             this.Controls.Clear();
+            this.Controls.Add(_padDown);
+            this.Controls.Add(_padRight);
         }
 
 
@@ -559,7 +568,8 @@ namespace NordeDor.ElviLio.Monitor
                 if (sti.Value == _WksID)
                 {
                     sti.selected = true;
-                    this.selectedValues.Add(sti.Value);
+                    if (!this.selectedValues.Contains(sti.Value))
+                        this.selectedValues.Add(sti.Value);
                     foundIt = true;
                 }
 
