@@ -140,6 +140,12 @@ namespace NordeDor.ElviLio.Monitor
 		/// </summary>
 		protected override void Dispose( bool disposing )
 		{
+			if(disposing && _pictureBox != null && _pictureBox.Image != null)
+			{
+				Image lastImg = _pictureBox.Image;
+				_pictureBox.Image = null;
+				lastImg.Dispose();
+			}
 			if(disposing && components != null) 
 			{
 				components.Dispose();
@@ -287,7 +293,7 @@ namespace NordeDor.ElviLio.Monitor
 				Image origImg = _pictureBox.Image;
 
 				_pictureBox.Image = value;
-				if (origImg != null)
+				if (origImg != null && !object.ReferenceEquals(origImg, value))
 				{
 					origImg.Dispose();
 					origImg = null;
