@@ -358,15 +358,16 @@ namespace NordeDor.ElviLio
                         xmlWriter = XmlWriter.Create(sb, settings);
                         SerializeToServer(xmlWriter);
                         // ToString is called after SerializeToServer has closed the writer, so
-                        // everything buffered has been flushed into sb. If serialization failed,
-                        // args.Data gets whatever partial text was flushed, and _Message holds the
-                        // error.
+                        // everything buffered has been flushed into sb. If serialization fails,
+                        // args.Data is not set, _Message holds the error, and the exception is
+                        // passed on to the caller.
                         args.Data = sb.ToString();
                     }//end try
                     catch (Exception xe)
                     {
                         Log.WriteException(xe);
                         _Message = xe.Message;
+                        throw;
                     }//end catch
                     finally
                     {
@@ -397,6 +398,7 @@ namespace NordeDor.ElviLio
             {
                 Log.WriteException(xe);
                 _Message = xe.Message;
+                throw;
             }//end catch
             finally
             {
@@ -429,6 +431,7 @@ namespace NordeDor.ElviLio
             {
                 Log.WriteException(xe);
                 _Message = xe.Message;
+                throw;
             }//end catch
             finally
             {
