@@ -137,7 +137,8 @@ namespace NordeDor.ElviLio
                 // KB becomes 2048MB.
                 ManagementObjectSearcher searcher = new ManagementObjectSearcher("select * from Win32_OperatingSystem");
 
-                foreach (ManagementObject managementObject in searcher.Get())
+                using (ManagementObjectCollection results = searcher.Get())
+                foreach (ManagementObject managementObject in results)
                 {
                     EnvironmentReport.Append("Free Physical Memory: \t");
                     EnvironmentReport.AppendLine(Convert.ToString(Convert.ToUInt64(managementObject["FreePhysicalMemory"]) / 1024) + "MB");
@@ -145,9 +146,11 @@ namespace NordeDor.ElviLio
 
                 // TotalPhysicalMemory is in bytes, so dividing by 1048576 gives MB, e.g.
                 // 4294967296 bytes becomes 4096MB.
+                searcher.Dispose();
                 searcher = new ManagementObjectSearcher("select * from Win32_ComputerSystem");
 
-                foreach (ManagementObject managementObject in searcher.Get())
+                using (ManagementObjectCollection results = searcher.Get())
+                foreach (ManagementObject managementObject in results)
                 {
                     EnvironmentReport.Append("Total Physical Memory: \t");
                     EnvironmentReport.AppendLine(Convert.ToString(Convert.ToUInt64(managementObject["TotalPhysicalMemory"]) / 1048576) + "MB");
@@ -159,6 +162,7 @@ namespace NordeDor.ElviLio
                     EnvironmentReport.AppendLine(managementObject["Model"].ToString());
                 }
 
+                searcher.Dispose();
                 searcher = new ManagementObjectSearcher("select * from win32_videocontroller");
 
                 {
@@ -169,7 +173,8 @@ namespace NordeDor.ElviLio
                     // error line. The rest of the report carries on.
                     try
                     {
-                        foreach (ManagementObject managementObject in searcher.Get())
+                        using (ManagementObjectCollection results = searcher.Get())
+                        foreach (ManagementObject managementObject in results)
                         {
                             counter++;
                             EnvironmentReport.Append("Monitor \t\t");
@@ -197,11 +202,13 @@ namespace NordeDor.ElviLio
                         EnvironmentReport.AppendLine("Error Getting Graphics Data");
                     }
 
+                    searcher.Dispose();
                     searcher = new ManagementObjectSearcher("select Name from Win32_Processor");
 
                     counter = 0;
                     EnvironmentReport.AppendLine();
-                    foreach (ManagementObject managementObject in searcher.Get())
+                    using (ManagementObjectCollection results = searcher.Get())
+                    foreach (ManagementObject managementObject in results)
                     {
                         counter++;
                         EnvironmentReport.AppendLine("Processor " + counter.ToString() + ": \t\t" + managementObject["Name"].ToString());
@@ -220,15 +227,18 @@ namespace NordeDor.ElviLio
                     EnvironmentReport.AppendLine();
                     AppendServices(EnvironmentReport);
 
+                    searcher.Dispose();
                     searcher = new ManagementObjectSearcher("select * from Win32_Process");
                     EnvironmentReport.AppendLine();
                     EnvironmentReport.AppendLine("Processes: ");
                     EnvironmentReport.AppendLine();
                     List<ManagementObject> processList = new List<ManagementObject>();
-                    foreach (ManagementObject managementObject in searcher.Get())
+                    using (ManagementObjectCollection results = searcher.Get())
+                    foreach (ManagementObject managementObject in results)
                     {
                         processList.Add(managementObject);
                     }
+                    searcher.Dispose();
 
                     // Sorting is by Name with culture-aware CompareTo. A process whose Name is
                     // null throws and sends the report into the WMI error block.
@@ -344,7 +354,8 @@ namespace NordeDor.ElviLio
        private static List<ManagementObject> GetServices(ManagementObjectSearcher searcher)
        {
             List<ManagementObject> ret = new List<ManagementObject>();           
-                    foreach (ManagementObject item in searcher.Get())
+                    using (ManagementObjectCollection results = searcher.Get())
+                    foreach (ManagementObject item in results)
                     {
                     ret.Add(item);
                     }
@@ -362,7 +373,8 @@ namespace NordeDor.ElviLio
              List<string> filteringstate = new List<string>(); ; //servicename, startmode,state;
              using (ManagementObjectSearcher searcher2 = new ManagementObjectSearcher("select * from Win32_Service"))
              {
-                foreach (ManagementObject item in searcher2.Get())
+                using (ManagementObjectCollection results = searcher2.Get())
+                foreach (ManagementObject item in results)
                 {
                        if (IsService(item, ref filteringstate))
                         { 
@@ -702,6 +714,7 @@ namespace NordeDor.ElviLio
                 System.Drawing.Graphics gra = System.Drawing.Graphics.FromImage(Dest);
                 gra.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.HighQualityBicubic;                
                 gra.DrawImage(Source, new Rectangle(0, 0, PicWidth, PicHeight));
+                gra.Dispose();
                 return Dest;
             }
             catch (Exception ex)
