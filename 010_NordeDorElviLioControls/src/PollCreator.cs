@@ -414,7 +414,8 @@ namespace NordeDor.ElviLio.Controls
 
         private void btnSendLastPoll_Click(object sender, System.EventArgs e)
         {
-            SendLastPollClickedEvent(sender, e);
+            if (SendLastPollClickedEvent != null)
+                SendLastPollClickedEvent(sender, e);
         }
 
         private void cbxTrueFalse_CheckedChanged(object sender, System.EventArgs e)
