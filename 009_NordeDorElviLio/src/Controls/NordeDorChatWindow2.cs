@@ -469,9 +469,9 @@ namespace NordeDor.ElviLio.Controls
                     if (this.Visible)
                         this.cboChatType.SelectedIndex = (int)SCode.Mods;
                     this.ChatEnabled = _inSession;
-                    // Keep a targeted reply only when a participant other than index 0 is
+                    // Keep a targeted reply only when a participant, not the placeholder, is
                     // selected.
-                    if (cboParts.Items.Count > 1 && cboParts.SelectedIndex > 0)
+                    if (cboParts.SelectedIndex > -1 && !((string)cboParts.SelectedItem).Equals(Resources.SelectAParticipant))
                     {
                         chkReplyAll.Checked = false;
 
@@ -990,7 +990,7 @@ namespace NordeDor.ElviLio.Controls
         }
 
         /// <summary>
-        /// Index 0 is treated like no selection. In Mods mode picking a line switches to a targeted
+        /// -1 means no selection. In Mods mode picking a line switches to a targeted
         /// reply, in All or None back to everyone; Coordinators leaves the checkbox alone. The
         /// other party is the receiver of one's own message, else the sender; an own message with
         /// an empty ReceiverName clears the recipient.
@@ -998,7 +998,7 @@ namespace NordeDor.ElviLio.Controls
         private void chatWindow_SelectedIndexChanged(object sender, EventArgs e)
         {
             string userIDName = string.Empty;
-            if (chatWindow.SelectedIndex > 0)
+            if (chatWindow.SelectedIndex > -1)
             {
                 switch (this.MyChatType)
                 {

@@ -60,6 +60,7 @@ namespace NordeDor.Monitor.Controls
 
         private DockState myDockState = DockState.horizontal;
         private float m_CurrentDPI = 0;
+        private int _cboPartsBaseWidth = 0;
         #region Participant List Fields
 
         /// <summary>
@@ -423,9 +424,10 @@ namespace NordeDor.Monitor.Controls
                             this.cboChatType.SelectedIndex = (int)ChatType.Moderator;
                         }
                         ChatEnabled = _inSession;
-                        // Index 0 counts as no choice. A chosen participant past the first keeps
-                        // the private reply; otherwise reply-all is restored.
-                        if (this.cboParts.Items.Count > 1 && this.cboParts.SelectedIndex > 0)
+                        // The placeholder counts as no choice. A chosen participant keeps the
+                        // private reply; otherwise reply-all is restored.
+                        if (this.cboParts.Items.Count > 0 && this.cboParts.SelectedIndex > -1 &&
+                            !this.cboParts.SelectedItem.ToString().Equals("Select app Participant"))
                         {
                             this.chkReplyAll.Checked = false;
                         }
@@ -855,8 +857,8 @@ namespace NordeDor.Monitor.Controls
         private void chatWindow_SelectedIndexChanged(object sender, EventArgs e)
         {
             string changingTo = string.Empty;
-            // Index 0 is handled like no selection.
-            if (this.chatWindow.SelectedIndex > 0)
+            // An index of -1 means no selection.
+            if (this.chatWindow.SelectedIndex > -1)
             {
                 
                 switch (MyChatType)
@@ -923,7 +925,9 @@ namespace NordeDor.Monitor.Controls
             {
                 this.chatWindow.resizingScroll();
                 pnlOptions.Size = new System.Drawing.Size(this.Width - 10, pnlOptions.Height);
-                cboParts.Width = (int)(cboParts.Width * ScaleFactor);
+                if (_cboPartsBaseWidth == 0)
+                    _cboPartsBaseWidth = cboParts.Width;
+                cboParts.Width = (int)(_cboPartsBaseWidth * ScaleFactor);
             }
             else
             {
