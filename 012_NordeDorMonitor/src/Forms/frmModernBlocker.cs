@@ -170,6 +170,7 @@ namespace NordeDor.Monitor.Forms
                 // left out.
                 if (this.Width > 400 )
                 {
+                    disposeTileImages(this.metroTilePanel1.Items);
                     this.metroTilePanel1.Items.Clear();
                     addNewColumn(true);
                     addSnappedShortcuts();
@@ -180,6 +181,7 @@ namespace NordeDor.Monitor.Forms
                 }
                 else if (this.metroTilePanel1.Items.Count > 0) 
                 {
+                    disposeTileImages(this.metroTilePanel1.Items);
                     this.metroTilePanel1.Items.Clear();
                     addNewColumn();
                     addSnappedShortcuts();
@@ -193,6 +195,19 @@ namespace NordeDor.Monitor.Forms
             catch (Exception ex)
             {
                 Log.WriteException(ex);
+            }
+        }
+
+        private void disposeTileImages(System.Collections.IEnumerable items)
+        {
+            foreach (BaseItem item in items)
+            {
+                var tile = item as MetroTileItem;
+                if (tile != null && tile.Image != null)
+                {
+                    tile.Image.Dispose();
+                }
+                disposeTileImages(item.SubItems);
             }
         }
 
@@ -346,7 +361,10 @@ namespace NordeDor.Monitor.Forms
 
         private void OutputLink(ApplicationInfo item)
         {
-            addWin8Icon(item.Name, ResizeImage(new Size(Convert.ToInt32(45), Convert.ToInt32(45)), item.AppIcon.ToBitmap()), item.AppPath);
+            using (var iconBitmap = item.AppIcon.ToBitmap())
+            {
+                addWin8Icon(item.Name, ResizeImage(new Size(Convert.ToInt32(45), Convert.ToInt32(45)), iconBitmap), item.AppPath);
+            }
         }
 
         /// <summary>
