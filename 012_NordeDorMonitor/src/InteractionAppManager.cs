@@ -895,6 +895,7 @@ namespace NordeDor.Monitor
                         {
                             Log.WriteFormatted(ClassName, "HandleChatState - Prepare for launch failed, exiting.");
                             nRetCode = 900006626;
+                            break;
                         }
                         else
                         {
@@ -1125,8 +1126,9 @@ namespace NordeDor.Monitor
                 if(cdID != null && curFN != null)
                     CheckForChangedDUser(cdID, curFN);
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                Log.WriteException(ex);
             }
 
             if (this.allowChatting)
@@ -1146,40 +1148,46 @@ namespace NordeDor.Monitor
             if (!processingChats)
             {
                 processingChats = true;
-                Int32 nRetCode = 0;
-                RemotingServerObjAbstract _remev = null;
-                InteractionServer remev = null;
+                try
+                {
+                    Int32 nRetCode = 0;
+                    RemotingServerObjAbstract _remev = null;
+                    InteractionServer remev = null;
 
-                if (!PrepForLaunch(ref _remev))
-                {
-                    Log.WriteFormatted(ClassName, "GetParticipantChats - Prepare for launch failed, exiting.");
-                    nRetCode = 900006627;
-                }
+                    if (!PrepForLaunch(ref _remev))
+                    {
+                        Log.WriteFormatted(ClassName, "GetParticipantChats - Prepare for launch failed, exiting.");
+                        nRetCode = 900006627;
+                    }
 
-                if (nRetCode == 0)
-                {
-                    remev = (_remev as InteractionServer);
-                    if (remev == null)
+                    if (nRetCode == 0)
                     {
-                        Log.WriteFormatted(ClassName, "GetParticipantChats - Remoting object is null.");
+                        remev = (_remev as InteractionServer);
+                        if (remev == null)
+                        {
+                            Log.WriteFormatted(ClassName, "GetParticipantChats - Remoting object is null.");
+                            return chats;
+                        }
+                        chats = remev.GetChatMessages();
+                        List<string> str = remev.GetCurrentChatUser();
+                        // Entry 0 is taken as the ID and entry 1 as the full name. Any other count
+                        // leaves both references as they were.
+                        if (str.Count == 2)
+                        {
+                            cdID = str[0];
+                            curFN = str[1];
+                        }
                     }
-                    chats = remev.GetChatMessages();
-                    List<string> str = remev.GetCurrentChatUser();
-                    // Entry 0 is taken as the ID and entry 1 as the full name. Any other count
-                    // leaves both references as they were.
-                    if (str.Count == 2)
+                    else
                     {
-                        cdID = str[0];
-                        curFN = str[1];
+                        Log.WriteError(nRetCode, "GetParticipantChats - ERROR !!!!");
                     }
                 }
-                else
+                finally
                 {
-                    Log.WriteError(nRetCode, "GetParticipantChats - ERROR !!!!");
+                    // Reset on every exit, including when an exception is thrown.
+                    processingChats = false;
                 }
-                // Reset only on normal completion. An exception before this line leaves the flag
-                // set.
-                processingChats = false;
             }
             return chats;
         }
@@ -1236,6 +1244,7 @@ namespace NordeDor.Monitor
                         {
                             Log.WriteFormatted(ClassName, "HandleUpdateChatData - Prepare for launch failed, exiting.");
                             nRetCode = 900006626;
+                            break;
                         }
                         else
                         {
