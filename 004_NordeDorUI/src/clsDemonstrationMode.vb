@@ -305,6 +305,7 @@ Public Class clsDemonstrationMode
                 frame = frameQ.Dequeue
 
                 Dim oldImage As System.Drawing.Image = Nothing
+                Dim shownImage As System.Drawing.Image = frmDMReceiver.Instance.theOnePic.Image
 
                 If Not frmDMReceiver.Instance.theOnePic.Image Is Nothing Then
                     ' handleFrame gets a copy of the picture now on screen, so it can build on it
@@ -313,6 +314,7 @@ Public Class clsDemonstrationMode
                 End If
 
                 frmDMReceiver.Instance.theOnePic.Image = Demonstration.handleFrame(frame, oldImage)
+                If shownImage IsNot Nothing Then shownImage.Dispose()
                 frmDMReceiver.Instance.MoveCursor(Demonstration.GetCursorFromShort(frame.mouseIcon), frame.mouseX, frame.mouseY)
 
             Catch ex As Exception

@@ -106,9 +106,13 @@ namespace NordeDor.Monitor
             Image lastFrame = null;
             if (DMReceiver != null)
             {
+                Image oldImage = DMReceiver.theOnePic.Image;
                 if (DMReceiver.theOnePic.Image != null)
                 lastFrame = DMReceiver.theOnePic.Image.Clone() as System.Drawing.Image;
                 DMReceiver.theOnePic.Image = this.Demonstration.handleFrame(ref receivedFrame, lastFrame);
+                // handleFrame returns the clone or a new picture, never the one shown before.
+                if (oldImage != null)
+                    oldImage.Dispose();
                 DMReceiver.MoveCursor(this.Demonstration.GetCursorFromShort(receivedFrame.mouseIcon), receivedFrame.mouseX, receivedFrame.mouseY);
             }
         }
