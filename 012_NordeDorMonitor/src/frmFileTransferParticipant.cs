@@ -190,7 +190,7 @@ namespace NordeDor.Monitor
                             instance.CancelAndCloseForm();
                         }
                     }
-                    else if (instance.FileGroup.GroupID != filetransferstate.UniqueID)
+                    else if ((instance.FileGroup == null ? instance.UniqueID : instance.FileGroup.GroupID) != filetransferstate.UniqueID)
                     {
                         Log.WriteFormatted(MYCLASSNAME, "Closing existing Participant File Transfer form to replace with new request.");
                         if (instance.InvokeRequired)
@@ -349,7 +349,7 @@ namespace NordeDor.Monitor
                 // again.
                 instance.bUSERCANCELED = false;
 
-                if (instance != null && filetransferstate.UniqueID == filetransferstate.UniqueID)
+                if (instance != null && filetransferstate.UniqueID != Guid.Empty)
                 {
                     AutoResetEvent myReset = new AutoResetEvent(false);
 
@@ -817,7 +817,7 @@ namespace NordeDor.Monitor
                     Log.WriteFormatted(MYCLASSNAME, string.Format("Updated the Open File Dialog's initial file directory. Directory Path: {0} ", InitialFileDirectory));
                 }
 
-                Log.WriteFormatted(MYCLASSNAME, string.Format("Examining file. Size: {0} KBytes - File Path: {1} ", (fi.Length / 1024).ToString(), fi.FullName));
+                Log.WriteFormatted(MYCLASSNAME, string.Format("Examining file. Size: {0} KBytes - File Path: {1} ", (fi.Exists ? fi.Length / 1024 : 0).ToString(), fi.FullName));
 
                 if (fi.Exists)
                 {
@@ -1401,7 +1401,7 @@ namespace NordeDor.Monitor
                 IsFileTransferInProgress = true;
                 Log.WriteFormatted(MYCLASSNAME, "Preparing for submission.");
                 btnSubmit.Enabled = false;
-                btnCancel.Enabled = false;
+                btnCancel.Enabled = true;
                 btnAdd.Enabled = false;
                 btnRemove.Enabled = false;
                 pbProgress.Value = 0;

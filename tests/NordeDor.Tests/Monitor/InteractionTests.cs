@@ -62,7 +62,7 @@ namespace NordeDor.Tests.Monitor
                 MonitorFileTransfer request = new MonitorFileTransfer("Ms Teacher", "Biology", "Send your essay", 100000);
                 fx.Service.handleFileTransferState(new MonitorEventWksState { oFileTransfer = request });
 
-                Assert.Equal("Send your essay", fx.Student.SubmitFileRequest(new[] { essay, notes }));
+                Assert.Equal("Send your essay", fx.Student.SubmitFileRequest(request.UniqueID, new[] { essay, notes }));
                 Assert.True(submitted.WaitOne(20000));
                 Assert.Equal(request.UniqueID, received.RequestID);
                 Assert.False(received.UserCanceledRequest);
@@ -70,6 +70,38 @@ namespace NordeDor.Tests.Monitor
                 names.Sort();
                 Assert.Equal(new[] { "essay.txt", "notes.txt" }, names);
                 Assert.Equal(16, received.TotalLength);
+            }
+            finally
+            {
+                fx.Service.FilesSubmitted -= handler;
+                Directory.Delete(dir, true);
+            }
+        }
+
+        [Fact]
+        public void FileRequest_FolderDroppedWithAFile_TheFileIsStillSubmitted()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "h012-folder-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(Path.Combine(dir, "folder"));
+            string essay = Path.Combine(dir, "essay.txt");
+            File.WriteAllText(essay, "my essay");
+
+            MonitorEventFileGroup received = null;
+            ManualResetEvent submitted = new ManualResetEvent(false);
+            InteractionAppManager.FilesSubmittedHandler handler = (MonitorEventFileGroup files, out int rc) =>
+            {
+                received = files;
+                rc = 0;
+                submitted.Set();
+            };
+            fx.Service.FilesSubmitted += handler;
+            try
+            {
+                MonitorFileTransfer request = new MonitorFileTransfer("Ms Teacher", "Biology", "Send it", 100000);
+                fx.Service.handleFileTransferState(new MonitorEventWksState { oFileTransfer = request });
+                fx.Student.SubmitFileRequest(request.UniqueID, new[] { Path.Combine(dir, "folder"), essay });
+                Assert.True(submitted.WaitOne(20000));
+                Assert.Equal(new[] { "essay.txt" }, received.Files.ConvertAll(f => f.FileName));
             }
             finally
             {

@@ -86,12 +86,13 @@ namespace NordeDor.Tests.Monitor
         }
 
         /// <summary>
-        /// Waits for the file request window, drops the files on it, presses Submit and answers
-        /// the confirmation with Yes. Returns the request's message as the window shows it.
+        /// Waits for the request's window, drops the files on it, presses Submit and answers the
+        /// confirmation with Yes. Returns the request's message as the window shows it.
         /// </summary>
-        public string SubmitFileRequest(string[] files)
+        public string SubmitFileRequest(Guid request, string[] files)
         {
-            if (!WaitFor(() => frmFileTransferParticipant.instance != null && frmFileTransferParticipant.instance.IsHandleCreated, 20000))
+            if (!WaitFor(() => frmFileTransferParticipant.instance != null && frmFileTransferParticipant.instance.UniqueID == request
+                && frmFileTransferParticipant.instance.IsHandleCreated, 20000))
                 throw new TimeoutException("no file request window");
             frmFileTransferParticipant form = frmFileTransferParticipant.instance;
             string message = (string)form.Invoke(new Func<string>(() => Field<Label>(form, "lblMessage").Text));
