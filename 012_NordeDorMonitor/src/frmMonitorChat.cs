@@ -41,8 +41,11 @@ namespace NordeDor.Monitor
         private void frmMonitorChat_FormClosed(object sender, FormClosedEventArgs e)
         {
             this.ChatControl.NewChatMessage -= new MonitorChatWindow.NewChatMessageDelegate(this.NewChatMessage);
-            // Clears Instance so callers don't reach a closed form.
-            m_Instance = null;
+            // Clears Instance, if it still refers to this form, so callers don't reach a closed form.
+            if (m_Instance == this)
+            {
+                m_Instance = null;
+            }
         }
 
         private void frmMonitorChat_FormClosing(object sender, FormClosingEventArgs e)
