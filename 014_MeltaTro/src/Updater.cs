@@ -28,6 +28,7 @@ namespace MeltaTro
         string customerToken;
         private MessageClass mClass;
         private NordeDorSettings dkSettings;
+        private bool mForceDownload;
 
         public Updater(string url, string customertoken)
             : this(new UpdaterService(url), new MessageClass(NordeDorSettings.Load()), NordeDorSettings.Load(), customertoken) { }
@@ -70,6 +71,7 @@ namespace MeltaTro
                 // A package that fails validation starts a one-shot retry of the whole check 15
                 // seconds later.
                 Log.WriteError("Invalid Signature, retrying now");
+                mForceDownload = true;
                 retry();
             }
         }
@@ -136,11 +138,12 @@ namespace MeltaTro
                 throw new ArgumentException("Version is unavailable","toDownload");
             }
 
-            // A package already on disk is not fetched again.
-            if (_mUpdateController.CurrentUpdateIsDownloaded)
+            // A package already on disk is not fetched again, unless it failed validation.
+            if (_mUpdateController.CurrentUpdateIsDownloaded && !mForceDownload)
             {
                 return;
             }
+            mForceDownload = false;
 
             Log.WriteFormatted("DownloadUpdate", "Starting the download");
             _mUpdateController.DownloadUpdate();
