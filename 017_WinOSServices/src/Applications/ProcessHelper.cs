@@ -26,7 +26,9 @@ namespace WinOSServices.Applications
             int LastError = Win32.GetPackageId(hndlProc, ref PkgInfoLen, IntPtr.Zero);
             if (LastError != 122)
             {
-                throw new Win32Exception();
+                Win32Exception firstCallError = new Win32Exception();
+                Win32.CloseHandle(hndlProc);
+                throw firstCallError;
             }
 
             IntPtr Pkgptr = Marshal.AllocHGlobal(PkgInfoLen);
@@ -58,8 +60,8 @@ namespace WinOSServices.Applications
             finally
             {
                 Marshal.FreeHGlobal(Pkgptr);
-                // Closed only on the path after the first call. If the first call throws, the
-                // handle is not closed here.
+                // Closed here on the path after the first call. If the first call throws, the
+                // handle is closed before that throw.
                 Win32.CloseHandle(hndlProc);
             }
 
