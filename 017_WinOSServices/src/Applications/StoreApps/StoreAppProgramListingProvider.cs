@@ -18,7 +18,7 @@ namespace WinOSServices.Applications.StoreApps
             int lastDelim = fullname.LastIndexOf('.');
             return new ProgramListing()
             {
-                progTitle = fullname.Substring(lastDelim),
+                progTitle = fullname.Substring(lastDelim + 1),
                 progInternalName = strPackageFamilyName,
                 packageFullName = strFullPackageName
             };
