@@ -1099,15 +1099,15 @@ namespace NordeDor.Monitor {
 						if (Win32.EnumProcessModulesEx(hProcess, aModules, (UInt32)(IntPtr.Size * dMaxModules), ref cbNeeded, LIST_MODULES_ALL)) {
 							// cbNeeded is a byte count. For example, 800 bytes with 8-byte handles
 							// is 100 modules.
-							dModulesCount = cbNeeded / ((UInt32)IntPtr.Size);
+							dModulesCount = Math.Min(cbNeeded / ((UInt32)IntPtr.Size), dMaxModules);
 						}
 						else {
                             writeLog(string.Format("AN ERROR HAS OCCURRED TRYING TO RETRIEVE 64BIT MODULES IN EnumProcessModulesEx(...): {0}.", Marshal.GetLastWin32Error()));
                         }
                     }
                     else { //  Otherwise execute a regular call to Win32.EnumProcessModules(...)
-						if (Win32.EnumProcessModules(hProcess, aModules, dMaxModules, ref cbNeeded)) {
-                            dModulesCount = cbNeeded / ((UInt32)IntPtr.Size);
+						if (Win32.EnumProcessModules(hProcess, aModules, (UInt32)(IntPtr.Size * dMaxModules), ref cbNeeded)) {
+                            dModulesCount = Math.Min(cbNeeded / ((UInt32)IntPtr.Size), dMaxModules);
                         }
                         else {
                             writeLog(string.Format("AN ERROR HAS OCCURRED TRYING TO RETRIEVE 32BIT MODULES IN EnumProcessModules(...): {0}.", Marshal.GetLastWin32Error()));
@@ -1115,8 +1115,8 @@ namespace NordeDor.Monitor {
                 }
               }
                 else {//  Otherwise execute a regular call to Win32.EnumProcessModules(...)
-					if (Win32.EnumProcessModules(hProcess, aModules, dMaxModules, ref cbNeeded)) {
-                        dModulesCount = cbNeeded / ((UInt32)IntPtr.Size);
+					if (Win32.EnumProcessModules(hProcess, aModules, (UInt32)(IntPtr.Size * dMaxModules), ref cbNeeded)) {
+                        dModulesCount = Math.Min(cbNeeded / ((UInt32)IntPtr.Size), dMaxModules);
                     }
                     else {
                         writeLog(string.Format("AN ERROR HAS OCCURRED TRYING TO RETRIEVE 32BIT MODULES IN EnumProcessModules(...): {0}.", Marshal.GetLastWin32Error()));

@@ -47,9 +47,9 @@ namespace WinOSServices.MultiMediaProcess
                     if (Win32.EnumProcessModulesEx(hndlProcess, arrHModules, (UInt32)(IntPtr.Size * maxHModules), ref needed, (UInt32)EnumProcessModulesExFlags.LIST_MODULES_ALL))
                     {
                         // needed is in bytes, so 8192 bytes of handles gives 1024 modules. If the
-                        // process has more modules than the array holds, needed exceeds the buffer
-                        // and the loop reads past it.
-                        hModules = needed / (UInt32)IntPtr.Size;
+                        // process has more modules than the array holds, the count is limited to
+                        // the array length.
+                        hModules = Math.Min(needed / (UInt32)IntPtr.Size, maxHModules);
                     }
                     else
                     {
@@ -58,11 +58,11 @@ namespace WinOSServices.MultiMediaProcess
                 }
                 else
                 {
-                    // This call is passed 1024 as the size, which is a byte count. With 4-byte
-                    // handles only 256 slots are covered.
-                    if (Win32.EnumProcessModules(hndlProcess, arrHModules, maxHModules, ref needed))
+                    // This call takes its buffer size in bytes, so the whole handle array is
+                    // covered.
+                    if (Win32.EnumProcessModules(hndlProcess, arrHModules, (UInt32)(IntPtr.Size * maxHModules), ref needed))
                     {
-                        hModules = needed / (UInt32)IntPtr.Size;
+                        hModules = Math.Min(needed / (UInt32)IntPtr.Size, maxHModules);
                     }
                     else
                     {
