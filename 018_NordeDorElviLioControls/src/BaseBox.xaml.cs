@@ -418,7 +418,7 @@ namespace NordeDor.ElviLio.Controls
             for (int i = 0; i < currPage.AnimationCount; i++)
             {
                 NordeDor.ElviLio.Graphics.Animation animation = currPage.AnimationList[i];
-                if (animation.UID == aa.AnimationGuid && IgnoreAnimationList != null && !IgnoreAnimationList.Contains(animation.UniqueID))
+                if (animation.UID == aa.AnimationGuid && IgnoreAnimationList != null && !IgnoreAnimationList.Contains(animation.ObjectID))
                 {
                     AnimationIndex = i;
                     if (!SuppressDraw)
@@ -938,7 +938,8 @@ namespace NordeDor.ElviLio.Controls
 
         public int getZoom()
         {
-            return (int)(double)MyCanvas.GetValue(ScaleTransform.ScaleXProperty) * 100;
+            ScaleTransform zoomTransform = MyCanvas.RenderTransform as ScaleTransform;
+            return zoomTransform == null ? 100 : (int)Math.Round(zoomTransform.ScaleX * 100 * dpi.X / DEFAULT_DPI);
         }
 
         /// <summary>
@@ -1675,11 +1676,11 @@ namespace NordeDor.ElviLio.Controls
                 double tempWidthScale = ((double)DEFAULT_WIDTH / (double)tb.pWidth) * (double)tb.DPI / (double)dpi.X;
 
                 NordeDorRichTextBox rtb = TextBoxCache.GetTextBox();
-                rtb.SetValue(InkCanvas.LeftProperty, (double)ptStart.X * tempHeightScale);
-                rtb.SetValue(InkCanvas.TopProperty, (double)ptStart.Y * tempWidthScale);
+                rtb.SetValue(InkCanvas.LeftProperty, (double)ptStart.X * tempWidthScale);
+                rtb.SetValue(InkCanvas.TopProperty, (double)ptStart.Y * tempHeightScale);
                 rtb.UniqueID = tb.UniqueID;
-                rtb.Width = pEnd.X * tempHeightScale;
-                rtb.Height = pEnd.Y * tempWidthScale;
+                rtb.Width = pEnd.X * tempWidthScale;
+                rtb.Height = pEnd.Y * tempHeightScale;
                 rtb.Resized = true;
                 rtb.HasBeenSaved = true;
                 rtb.Background = Brushes.Transparent;
@@ -2008,7 +2009,8 @@ namespace NordeDor.ElviLio.Controls
             {
                 if (_dpi.X == 0 && _dpi.Y == 0)
                 {
-                    using (System.Drawing.Graphics g = System.Drawing.Graphics.FromImage(new System.Drawing.Bitmap(MAX_NUM_TEXTBOXES, MAX_NUM_TEXTBOXES, System.Drawing.Imaging.PixelFormat.Format32bppRgb)))
+                    using (System.Drawing.Bitmap bmp = new System.Drawing.Bitmap(MAX_NUM_TEXTBOXES, MAX_NUM_TEXTBOXES, System.Drawing.Imaging.PixelFormat.Format32bppRgb))
+                    using (System.Drawing.Graphics g = System.Drawing.Graphics.FromImage(bmp))
                     {
                         _dpi.X = (double)g.DpiX;
                         _dpi.Y = (double)g.DpiY;
