@@ -80,6 +80,18 @@ namespace NordeDor.ElviLio.Controls
             set 
             {
                 m_DoNotPassThrough = value; 
+                if (value && AdornedElement != null)
+                {
+                    if (AdornedElement.IsMouseCaptured)
+                    {
+                        AdornedElement.ReleaseMouseCapture();
+                    }
+                    if (AdornedElement.IsStylusCaptured)
+                    {
+                        AdornedElement.ReleaseStylusCapture();
+                    }
+                    BlockStroke = false;
+                }
                 // OnRender switches between a full-size transparent rectangle and an empty one, so
                 // redrawing here changes where the adorner can be hit.
                 InvalidateVisual(); //So it will automatically turn off/on
