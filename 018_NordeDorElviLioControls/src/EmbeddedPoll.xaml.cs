@@ -86,7 +86,20 @@ namespace NordeDor.ElviLio.Controls
       {
          // Adorners need an adorner layer, which only exists once the control is in the visual
          // tree, so they are created here rather than in the constructor.
+         foreach (BypassAdorner oldBtn in m_Adorners)
+         {
+            oldBtn.DoNotBypass = true;
+            oldBtn.RequestBlockDynamicRenderer -= new BypassAdorner.RequestBlockDynamicRendererDelegate(baBtn_RequestBlockDynamicRenderer);
+            AdornerLayer oldLayer = VisualTreeHelper.GetParent(oldBtn) as AdornerLayer;
+            if (oldLayer != null)
+               oldLayer.Remove(oldBtn);
+         }
+         m_Adorners.Clear();
          CreateButtonAdorner(btnLaunch);
+         MouseEnter -= new MouseEventHandler(On_MouseEnter);
+         MouseLeave -= new MouseEventHandler(On_MouseLeave);
+         MouseMove -= new MouseEventHandler(On_MouseMove);
+         PreviewMouseLeftButtonDown -= new MouseButtonEventHandler(On_PreviewMouseLeftButtonDown);
          MouseEnter += new MouseEventHandler(On_MouseEnter);
          MouseLeave += new MouseEventHandler(On_MouseLeave);
          MouseMove += new MouseEventHandler(On_MouseMove);
@@ -102,6 +115,7 @@ namespace NordeDor.ElviLio.Controls
          {
             AdornerLayer btnlayer = AdornerLayer.GetAdornerLayer(btn);
             BypassAdorner baBtn = new BypassAdorner(btn);
+            baBtn.DoNotBypass = m_DoNotBypass;
 
             baBtn.RequestBlockDynamicRenderer += new BypassAdorner.RequestBlockDynamicRendererDelegate(baBtn_RequestBlockDynamicRenderer);
             m_Adorners.Add(baBtn);
@@ -424,6 +438,8 @@ namespace NordeDor.ElviLio.Controls
       /// </summary>
       private void ZoomOut()
       {
+         if (TextFontSize - 2 <= 0)
+            return;
          TextFontSize = TextFontSize - 2;
          this.Width -= ((2.0 * this.Width) / 10.0);
       }
