@@ -62,14 +62,11 @@ namespace NordeDor.ElviLio.Controls
             // left as they were.
             if (path == null || path.Length == 0)
             {
-                m_Image = null;
+                m_Image.Source = null;
                 return;
             }
 
-            if (!File.Exists(path))
-            {
-                b_broken = true;
-            }
+            b_broken = !File.Exists(path);
 
             try
             {
@@ -90,6 +87,7 @@ namespace NordeDor.ElviLio.Controls
                     // UriKind.Absolute needs a rooted path; a relative one throws, and the catch
                     // below logs it.
                     image.UriSource = new Uri(path, UriKind.Absolute);
+                    this.BorderThickness = new Thickness();
                     m_Image.Stretch = System.Windows.Media.Stretch.Fill;
                 }
                 // OnLoad decodes the whole file during EndInit, so the file is not kept open
