@@ -685,7 +685,7 @@ namespace NordeDor.ElviLio.Controls
             if (this._selectedElements.Count == 0 && this._selectedStrokes.Count == 0)
                 return finalSize;
 
-            this.fSize = new Size(finalSize.Height, finalSize.Width);
+            this.fSize = new Size(finalSize.Width, finalSize.Height);
 
             // This is the content bounds grown by 5 on each side. Every handle and drag preview is
             // measured from it.
@@ -965,7 +965,7 @@ namespace NordeDor.ElviLio.Controls
             if (System.Windows.Forms.Control.ModifierKeys.Equals(System.Windows.Forms.Keys.Shift))
             {
                 resizeRect.Data = new RectangleGeometry(new Rect(selectionRect.Left,
-                         selectionRect.Top + scaleY, selectionRect.Width, selectionRect.Width * selectionRect.Height/selectionRect.Width));
+                         selectionRect.Top + scaleY, (selectionRect.Height - scaleY) * selectionRect.Width / selectionRect.Height, selectionRect.Height - scaleY));
             }
             else
             {
@@ -1038,8 +1038,8 @@ namespace NordeDor.ElviLio.Controls
 
             if (System.Windows.Forms.Control.ModifierKeys.Equals(System.Windows.Forms.Keys.Shift))
             {
-                resizeRect.Data = new RectangleGeometry(new Rect(selectionRect.Left, selectionRect.Top + scaleY,
-                    selectionRect.Width + scaleX, (selectionRect.Width + scaleX) * selectionRect.Height / selectionRect.Width));
+                resizeRect.Data = new RectangleGeometry(new Rect(selectionRect.Left + scaleX, selectionRect.Top,
+                    selectionRect.Width - scaleX, (selectionRect.Width - scaleX) * selectionRect.Height / selectionRect.Width));
             }
             else
             {
