@@ -97,8 +97,8 @@ namespace NordeDor.ElviLio.Controls
             Zoom = inZoom;
             dScroll = new clsScroll(ref box);
 
-            this.MyCanvas.Measure(new Size((int)(DEFAULT_WIDTH * (inZoom / 100)), (int)(DEFAULT_HEIGHT * (inZoom / 100))));
-            this.MyCanvas.Arrange(new Rect(new Point(), new Size((int)(DEFAULT_WIDTH * (inZoom / 100)), (int)(DEFAULT_HEIGHT * (inZoom / 100)))));
+            this.MyCanvas.Measure(new Size((int)(DEFAULT_WIDTH * (inZoom / 100.0)), (int)(DEFAULT_HEIGHT * (inZoom / 100.0))));
+            this.MyCanvas.Arrange(new Rect(new Point(), new Size((int)(DEFAULT_WIDTH * (inZoom / 100.0)), (int)(DEFAULT_HEIGHT * (inZoom / 100.0)))));
             this.MyCanvas.UpdateLayout();
         }
 
@@ -502,10 +502,10 @@ namespace NordeDor.ElviLio.Controls
                         if (!string.IsNullOrEmpty(username))
                         {
 
-                            FormattedText OwnerName = new FormattedText(username, CultureInfo.GetCultureInfo("en-us"), FlowDirection.LeftToRight, new Typeface("Times New Roman"), 21.33, System.Windows.Media.Brushes.Gray);
+                            FormattedText OwnerName = new FormattedText(username, CultureInfo.GetCultureInfo("en-us"), FlowDirection.LeftToRight, new Typeface("Times New Roman"), 21.33 * dZoom, System.Windows.Media.Brushes.Gray);
                             OwnerName.SetFontStyle(System.Windows.FontStyles.Normal);
                             OwnerName.MaxTextWidth = MyCanvas.ActualWidth / 2.0 - 20.0;
-                            ds_dc.DrawText(OwnerName, new Point(8.0, MyCanvas.ActualHeight - OwnerName.Height - 5.0));
+                            ds_dc.DrawText(OwnerName, new Point(8.0, (int)(MyCanvas.ActualHeight - OwnerName.Height - 5.0) * dZoom));
                             OwnerName = null;
                         }
                     }
@@ -517,7 +517,7 @@ namespace NordeDor.ElviLio.Controls
 
                         // The submit date is right-aligned 8 px from the canvas edge, on the page
                         // number's line.
-                        ds_dc.DrawText(SubmitDate, new Point(MyCanvas.ActualWidth - SubmitDate.Width - 8.0, (int)(MyCanvas.ActualHeight - 30.0) * dZoom));
+                        ds_dc.DrawText(SubmitDate, new Point(MyCanvas.ActualWidth * dZoom - SubmitDate.Width - 8.0 * dZoom, (int)(MyCanvas.ActualHeight - 30.0) * dZoom));
                         SubmitDate = null;
                     }
                 }
@@ -760,8 +760,8 @@ namespace NordeDor.ElviLio.Controls
                 // The position is rescaled from the box's own page size and DPI to the 1024 x 768
                 // canvas. With pWidth 1024, pHeight 768, tb.DPI 96 and dpi.X 96, both factors are
                 // 1.
-                double widthFactor = 768.0 / tb.pHeight * tb.DPI / dpi.X;
-                double heightFactor = 1024.0 / tb.pWidth * tb.DPI / dpi.X;
+                double widthFactor = 1024.0 / tb.pWidth * tb.DPI / dpi.X;
+                double heightFactor = 768.0 / tb.pHeight * tb.DPI / dpi.X;
 
                 Rect rect = new Rect(PointScaleConversion.X * widthFactor, PointScaleConversion.Y * heightFactor, WidthHeightScaleConversion.X * widthFactor, WidthHeightScaleConversion.Y * heightFactor);
                 TextRects.Add(tb.UniqueID, rect);
