@@ -24,7 +24,7 @@ namespace NordeDor.ElviLio.Controls
                 Brush strokebrush = s.Stroke;
                 Brush fillbrush = s.Fill;
                 // Comparing with NaN is always true, so this only checks that a fill exists.
-                // Stroke is assumed non-null whenever Fill is set.
+                // Stroke may be null even when Fill is set.
                 if (fillbrush != null && s.Opacity != double.NaN)
                 {
                     //We have to set the opacity here not for drawing opacity,
@@ -32,6 +32,8 @@ namespace NordeDor.ElviLio.Controls
                     //ARGB information when converted to a color through IColorConvertor4_2
                     //ExternalThinClient.UpdateObjectInServer calls it during the 'HotDrag' events...
                     //because it does not know about opacity when checking the bars in the toolbox palette
+                    if (fillbrush.IsFrozen)
+                        fillbrush = fillbrush.Clone();
                     fillbrush.Opacity = s.Opacity;
 
                     //Setting the opacity of the stroke brush is required when a checkbox as added by the GraphicsPage, 
@@ -40,7 +42,8 @@ namespace NordeDor.ElviLio.Controls
                     //and (ICORE_EVT_SEND_OBJ)
                     //with ICORE_EVT_SEND_OBJ, causing PopulateV4toWPFOObject to retrieve the 
                     //value of 0 for the opacity ...
-                    strokebrush.Opacity = s.Opacity;
+                    if (strokebrush != null)
+                        strokebrush.Opacity = s.Opacity;
                 }
 
                 Pen p = new Pen(strokebrush, penThickness);
