@@ -30,11 +30,14 @@ namespace NordeDor.ElviLio.Controls
         {
             int managedThreadId = System.Threading.Thread.CurrentThread.ManagedThreadId;
             
-            if (!m_Threads.Contains(managedThreadId))
+            lock (m_Threads)
             {
-                Log.WriteFormatted("TextBoxCache", "Registering thread");
-                m_Threads.Add(managedThreadId);
-                m_queues.Add(new Queue<NordeDorRichTextBox>());
+                if (!m_Threads.Contains(managedThreadId))
+                {
+                    Log.WriteFormatted("TextBoxCache", "Registering thread");
+                    m_Threads.Add(managedThreadId);
+                    m_queues.Add(new Queue<NordeDorRichTextBox>());
+                }
             }
         }
 
@@ -44,17 +47,20 @@ namespace NordeDor.ElviLio.Controls
 
             Log.WriteFormatted("TextBoxCache", "Unregistering thread");
 
-            // Looks up this thread's slot; a thread that never registered is ignored.
-            int index = m_Threads.IndexOf(managedThreadId);
-            if (index >= 0)
+            lock (m_Threads)
             {
-                // The id and its queue are removed at the same index so the two lists stay aligned
-                // for the remaining threads.
-                m_Threads.RemoveAt(index);
-                m_queues[index].Clear();
-                m_queues.RemoveAt(index);
+                // Looks up this thread's slot; a thread that never registered is ignored.
+                int index = m_Threads.IndexOf(managedThreadId);
+                if (index >= 0)
+                {
+                    // The id and its queue are removed at the same index so the two lists stay aligned
+                    // for the remaining threads.
+                    m_Threads.RemoveAt(index);
+                    m_queues[index].Clear();
+                    m_queues.RemoveAt(index);
 
-                Log.WriteFormatted("TextBoxCache", "Thread unregistered");
+                    Log.WriteFormatted("TextBoxCache", "Thread unregistered");
+                }
             }
         }
         
@@ -64,37 +70,40 @@ namespace NordeDor.ElviLio.Controls
         public static NordeDorRichTextBox GetTextBox()
         {
             int managedThreadId = System.Threading.Thread.CurrentThread.ManagedThreadId;
-            int index = m_Threads.IndexOf(managedThreadId);
-
-            if (index >= 0)
+            lock (m_Threads)
             {
-                Queue<NordeDorRichTextBox> queue = m_queues[index];
+                int index = m_Threads.IndexOf(managedThreadId);
 
-                if (queue.Count > 0)
+                if (index >= 0)
                 {
-                    NordeDorRichTextBox box = queue.Dequeue();
+                    Queue<NordeDorRichTextBox> queue = m_queues[index];
 
-                    // A box can only be used on the thread whose dispatcher owns it, so a box from
-                    // another thread is dropped here and a new one is built instead.
-                    if (box.Dispatcher.CheckAccess())
+                    if (queue.Count > 0)
                     {
-                        // A cached box has been cleaned up on return, so it is revived before
-                        // reuse.
-                        box.ReviveFromCleanup();
-                        return box;
-                    }
-                    else
-                    {
-                        try
+                        NordeDorRichTextBox box = queue.Dequeue();
+
+                        // A box can only be used on the thread whose dispatcher owns it, so a box from
+                        // another thread is dropped here and a new one is built instead.
+                        if (box.Dispatcher.CheckAccess())
                         {
-                            // Reading the box's dispatcher thread is wrapped in its own try so
-                            // that a failure while logging still falls through to creating a fresh
-                            // box.
-                            Log.WriteError(string.Format("Cached textbox came from a different thread ({0}) than current thread", box.Dispatcher.Thread.ManagedThreadId));
+                            // A cached box has been cleaned up on return, so it is revived before
+                            // reuse.
+                            box.ReviveFromCleanup();
+                            return box;
                         }
-                        catch (Exception ex)
+                        else
                         {
-                            Log.WriteException(ex);
+                            try
+                            {
+                                // Reading the box's dispatcher thread is wrapped in its own try so
+                                // that a failure while logging still falls through to creating a fresh
+                                // box.
+                                Log.WriteError(string.Format("Cached textbox came from a different thread ({0}) than current thread", box.Dispatcher.Thread.ManagedThreadId));
+                            }
+                            catch (Exception ex)
+                            {
+                                Log.WriteException(ex);
+                            }
                         }
                     }
                 }
@@ -112,15 +121,18 @@ namespace NordeDor.ElviLio.Controls
         public static void ReturnTextBox(NordeDorRichTextBox textBox)
         {
             int managedThreadId = System.Threading.Thread.CurrentThread.ManagedThreadId;
-            int index = m_Threads.IndexOf(managedThreadId);
-
-            if (index >= 0)
+            lock (m_Threads)
             {
-                Queue<NordeDorRichTextBox> queue = m_queues[index];
-                // Caps each thread's queue at CACHELIMIT; a box returned to a full queue, or from
-                // an unregistered thread, is simply not kept.
-                if (queue.Count < CACHELIMIT)
-                    queue.Enqueue(textBox);
+                int index = m_Threads.IndexOf(managedThreadId);
+
+                if (index >= 0)
+                {
+                    Queue<NordeDorRichTextBox> queue = m_queues[index];
+                    // Caps each thread's queue at CACHELIMIT; a box returned to a full queue, or from
+                    // an unregistered thread, is simply not kept.
+                    if (queue.Count < CACHELIMIT)
+                        queue.Enqueue(textBox);
+                }
             }
         }
     }
