@@ -580,8 +580,10 @@ namespace NordeDor.ElviLio.Controls
                         var result = System.Windows.Forms.DialogResult.OK;
                         if (!frmPasteWarning.Supress)
                         {
-                            var frmWarn = new frmPasteWarning();
-                            result = frmWarn.ShowDialog();
+                            using (var frmWarn = new frmPasteWarning())
+                            {
+                                result = frmWarn.ShowDialog();
+                            }
                         }
                         if (result == System.Windows.Forms.DialogResult.OK)
                         {
@@ -730,8 +732,9 @@ namespace NordeDor.ElviLio.Controls
                     }
                     DrawingImage img;
                     using (var ms = Clipboard.GetDataObject().GetData("PNG") as MemoryStream)
+                    using (var srcImg = DrawingImage.FromStream(ms))
                     {
-                        img = DrawingImage.FromStream(ms);
+                        img = new Bitmap(srcImg);
                     }
                     if (img != null)
                     {
@@ -928,9 +931,6 @@ namespace NordeDor.ElviLio.Controls
                     var binaryLoc = "";
                     Point thePoint;
                     var theSize = new System.Windows.Size(i.Width, i.Height);
-                    // The size width is replaced by the image's horizontal DPI before scaling, so
-                    // findScaleFactorHelper receives the DPI rather than the pixel width.
-                    theSize.Width = i.HorizontalResolution;
                     double factor = 1;
                     findScaleFactorHelper(ref theSize, ref factor, 0.95);
                     // get the binary from the DataObject
