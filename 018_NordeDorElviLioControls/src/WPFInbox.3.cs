@@ -201,9 +201,9 @@ namespace NordeDor.ElviLio.Controls
                 // The flag makes the SelectionChanged raised by Select(null, null) return at the
                 // top of this method instead of running it again.
                 MyCanvas.IsSelectionChanging = true;
-                // This clears the whole selection, so a multi-selection or a stroke selection does
-                // not survive this handler; the adorner built above is for the selection as it was
-                // on entry.
+                // This clears only the canvas's own selection. The resize adorner built above keeps
+                // it, and MyCanvas.GetSelectedStrokes and GetSelectedElements read it from there, so
+                // a multi-selection or a stroke selection survives this handler.
                 MyCanvas.Select(null, null);
                 MyCanvas.IsSelectionChanging = false;
             }
@@ -212,9 +212,7 @@ namespace NordeDor.ElviLio.Controls
 
             //set the isSelected (and hence editable) properties of the other rtf boxes
             IEnumerable<UIElement> deselectedElements = uselectedElems.Except(MyCanvas.GetSelectedElements());
-            // Elements in the entry snapshot that are no longer selected lose edit state. In the
-            // else branch the whole selection was cleared, so every element from the snapshot is
-            // handled here.
+            // Elements in the entry snapshot that are no longer selected lose edit state.
             foreach (NordeDorRichTextBox c in deselectedElements.OfType<NordeDorRichTextBox>())
             {
                 c.isSelected = false;
