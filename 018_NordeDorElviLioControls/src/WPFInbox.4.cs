@@ -360,7 +360,7 @@ namespace NordeDor.ElviLio.Controls
 
             System.Drawing.Graphics g1 = EmbeddedPage.CreateGraphics();
 
-            Bitmap MyBitMap = new Bitmap(EmbeddedPage.Width, EmbeddedPage.Height, EmbeddedPage.CreateGraphics()); // Creates the bitmap
+            Bitmap MyBitMap = new Bitmap(EmbeddedPage.Width, EmbeddedPage.Height, g1); // Creates the bitmap
             System.Drawing.Graphics MainGraphics = System.Drawing.Graphics.FromImage(MyBitMap); // Creates the graphics
 
             IntPtr destinationHDC = g1.GetHdc();
@@ -372,11 +372,13 @@ namespace NordeDor.ElviLio.Controls
             // Release the bitmap's HDC before the bitmap is used again. GDI+ cannot draw on or
             // save the bitmap while the HDC is held.
             MainGraphics.ReleaseHdc(sourceHDC);
+            MainGraphics.Dispose();
             g1.ReleaseHdc(destinationHDC);
             g1.Dispose();
 
             // PasteImage fills path by ref. The caller receives "" if it leaves path unset.
             Image.PasteImage(MyBitMap, ref path);
+            MyBitMap.Dispose();
 
             return path;
         }
@@ -860,20 +862,15 @@ namespace NordeDor.ElviLio.Controls
             tempDelObj.ignoreStartIndex = true;
             animationChanged = false;
 
+            // A focused text box aborts the whole delete before anything is changed.
+            if (elements.Any(el => el is NordeDorRichTextBox && ((NordeDorRichTextBox)el).IsFocused))
+                return false;
+
             List<UIElement> elementsToDelete = new List<UIElement>();
             foreach (UIElement t in elements)
             {
                 if (t is NordeDorRichTextBox)
                 {
-                    NordeDorRichTextBox currentRichTextBox = t as NordeDorRichTextBox;
-                    if (currentRichTextBox.IsFocused)
-                    {
-                        // A focused text box aborts the whole delete before anything is removed.
-                        // Elements already checked in this loop are only queued and are not
-                        // deleted yet.
-                        return false;
-                    }
-
                     // Keep the text box count in step with the removal that follows.
                     numberOfTextBoxes--;
                 }
