@@ -647,8 +647,8 @@ namespace NordeDor.ElviLio.Controls
                 // Blend the mouse point with the point that was last recieved from the scroll viewer.
                 // This causes the pointer to move directly to the final destination on the panel 
                 // which is where it should be when it appears
-                if ((Math.Abs(_dptLastPointerSpot.X - 32 - _ptEnd.X) >= 2 |
-                Math.Abs(_dptLastPointerSpot.Y - _ptEnd.Y) >= 2) && localTool.activePointer)
+                if ((Math.Abs(_dptLastPointerSpot.X + 32 - e.GetPosition(MyCanvas).X) >= 2 |
+                Math.Abs(_dptLastPointerSpot.Y - e.GetPosition(MyCanvas).Y) >= 2) && localTool.activePointer)
                 {
                     localTool.LastPanelPointered = dScroll.activePage;
                     _dptLastPointerSpot = new Point(_ptEnd.X - 32, _ptEnd.Y);
