@@ -402,7 +402,7 @@ namespace NordeDor.ElviLio.Controls
                 base.OnPreviewKeyDown(e);
 
                 /* we need to pass just about everything to the active textbox, since it will handle most everything itself */
-                if (activeRichTextBox != null && activeRichTextBox.IsKeyboardFocused)
+                if (activeRichTextBox != null && activeRichTextBox.IsKeyboardFocused && e.Key != Key.Tab && e.Key != System.Windows.Input.Key.Back)
                 {
                     /* this anomalous block has to be placed here because the keydown
                      * message gets "handled" by our switch below and never gets 
