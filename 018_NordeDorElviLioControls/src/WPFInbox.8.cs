@@ -673,7 +673,7 @@ namespace NordeDor.ElviLio.Controls
 
                         if (page > 0)
                         {
-                            dScroll.CurrentPage.IsDirty = true;
+                            pg.IsDirty = true;
                             AdvanceAnimation aa = new AdvanceAnimation()
                             {
                                 AnimationGuid = lastPageAnimation.UID,
