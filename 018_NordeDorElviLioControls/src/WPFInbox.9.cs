@@ -124,12 +124,12 @@ namespace NordeDor.ElviLio.Controls {
                                         r.Height -= thickness;
 
                                         Point topLeft = new Point(
-                                            InkSpaceConversion.DIPToInkSpace(r.X + 0.5),
-                                            InkSpaceConversion.DIPToInkSpace(r.Y + 0.5));
+                                            InkSpaceConversion.DIPToInkSpace(r.X),
+                                            InkSpaceConversion.DIPToInkSpace(r.Y));
 
                                         Point bottomRight = new Point(
-                                            InkSpaceConversion.DIPToInkSpace(r.Right + 0.5),
-                                            InkSpaceConversion.DIPToInkSpace(r.Bottom + 0.5));
+                                            InkSpaceConversion.DIPToInkSpace(r.Right),
+                                            InkSpaceConversion.DIPToInkSpace(r.Bottom));
 
                                         // The table keeps its stored id, owner, colour, thickness
                                         // and grid size; only its corners come from the drawn
@@ -739,8 +739,9 @@ namespace NordeDor.ElviLio.Controls {
             if (System.Windows.Clipboard.GetDataObject().GetDataPresent(("NordeDorPage"))) {
                 DialogResult result = DialogResult.OK;
                 if (!frmPasteWarning.Supress) {
-                    frmPasteWarning pasteWarning = new frmPasteWarning();
-                    result = pasteWarning.ShowDialog();
+                    using (frmPasteWarning pasteWarning = new frmPasteWarning()) {
+                        result = pasteWarning.ShowDialog();
+                    }
                 }
                 if (result == DialogResult.OK) {
                     // If this returns true, the paste stops after the warning was accepted.
