@@ -295,7 +295,7 @@ namespace NordeDor.ElviLio.Controls
                     }
                 }
                 // Else, if it is a bitmap were dropping.
-                else if (e.Data.GetDataPresent(DataFormats.Bitmap))
+                else if (e.Data.GetDataPresent(DataFormats.Bitmap) && e.Data.GetData(DataFormats.Bitmap) is BitmapImage && ((BitmapImage)e.Data.GetData(DataFormats.Bitmap)).UriSource != null)
                 {
                     try
                     {
@@ -357,7 +357,6 @@ namespace NordeDor.ElviLio.Controls
                             s.AddPropertyData(g_UTypeID, (int)this.m_UserType);
                             s.AddPropertyData(g_OTypeID, (int)ObjectType.InkStroke);
                             MyCanvas.Strokes.Add(s);
-                            addStrokeToList(s);
                             createPenObject(s);
                         }
 
