@@ -425,7 +425,7 @@ namespace NordeDor.ElviLio.Controls
 			}
 			set
 			{
-				Book.GetPages().RemoveAt(activePage - 1);
+				Book.GetPages().RemoveAt(0);
 				// A margin with content becomes a full page. An empty margin that has a background
 				// becomes a background-only page. Anything else, null included, becomes a blank
 				// page.
