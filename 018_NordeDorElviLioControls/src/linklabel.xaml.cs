@@ -121,7 +121,12 @@ namespace NordeDor.ElviLio.Controls
         {
             // SizeChanged is hooked only after load, so the fixed initial size survives the first
             // layout pass.
+            SizeChanged -= new SizeChangedEventHandler(LinkLabel_SizeChanged);
             SizeChanged += new SizeChangedEventHandler(LinkLabel_SizeChanged);
+            if (m_MyLayer != null && m_MyAdorner != null)
+            {
+                m_MyLayer.Remove(m_MyAdorner);
+            }
             m_MyLayer = AdornerLayer.GetAdornerLayer(this);
             m_MyAdorner = new LinkLabelAdorner(this);
             // GetAdornerLayer returns null when no ancestor supplies an adorner layer, so this
