@@ -41,7 +41,7 @@ namespace NordeDor.ElviLio.Controls
                     string aliasString = ((Link)theGraphic).Alias;
                     // Both strings are always sanitized because each check runs in turn. If either
                     // one changed, the user is told once and both cleaned values are written back.
-                    if (NoteBook.sanitizeString(ref captionString) || NoteBook.sanitizeString(ref aliasString))
+                    if (NoteBook.sanitizeString(ref captionString) | NoteBook.sanitizeString(ref aliasString))
                     {
                         System.Windows.MessageBox.Show(Properties.Resources.IllegalCharRemoved, Properties.Resources.NordeDor, System.Windows.MessageBoxButton.OK);
                         ((Link)theGraphic).Caption = captionString;
@@ -760,9 +760,8 @@ namespace NordeDor.ElviLio.Controls
 
         private NordeDorRichTextBox insertRichTextBox(string inData, ContentType textType)
         {
-            // This check uses ==, so new boxes are refused only at exactly 100. The batch insert
-            // refuses from 100 upward.
-            if (numberOfTextBoxes == 100)
+            // This check refuses new boxes from 100 upward, as the batch insert does.
+            if (numberOfTextBoxes >= 100)
             {
                 System.Windows.MessageBox.Show(Properties.Resources.TextBoxLimit, Properties.Resources.NordeDor, System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Hand);
                 return null;
@@ -806,15 +805,15 @@ namespace NordeDor.ElviLio.Controls
 
                     NordeDorRichTextBox newText = DrawTextBox(ref localTool.theRichText);
 
-                    // Shrinks the box so it ends 15 past the 1024 by 768 page edge. For example, X
-                    // 900 with width 200 gives a width of 1024 + 15 - 890 = 149.
+                    // Shrinks the box so it ends 15 short of the 1024 by 768 page edge. For example, X
+                    // 900 with width 200 gives a width of 1024 - 15 - 890 = 119.
                     if (p.X - 10 + newText.Width > 1009) //cannot be in full panel mode
                     {
-                        newText.Width = newText.Width - ((p.X - 10) + newText.Width - 1024 - 15);
+                        newText.Width = newText.Width - ((p.X - 10) + newText.Width - 1024 + 15);
                     }
                     if (p.Y - 20 + newText.Height > 753) //cannot be in full panel mode
                     {
-                        newText.Height = newText.Height - ((p.Y - 20) + newText.Height - 768 - 15);
+                        newText.Height = newText.Height - ((p.Y - 20) + newText.Height - 768 + 15);
                     }
                     if (inData != "")
                     {
