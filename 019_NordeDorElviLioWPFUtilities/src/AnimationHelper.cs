@@ -46,11 +46,19 @@ namespace NordeDor.ElviLio.WPFUtilities
 	                    nextItem = nextItem.ListCrawler_NextListItem();
 	                }
 	                // When no qualifying item follows, the walk resumes after the list holding the
-	                // current item.
+	                // current item, or after the nearest enclosing list that has a block after it.
 	                if (nextItem != null)
 	                    next = nextItem;
 	                else
-	                    next = asItem.List.NextBlock;
+	                {
+	                    List outerList = asItem.List;
+	                    next = outerList.NextBlock;
+	                    while (next == null && outerList.Parent is ListItem)
+	                    {
+	                        outerList = ((ListItem)outerList.Parent).List;
+	                        next = outerList.NextBlock;
+	                    }
+	                }
 	            }
 	            else
 	            {
@@ -91,14 +99,14 @@ namespace NordeDor.ElviLio.WPFUtilities
         }
 
         /// <summary>
-        /// A document starting with a list yields its first item, or null when that list has no
-        /// items; an empty document yields null.
+        /// A document starting with a list yields its first item, or the walk's next step when that
+        /// list has no items; an empty document yields null.
         /// </summary>
         public static TextElement AnimationCrawler_FirstAnimatablePar(this FlowDocument doc)
         {
             TextElement first = doc.Blocks.FirstBlock;
             if (first is List)
-                first = ((List)first).ListItems.FirstListItem;
+                first = first.AnimationCrawler_NextAnimatablePar(0);
             return first;
         }
     }
