@@ -61,10 +61,16 @@ namespace NordeDor.ElviLio.WPFUtilities
             // ActualWidth and ActualHeight are zero until a layout pass has run.
             if (!e.IsMeasureValid)
                 e.UpdateLayout();
-            // Position comes from InkCanvas.Left/Top, so an element that never had them set gives
-            // NaN.
-            Rect eRect = new Rect((double)e.GetValue(InkCanvas.LeftProperty),
-                                  (double)e.GetValue(InkCanvas.TopProperty),
+            // Position comes from InkCanvas.Left/Top; an element that never had them set gives
+            // NaN, and InkCanvas places it at zero.
+            double left = (double)e.GetValue(InkCanvas.LeftProperty);
+            double top = (double)e.GetValue(InkCanvas.TopProperty);
+            if (double.IsNaN(left))
+                left = 0;
+            if (double.IsNaN(top))
+                top = 0;
+            Rect eRect = new Rect(left,
+                                  top,
                                   (double)e.GetValue(FrameworkElement.ActualWidthProperty),
                                   (double)e.GetValue(FrameworkElement.ActualHeightProperty));
             return eRect;
