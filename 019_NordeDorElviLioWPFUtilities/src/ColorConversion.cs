@@ -8,13 +8,13 @@ namespace NordeDor.ElviLio.WPFUtilities
     {
 
         /// <summary>
-        /// Known colours go by name so the named WPF colour comes back; any other colour is copied
+        /// Known colours that are not system colours go by name so the named WPF colour comes back; any other colour is copied
         /// channel by channel, alpha included.
         /// </summary>
         public static global::System.Windows.Media.Color ConvertFromDrawingColor(this global::System.Drawing.Color colorIn)
         {
 
-            if (colorIn.IsKnownColor)
+            if (colorIn.IsKnownColor && !colorIn.IsSystemColor)
                 return (global::System.Windows.Media.Color)global::System.Windows.Media.ColorConverter.ConvertFromString(colorIn.ToKnownColor().ToString());
             else
                 return new global::System.Windows.Media.Color()
