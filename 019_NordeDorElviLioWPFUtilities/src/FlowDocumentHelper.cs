@@ -133,7 +133,7 @@ namespace NordeDor.ElviLio.WPFUtilities
                 // it is inserted.
                 if (item.List != null)
                     item.List.ListItems.Remove(item);
-                list.ListItems.InsertAfter(list.ListItems.LastListItem, item);
+                list.ListItems.Add(item);
             }
         }
 
@@ -161,7 +161,10 @@ namespace NordeDor.ElviLio.WPFUtilities
                     item.List.ListItems.Remove(item);
                 // The clone receives the item's child blocks, leaving the removed original empty.
                 cloned = item.CloneItem();
-                list.ListItems.InsertBefore(sameLevelItem, cloned);
+                if (sameLevelItem == null)
+                    list.ListItems.Add(cloned);
+                else
+                    list.ListItems.InsertBefore(sameLevelItem, cloned);
             }
         }
 
@@ -405,9 +408,8 @@ namespace NordeDor.ElviLio.WPFUtilities
 
             DependencyObject currParent = startPointer.Parent;
 
-            // Ends only at a FlowDocument; a pointer whose parents never reach one runs up to a
-            // null parent, which is not a FlowDocument.
-            while (!(currParent is FlowDocument))
+            // Ends at a FlowDocument, or at a null parent when the parents never reach one.
+            while (currParent != null && !(currParent is FlowDocument))
             {
                 if (currParent is List)
                 {
