@@ -79,10 +79,9 @@ namespace NordeDor.Common
         public Bitmap getIconAsBitmap()
         {
             byte[] bytes = (Icon != null && Icon.Length > 0) ? Icon : Convert.FromBase64String(ProgramBlockPolicy.strIconDefault);
-            using (MemoryStream ms = new MemoryStream(bytes))
-            {
-                return new Bitmap(ms);
-            }
+            // GDI+ keeps reading a Bitmap's stream after construction, so the stream stays open
+            // with the Bitmap.
+            return new Bitmap(new MemoryStream(bytes));
         }
 
         public override bool Equals(object obj)

@@ -25,9 +25,9 @@ namespace NordeDor.ElviLio.WPFUtilities
                 TestEncoder.Save(ms);
                 ms.Flush();
 
-                // GDI+ keeps reading a Bitmap's stream after construction, and this stream is
-                // disposed when the using block ends.
-                theImage = new System.Drawing.Bitmap(ms);
+                // GDI+ keeps reading a Bitmap's stream after construction, so the Bitmap gets a
+                // copy of the PNG bytes in its own stream, which stays open with it.
+                theImage = new System.Drawing.Bitmap(new MemoryStream(ms.ToArray()));
             }
 
             return theImage;
