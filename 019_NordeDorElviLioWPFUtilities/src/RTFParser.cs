@@ -49,6 +49,7 @@ namespace NordeDor.ElviLio.WPFUtilities
 
             List<RTFFont> fontTable = null;
             List<Color> colorTable = null;
+            List<List<string>> legacyFormatList = new List<List<string>>(); // formats gathered at \pnlvlblt and \pnlvlbody marks
             // Each \ls mark adds one entry here and one to listIndex, so the two lists stay in
             // step and are paired by position in the loop below.
             List<List<string>> formatList = new List<List<string>>(); // a list of lists such that when this returns it will at either an index
@@ -124,13 +125,13 @@ namespace NordeDor.ElviLio.WPFUtilities
                             // before any later format in the list can override them.
                             List<string> inlineFormats = ParseInlineFormats(ref match);
                             inlineFormats.Insert(0, "\\pnlvlblt");
-                            formatList.Add(inlineFormats);
+                            legacyFormatList.Add(inlineFormats);
                         }
                         else if (match.Result("${literal}").StartsWith(@"\pnlvlbody")) // as above, we did not see this is not a supported list structure duplicate the above for \pnlvlblt
                         {
                             List<string> inlineFormats = ParseInlineFormats(ref match);
                             inlineFormats.Insert(0, "\\pnlvlbody");
-                            formatList.Add(inlineFormats);
+                            legacyFormatList.Add(inlineFormats);
                         }
                     }
                 }
@@ -158,10 +159,10 @@ namespace NordeDor.ElviLio.WPFUtilities
             // create a list of ListFonts to return: if all of the information was obtained
             ParsedLists output = new ParsedLists();
             // if there are no inline indicies and all of the information that was needed to be collected has been collected, well then let the fun begin
-            if( listIndex.Count == 0 && formatList.Count > 0 )
+            if( listIndex.Count == 0 && legacyFormatList.Count > 0 )
             {
                 //parse the format list if it is not empty, we are talking about the "pnlvlbl" (format at top out paths) every now and then
-                foreach( List<string> format in formatList )
+                foreach( List<string> format in legacyFormatList )
                 {
                     RTFListFont font = GetListFont( format, colorTable, fontTable );
                     // Only lists that start at the default (-1 when unset) or at 1 are kept; a
@@ -328,9 +329,8 @@ namespace NordeDor.ElviLio.WPFUtilities
                     if (int.TryParse(format.Substring(3), out int num))
                     {
                         // colorTable is 1-based as seen from \cf, so \cf1 maps to colorTable[0];
-                        // \cf0 and out-of-range indexes fall back to black. A null colorTable
-                        // throws here.
-                        if (num == 0 || num > colorTable.Count)   // handles either the situation that no color is set or the color is informationally erronious
+                        // \cf0, a missing colorTable and out-of-range indexes fall back to black.
+                        if (num == 0 || colorTable == null || num > colorTable.Count)   // handles either the situation that no color is set or the color is informationally erronious
                         {
                             font.Color = Colors.Black;
                         }
@@ -375,9 +375,9 @@ namespace NordeDor.ElviLio.WPFUtilities
                 }
                 else if (format.StartsWith(@"\f") && int.TryParse(format.Substring(2), out int n))
                 {
-                    // fontTable is null when ParseFontTable found no entries; this loop then
-                    // throws.
-                    foreach (RTFFont rtffont in fontTable)
+                    // fontTable is null when ParseFontTable found no entries; no font name is
+                    // then set.
+                    foreach (RTFFont rtffont in fontTable ?? new List<RTFFont>())
                     {
                         if (n == rtffont.index)
                         {
