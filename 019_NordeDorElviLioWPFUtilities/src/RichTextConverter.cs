@@ -592,8 +592,8 @@ namespace NordeDor.ElviLio.WPFUtilities
                
                 int lineParsed = 0;
                 bool slprint = false;
-                if (slindex > 0 && richText[slindex + 4] == 'm')
-                    slindex = richText.IndexOf("\\sl", i + 8, length - 8);
+                if (slindex > 0 && richText[slindex + 3] == 'm')
+                    slindex = richText.IndexOf("\\sl", slindex + 7, length - (slindex + 7 - i));
                 if (slindex > 0)
                 {
                     int tagLengthsl = richText.IndexOf("\\", slindex + 1) - slindex;
@@ -842,7 +842,9 @@ namespace NordeDor.ElviLio.WPFUtilities
                             {
                                 if (subList.NextBlock is Paragraph && subList.NextBlock.NextBlock is List)
                                 {
-                                    ((List)subList).ListItems.LastListItem.Blocks.Add(subList.NextBlock);
+                                    Block movedParagraph = subList.NextBlock;
+                                    subList.SiblingBlocks.Remove(movedParagraph);
+                                    ((List)subList).ListItems.LastListItem.Blocks.Add(movedParagraph);
 
                                 }
                                 FlowDocumentHelper.Absorb((List)adjustStart, (List)subList);
@@ -856,7 +858,7 @@ namespace NordeDor.ElviLio.WPFUtilities
                                 bullet = false;
                                 startIndex = 1;
                             }
-                            else if (subList is List && FlowDocumentHelper.IsBulletted((List)subList) && subList.NextBlock is List || subList.NextBlock is Paragraph)
+                            else if (subList is List && FlowDocumentHelper.IsBulletted((List)subList) && (subList.NextBlock is List || subList.NextBlock is Paragraph))
                             {
                                 bullet = true;
                                 // Numbering resumes after the current list. For example,
@@ -2035,7 +2037,7 @@ namespace NordeDor.ElviLio.WPFUtilities
                                         theLink.NavigateUri = temp;
 
                                         ToolTip tooltip = new ToolTip();
-                                        tooltip.Content = String.Format("{0}\n{1}", temp.AbsoluteUri, "Ctrl + Click to follow link");
+                                        tooltip.Content = String.Format("{0}\n{1}", temp.IsAbsoluteUri ? temp.AbsoluteUri : temp.OriginalString, "Ctrl + Click to follow link");
 
                                         theLink.ToolTip = tooltip;
 
@@ -2105,7 +2107,10 @@ namespace NordeDor.ElviLio.WPFUtilities
                         {
                             foreach (Block b in cell.Blocks)
                             {
-                                GetFirstOrderListsHelper((TextElement)b, ref lists);
+                                if (b is List)
+                                    lists.Add(b as List);
+                                else
+                                    GetFirstOrderListsHelper((TextElement)b, ref lists);
                             }
                         }
                     }
@@ -2167,7 +2172,7 @@ namespace NordeDor.ElviLio.WPFUtilities
                         endP = LogicalTreeHelper.GetParent(endP);
                         if (startP == endP)
                         {
-                            test = (LogicalTreeHelper.GetParent(tr.Start.Parent) as Span).TextDecorations;
+                            test = ((Inline)startP).TextDecorations;
                             foreach (TextDecoration item in test)
                             {
                                 if (TextDecorations.Underline[0].Equals(item))
