@@ -39,6 +39,34 @@ namespace NordeDor.Tests.Monitor
             this.fx = fx;
         }
 
+        /// <summary>
+        /// Sends the request as the teacher's service does, has the student submit the files on
+        /// its window, and returns the group the service raised FilesSubmitted with.
+        /// </summary>
+        private MonitorEventFileGroup SubmitOnRequest(MonitorFileTransfer request, string[] files, out string shownMessage)
+        {
+            MonitorEventFileGroup received = null;
+            ManualResetEvent submitted = new ManualResetEvent(false);
+            InteractionAppManager.FilesSubmittedHandler handler = (MonitorEventFileGroup group, out int rc) =>
+            {
+                received = group;
+                rc = 0;
+                submitted.Set();
+            };
+            fx.Service.FilesSubmitted += handler;
+            try
+            {
+                fx.Service.handleFileTransferState(new MonitorEventWksState { oFileTransfer = request });
+                shownMessage = fx.Student.SubmitFileRequest(request.UniqueID, files);
+                Assert.True(submitted.WaitOne(20000));
+                return received;
+            }
+            finally
+            {
+                fx.Service.FilesSubmitted -= handler;
+            }
+        }
+
         [Fact]
         public void FileRequest_StudentSubmitsFiles_FilesSubmittedCarriesThem()
         {
@@ -47,23 +75,13 @@ namespace NordeDor.Tests.Monitor
             string essay = Path.Combine(dir, "essay.txt"), notes = Path.Combine(dir, "notes.txt");
             File.WriteAllText(essay, "my essay");
             File.WriteAllText(notes, "my notes");
-
-            MonitorEventFileGroup received = null;
-            ManualResetEvent submitted = new ManualResetEvent(false);
-            InteractionAppManager.FilesSubmittedHandler handler = (MonitorEventFileGroup files, out int rc) =>
-            {
-                received = files;
-                rc = 0;
-                submitted.Set();
-            };
-            fx.Service.FilesSubmitted += handler;
             try
             {
                 MonitorFileTransfer request = new MonitorFileTransfer("Ms Teacher", "Biology", "Send your essay", 100000);
-                fx.Service.handleFileTransferState(new MonitorEventWksState { oFileTransfer = request });
+                string message;
+                MonitorEventFileGroup received = SubmitOnRequest(request, new[] { essay, notes }, out message);
 
-                Assert.Equal("Send your essay", fx.Student.SubmitFileRequest(request.UniqueID, new[] { essay, notes }));
-                Assert.True(submitted.WaitOne(20000));
+                Assert.Equal("Send your essay", message);
                 Assert.Equal(request.UniqueID, received.RequestID);
                 Assert.False(received.UserCanceledRequest);
                 List<string> names = received.Files.ConvertAll(f => f.FileName);
@@ -73,7 +91,6 @@ namespace NordeDor.Tests.Monitor
             }
             finally
             {
-                fx.Service.FilesSubmitted -= handler;
                 Directory.Delete(dir, true);
             }
         }
@@ -85,27 +102,15 @@ namespace NordeDor.Tests.Monitor
             Directory.CreateDirectory(Path.Combine(dir, "folder"));
             string essay = Path.Combine(dir, "essay.txt");
             File.WriteAllText(essay, "my essay");
-
-            MonitorEventFileGroup received = null;
-            ManualResetEvent submitted = new ManualResetEvent(false);
-            InteractionAppManager.FilesSubmittedHandler handler = (MonitorEventFileGroup files, out int rc) =>
-            {
-                received = files;
-                rc = 0;
-                submitted.Set();
-            };
-            fx.Service.FilesSubmitted += handler;
             try
             {
-                MonitorFileTransfer request = new MonitorFileTransfer("Ms Teacher", "Biology", "Send it", 100000);
-                fx.Service.handleFileTransferState(new MonitorEventWksState { oFileTransfer = request });
-                fx.Student.SubmitFileRequest(request.UniqueID, new[] { Path.Combine(dir, "folder"), essay });
-                Assert.True(submitted.WaitOne(20000));
+                string message;
+                MonitorEventFileGroup received = SubmitOnRequest(new MonitorFileTransfer("Ms Teacher", "Biology", "Send it", 100000),
+                    new[] { Path.Combine(dir, "folder"), essay }, out message);
                 Assert.Equal(new[] { "essay.txt" }, received.Files.ConvertAll(f => f.FileName));
             }
             finally
             {
-                fx.Service.FilesSubmitted -= handler;
                 Directory.Delete(dir, true);
             }
         }
