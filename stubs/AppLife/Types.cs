@@ -1,4 +1,4 @@
-// Stand-in for the AppLife update library: the options, results, update entries and errors 014 MeltaTro uses.
+// Stand-in for the AppLife update library: the options, results, update entries and errors MeltaTro uses.
 using System;
 
 namespace Kjs.AppLife.Update.Controller

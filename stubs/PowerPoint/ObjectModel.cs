@@ -1,5 +1,5 @@
 // Stand-in for the PowerPoint object model (Microsoft.Office.Interop.PowerPoint): the interfaces and
-// enums the add-in (003) and the importer (016) call. The host that implements them is PowerPointHost.cs.
+// enums the add-in (NordeDor.PowerPointAddin) and the importer (NordeDor.PowerPointImport) call. The host that implements them is PowerPointHost.cs.
 namespace Microsoft.Office.Interop.PowerPoint
 {
     using System;

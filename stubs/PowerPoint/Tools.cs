@@ -1,6 +1,6 @@
 // Stand-in for the VSTO runtime pieces an Office add-in builds on (Microsoft.Office.Tools): the add-in
 // base the host loads, the ribbon base classes and the ribbon controls the host draws. The ribbon
-// interfaces themselves are the ones kept in 003 (compiled into this assembly).
+// interfaces themselves are the ones kept in NordeDor.PowerPointAddin (compiled into this assembly).
 namespace Microsoft.Office.Tools
 {
     using System.Linq;

@@ -70,7 +70,7 @@ namespace NordeDor.Tests.Monitor
         [Fact]
         public void FileRequest_StudentSubmitsFiles_FilesSubmittedCarriesThem()
         {
-            string dir = Path.Combine(Path.GetTempPath(), "h012-files-" + Guid.NewGuid().ToString("N"));
+            string dir = Path.Combine(Path.GetTempPath(), "monitor-files-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(dir);
             string essay = Path.Combine(dir, "essay.txt"), notes = Path.Combine(dir, "notes.txt");
             File.WriteAllText(essay, "my essay");
@@ -98,7 +98,7 @@ namespace NordeDor.Tests.Monitor
         [Fact]
         public void FileRequest_FolderDroppedWithAFile_TheFileIsStillSubmitted()
         {
-            string dir = Path.Combine(Path.GetTempPath(), "h012-folder-" + Guid.NewGuid().ToString("N"));
+            string dir = Path.Combine(Path.GetTempPath(), "monitor-folder-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(Path.Combine(dir, "folder"));
             string essay = Path.Combine(dir, "essay.txt");
             File.WriteAllText(essay, "my essay");

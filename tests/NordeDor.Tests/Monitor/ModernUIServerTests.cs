@@ -15,7 +15,7 @@ namespace NordeDor.Tests.Monitor
         {
             StudentSide.StartIn("fenvoRia", true);
             ModernUIAppManager service = new ModernUIAppManager(Path.GetTempPath(), new LogService(), true);
-            string dir = Path.Combine(Path.GetTempPath(), "h012-open-" + System.Guid.NewGuid().ToString("N"));
+            string dir = Path.Combine(Path.GetTempPath(), "monitor-open-" + System.Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(dir);
             string marker = Path.Combine(dir, "opened.txt");
             string app = Path.Combine(dir, "app.sh");

@@ -4,7 +4,7 @@ Imports System.Threading
 Imports NordeDor.Common
 
 ''' <summary>
-''' The diagnostics sender (013): the chosen days' log files go to the SOAP log service whose
+''' The diagnostics sender (NordeDorDiagnostics): the chosen days' log files go to the SOAP log service whose
 ''' address the settings give (the server stand-in's here), in 100 KB chunks, and the form reports
 ''' how it went.
 ''' </summary>
