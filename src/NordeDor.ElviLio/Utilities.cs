@@ -371,9 +371,9 @@ namespace NordeDor.ElviLio
        public static List<String> GetServiceInfo()
         {
              List<string> filteringstate = new List<string>(); ; //servicename, startmode,state;
-             using (ManagementObjectSearcher searcher2 = new ManagementObjectSearcher("select * from Win32_Service"))
+             using (ManagementObjectSearcher searcher = new ManagementObjectSearcher("select * from Win32_Service"))
              {
-                using (ManagementObjectCollection results = searcher2.Get())
+                using (ManagementObjectCollection results = searcher.Get())
                 foreach (ManagementObject item in results)
                 {
                        if (IsService(item, ref filteringstate))
@@ -468,23 +468,23 @@ namespace NordeDor.ElviLio
         /// </summary>
         public static string getsc(string servname)
         {
-            string retsc = string.Empty;
+            string scOutput = string.Empty;
 
             try
             {
-                Process winsockExport = new Process();
-                winsockExport.StartInfo.FileName = System.Environment.SystemDirectory + "\\sc.exe";
-                winsockExport.StartInfo.Arguments = "query \"" + (servname ?? string.Empty).Replace("\"", string.Empty) + "\"";
-                winsockExport.StartInfo.CreateNoWindow = true;
-                winsockExport.StartInfo.RedirectStandardOutput = true;
-                winsockExport.StartInfo.UseShellExecute = false;
-                winsockExport.Start();
+                Process scQuery = new Process();
+                scQuery.StartInfo.FileName = System.Environment.SystemDirectory + "\\sc.exe";
+                scQuery.StartInfo.Arguments = "query \"" + (servname ?? string.Empty).Replace("\"", string.Empty) + "\"";
+                scQuery.StartInfo.CreateNoWindow = true;
+                scQuery.StartInfo.RedirectStandardOutput = true;
+                scQuery.StartInfo.UseShellExecute = false;
+                scQuery.Start();
 
-                retsc = winsockExport.StandardOutput.ReadToEnd();
+                scOutput = scQuery.StandardOutput.ReadToEnd();
 
-                winsockExport.WaitForExit();
+                scQuery.WaitForExit();
 
-                winsockExport.Close();
+                scQuery.Close();
 
             }
             catch (Exception e)
@@ -492,7 +492,7 @@ namespace NordeDor.ElviLio
                 Log.WriteException(e);
             }
 
-            return retsc;
+            return scOutput;
         }
 
 

@@ -85,27 +85,27 @@ namespace NordeDor.ElviLio.Client
         {
             add
             {
-                SessionDataDelegate delegate2;
+                SessionDataDelegate expected;
                 SessionDataDelegate sessionDataEvent = this._sessionDataHandler;
                 do
                 {
-                    delegate2 = sessionDataEvent;
-                    SessionDataDelegate delegate3 = (SessionDataDelegate) Delegate.Combine(delegate2, value);
-                    sessionDataEvent = Interlocked.CompareExchange<SessionDataDelegate>(ref this._sessionDataHandler, delegate3, delegate2);
+                    expected = sessionDataEvent;
+                    SessionDataDelegate updated = (SessionDataDelegate) Delegate.Combine(expected, value);
+                    sessionDataEvent = Interlocked.CompareExchange<SessionDataDelegate>(ref this._sessionDataHandler, updated, expected);
                 }
-                while (sessionDataEvent != delegate2);
+                while (sessionDataEvent != expected);
             }
             remove
             {
-                SessionDataDelegate delegate2;
+                SessionDataDelegate expected;
                 SessionDataDelegate sessionDataEvent = this._sessionDataHandler;
                 do
                 {
-                    delegate2 = sessionDataEvent;
-                    SessionDataDelegate delegate3 = (SessionDataDelegate) Delegate.Remove(delegate2, value);
-                    sessionDataEvent = Interlocked.CompareExchange<SessionDataDelegate>(ref this._sessionDataHandler, delegate3, delegate2);
+                    expected = sessionDataEvent;
+                    SessionDataDelegate updated = (SessionDataDelegate) Delegate.Remove(expected, value);
+                    sessionDataEvent = Interlocked.CompareExchange<SessionDataDelegate>(ref this._sessionDataHandler, updated, expected);
                 }
-                while (sessionDataEvent != delegate2);
+                while (sessionDataEvent != expected);
             }
         }
 
@@ -113,27 +113,27 @@ namespace NordeDor.ElviLio.Client
         {
             add
             {
-                SessionErrorDelegate delegate2;
+                SessionErrorDelegate expected;
                 SessionErrorDelegate sessionErrorEvent = this._sessionErrorHandler;
                 do
                 {
-                    delegate2 = sessionErrorEvent;
-                    SessionErrorDelegate delegate3 = (SessionErrorDelegate) Delegate.Combine(delegate2, value);
-                    sessionErrorEvent = Interlocked.CompareExchange<SessionErrorDelegate>(ref this._sessionErrorHandler, delegate3, delegate2);
+                    expected = sessionErrorEvent;
+                    SessionErrorDelegate updated = (SessionErrorDelegate) Delegate.Combine(expected, value);
+                    sessionErrorEvent = Interlocked.CompareExchange<SessionErrorDelegate>(ref this._sessionErrorHandler, updated, expected);
                 }
-                while (sessionErrorEvent != delegate2);
+                while (sessionErrorEvent != expected);
             }
             remove
             {
-                SessionErrorDelegate delegate2;
+                SessionErrorDelegate expected;
                 SessionErrorDelegate sessionErrorEvent = this._sessionErrorHandler;
                 do
                 {
-                    delegate2 = sessionErrorEvent;
-                    SessionErrorDelegate delegate3 = (SessionErrorDelegate) Delegate.Remove(delegate2, value);
-                    sessionErrorEvent = Interlocked.CompareExchange<SessionErrorDelegate>(ref this._sessionErrorHandler, delegate3, delegate2);
+                    expected = sessionErrorEvent;
+                    SessionErrorDelegate updated = (SessionErrorDelegate) Delegate.Remove(expected, value);
+                    sessionErrorEvent = Interlocked.CompareExchange<SessionErrorDelegate>(ref this._sessionErrorHandler, updated, expected);
                 }
-                while (sessionErrorEvent != delegate2);
+                while (sessionErrorEvent != expected);
             }
         }
 
@@ -141,27 +141,27 @@ namespace NordeDor.ElviLio.Client
         {
             add
             {
-                AsyncReturnDelegate delegate2;
+                AsyncReturnDelegate expected;
                 AsyncReturnDelegate asyncReturn = this._asyncReturnHandler;
                 do
                 {
-                    delegate2 = asyncReturn;
-                    AsyncReturnDelegate delegate3 = (AsyncReturnDelegate) Delegate.Combine(delegate2, value);
-                    asyncReturn = Interlocked.CompareExchange<AsyncReturnDelegate>(ref this._asyncReturnHandler, delegate3, delegate2);
+                    expected = asyncReturn;
+                    AsyncReturnDelegate updated = (AsyncReturnDelegate) Delegate.Combine(expected, value);
+                    asyncReturn = Interlocked.CompareExchange<AsyncReturnDelegate>(ref this._asyncReturnHandler, updated, expected);
                 }
-                while (asyncReturn != delegate2);
+                while (asyncReturn != expected);
             }
             remove
             {
-                AsyncReturnDelegate delegate2;
+                AsyncReturnDelegate expected;
                 AsyncReturnDelegate asyncReturn = this._asyncReturnHandler;
                 do
                 {
-                    delegate2 = asyncReturn;
-                    AsyncReturnDelegate delegate3 = (AsyncReturnDelegate) Delegate.Remove(delegate2, value);
-                    asyncReturn = Interlocked.CompareExchange<AsyncReturnDelegate>(ref this._asyncReturnHandler, delegate3, delegate2);
+                    expected = asyncReturn;
+                    AsyncReturnDelegate updated = (AsyncReturnDelegate) Delegate.Remove(expected, value);
+                    asyncReturn = Interlocked.CompareExchange<AsyncReturnDelegate>(ref this._asyncReturnHandler, updated, expected);
                 }
-                while (asyncReturn != delegate2);
+                while (asyncReturn != expected);
             }
         }
 
@@ -208,32 +208,32 @@ namespace NordeDor.ElviLio.Client
         /// </summary>
         public int MCClear()
         {
-            int num = 0;
+            int retCode = 0;
             if (this.m_DClassUserTypeID != 1)
             {
                 return 900000115;
             }
-            AsyncCallObj obj2 = new AsyncCallObj();
-            obj2.Node = this._gNodeID;
-            obj2.Guid_1 = this._gDClassID;
-            obj2.Tran = 0x16;
-            this.AsyncQueue.Enqueue(obj2);
-            return num;
+            AsyncCallObj asyncCall = new AsyncCallObj();
+            asyncCall.Node = this._gNodeID;
+            asyncCall.Guid_1 = this._gDClassID;
+            asyncCall.Tran = 0x16;
+            this.AsyncQueue.Enqueue(asyncCall);
+            return retCode;
         }
 
         public int MCTally()
         {
-            int num = 0;
+            int retCode = 0;
             if (this.m_DClassUserTypeID != 1)
             {
                 return 900000115;
             }
-            AsyncCallObj obj2 = new AsyncCallObj();
-            obj2.Node = this._gNodeID;
-            obj2.Guid_1 = this._gDClassID;
-            obj2.Tran = 0x18;
-            this.AsyncQueue.Enqueue(obj2);
-            return num;
+            AsyncCallObj asyncCall = new AsyncCallObj();
+            asyncCall.Node = this._gNodeID;
+            asyncCall.Guid_1 = this._gDClassID;
+            asyncCall.Tran = 0x18;
+            this.AsyncQueue.Enqueue(asyncCall);
+            return retCode;
         }
 
         /// <summary>
@@ -241,29 +241,29 @@ namespace NordeDor.ElviLio.Client
         /// </summary>
         public int MCVote(string strAnswer)
         {
-            int num = 0;
-            AsyncCallObj obj2 = new AsyncCallObj();
-            obj2.Node = this._gNodeID;
-            obj2.Guid_1 = this._gDClassID;
-            obj2.String_1 = strAnswer;
-            obj2.Tran = 0x17;
-            this.AsyncQueue.Enqueue(obj2);
-            return num;
+            int retCode = 0;
+            AsyncCallObj asyncCall = new AsyncCallObj();
+            asyncCall.Node = this._gNodeID;
+            asyncCall.Guid_1 = this._gDClassID;
+            asyncCall.String_1 = strAnswer;
+            asyncCall.Tran = 0x17;
+            this.AsyncQueue.Enqueue(asyncCall);
+            return retCode;
         }
 
         public int MCIndividual()
         {
-            int num = 0;
+            int retCode = 0;
             if (this.m_DClassUserTypeID != 1)
             {
                 return 900000115;
             }
-            AsyncCallObj obj2 = new AsyncCallObj();
-            obj2.Node = this._gNodeID;
-            obj2.Guid_1 = this._gDClassID;
-            obj2.Tran = 0x44;
-            this.AsyncQueue.Enqueue(obj2);
-            return num;
+            AsyncCallObj asyncCall = new AsyncCallObj();
+            asyncCall.Node = this._gNodeID;
+            asyncCall.Guid_1 = this._gDClassID;
+            asyncCall.Tran = 0x44;
+            this.AsyncQueue.Enqueue(asyncCall);
+            return retCode;
         }
 
         /// <summary>
@@ -272,9 +272,9 @@ namespace NordeDor.ElviLio.Client
         /// </summary>
         public DataTable MCIndividualSynch()
         {
-            DataSet set = new DataSet();
-            this.mes.MultipleChoiceIndividual(this._gNodeID, this._gDClassID, ref set);
-            return set.Tables["DEX"];
+            DataSet results = new DataSet();
+            this.mes.MultipleChoiceIndividual(this._gNodeID, this._gDClassID, ref results);
+            return results.Tables["DEX"];
         }
 
         public int SessionGetDuration(ref string strDuration)
@@ -473,22 +473,22 @@ namespace NordeDor.ElviLio.Client
 
         private void Loop()
         {
-            int dcSessionStatusCode = 0;
+            int messageID = 0;
             int retCode = 0;
-            int num3 = 0;
+            int batchCount = 0;
             string errMsg = "";
             StringBuilder sendBuffer = new StringBuilder();
             _bInSession = true;
             _sessionOwner = Thread.CurrentThread;
-            Queue objToSend = new Queue();
+            Queue receivedObjects = new Queue();
             while (this._bRun)
             {
                 // Number of send-interval ticks that make up one idle wait. With the defaults,
                 // 1000 / 100 gives 10 ticks, so the loop polls the server about once a second even
                 // when nothing is queued. Both intervals are only replaced by nonzero server
                 // values.
-                int num5 = this._nEmptyInterval / this._nSendInterval;
-                int num6 = 0;
+                int waitTicks = this._nEmptyInterval / this._nSendInterval;
+                int ticks = 0;
                 // Waits while there is nothing to send or while sending is suspended. It wakes
                 // early only when outgoing items are queued and sending is not suspended. While
                 // suspended, it still wakes every idle period so the send below can be skipped and
@@ -496,104 +496,104 @@ namespace NordeDor.ElviLio.Client
                 while (this._bRun && (!this._bData || this._bSuspend))
                 {
                     Thread.Sleep(this._nSendInterval);
-                    num6++;
-                    if ((num6 >= num5) || ((this._qSyncOutQue.Count > 0) && !this._bSuspend))
+                    ticks++;
+                    if ((ticks >= waitTicks) || ((this._qSyncOutQue.Count > 0) && !this._bSuspend))
                     {
                         break;
                     }
                 }
-                // Clears the flag before sending. Transmit, a failed batch, or a changed status
-                // code can set it again so the next pass skips the idle wait.
+                // Clears the flag before sending. Transmit, a failed batch, or a changed message
+                // ID can set it again so the next pass skips the idle wait.
                 this._bData = false;
                 if (!this._bSuspend && this._bRun)
                 {
                     // A batch that failed on an earlier pass is still held in sendBuffer with its
-                    // count in num3. It is sent again as it is, before anything new is taken from
-                    // the queue.
-                    if ((sendBuffer.Length > 0) && (num3 > 0))
+                    // count in batchCount. It is sent again as it is, before anything new is taken
+                    // from the queue.
+                    if ((sendBuffer.Length > 0) && (batchCount > 0))
                     {
                         this._bData = true;
                     }
                     else
                     {
-                        num3 = this._qSyncOutQue.Count;
-                        if (num3 > 0)
+                        batchCount = this._qSyncOutQue.Count;
+                        if (batchCount > 0)
                         {
                             this._bData = true;
-                            int num7 = 0;
-                            for (int i = 0; i < num3; i++)
+                            int appended = 0;
+                            for (int i = 0; i < batchCount; i++)
                             {
-                                string str2;
-                                int num9 = 0;
-                                int num10 = 0;
-                                string str = null;
-                                bool flag = false;
+                                string objXml;
+                                int toUserType = 0;
+                                int toGroup = 0;
+                                string toNode = null;
+                                bool isVolatile = false;
                                 // Each queued item is wrapped in an OBJ element. Routing
                                 // attributes are added only when they are set: target user type,
                                 // target node, volatile, and group.
-                                str2 = this.GetXmlImage((SessionDataInfo) this._qSyncOutQue.Dequeue(), ref str, ref flag, ref num9, ref num10);
+                                objXml = this.GetXmlImage((SessionDataInfo) this._qSyncOutQue.Dequeue(), ref toNode, ref isVolatile, ref toUserType, ref toGroup);
                                 sendBuffer.Append("<OBJ");
-                                if (num9 != 0)
+                                if (toUserType != 0)
                                 {
-                                    sendBuffer.Append(" TOT=\"" + num9 + "\"");
+                                    sendBuffer.Append(" TOT=\"" + toUserType + "\"");
                                 }
-                                if (str != null)
+                                if (toNode != null)
                                 {
-                                    sendBuffer.Append(" TOID=\"" + str + "\"");
+                                    sendBuffer.Append(" TOID=\"" + toNode + "\"");
                                 }
-                                if (flag)
+                                if (isVolatile)
                                 {
-                                    sendBuffer.Append(" VOL=\"" + flag.ToString() + "\"");
+                                    sendBuffer.Append(" VOL=\"" + isVolatile.ToString() + "\"");
                                 }
-                                if (num10 != 0)
+                                if (toGroup != 0)
                                 {
-                                    sendBuffer.Append(" TOG=\"" + num10 + "\"");
+                                    sendBuffer.Append(" TOG=\"" + toGroup + "\"");
                                 }
                                 sendBuffer.Append(">");
-                                sendBuffer.Append(str2);
+                                sendBuffer.Append(objXml);
                                 sendBuffer.Append("</OBJ>");
-                                num7++;
+                                appended++;
                                 // Caps one batch at 0x19000 (102400) characters. Items left in the
-                                // queue go in a later pass. num3 is cut to the number actually
-                                // appended so the server is told the real count.
+                                // queue go in a later pass. batchCount is cut to the number
+                                // actually appended so the server is told the real count.
                                 if (sendBuffer.Length > 0x19000)
                                 {
-                                    num3 = num7;
+                                    batchCount = appended;
                                     break;
                                 }
                             }
                         }
                     }
-                    // Remembers the status code from before this send. If a failed try overwrote
+                    // Remembers the message ID from before this send. If a failed try overwrote
                     // it, it is restored, and a change after the send is detected below.
-                    int errNumberLast = dcSessionStatusCode;
-                    int num12 = dcSessionStatusCode;
-                    int num13 = 0;
+                    int savedMessageID = messageID;
+                    int messageIDBefore = messageID;
+                    int tryCount = 0;
                     // At most 3 tries per batch, and only while the failure counts as a
                     // communication error. Any other error ends the retries at once.
                     int maxTries = 3;
                     DateTime now = DateTime.Now;
                     do
                     {
-                        string str4;
+                        string retryMessage;
                         TimeSpan span;
                         // Each retry is logged with its number and the seconds spent on the
                         // previous try.
-                        if (num13 > 0)
+                        if (tryCount > 0)
                         {
-                            str4 = "SESSION ERROR DETECTED; READY FOR RETRY #";
-                            str4 = str4 + num13.ToString();
-                            str4 = str4 + "; TIME ELAPSED: ";
+                            retryMessage = "SESSION ERROR DETECTED; READY FOR RETRY #";
+                            retryMessage = retryMessage + tryCount.ToString();
+                            retryMessage = retryMessage + "; TIME ELAPSED: ";
                             span = DateTime.Now - now;
-                            str4 = str4 + span.TotalSeconds.ToString();
-                            str4 = str4 + " SECONDS";
-                            Log.WriteError(retCode, str4);
+                            retryMessage = retryMessage + span.TotalSeconds.ToString();
+                            retryMessage = retryMessage + " SECONDS";
+                            Log.WriteError(retCode, retryMessage);
                         }
                         bool bStatus = true;
                         now = DateTime.Now;
                         // One call both sends the batch and collects incoming objects into
-                        // objToSend. bStatus comes back false when the session has ended.
-                        retCode = this.mes.SessionDataSend(this._gNodeID, this._gDClassID, ref dcSessionStatusCode, ref bStatus, num3, sendBuffer, ref objToSend, ref errMsg, this.Group);
+                        // receivedObjects. bStatus comes back false when the session has ended.
+                        retCode = this.mes.SessionDataSend(this._gNodeID, this._gDClassID, ref messageID, ref bStatus, batchCount, sendBuffer, ref receivedObjects, ref errMsg, this.Group);
                         // The session has ended. Audio is stopped, both loops are told to exit,
                         // and listeners get a SessionDataInfo built from the false status so they
                         // can close the session.
@@ -620,30 +620,29 @@ namespace NordeDor.ElviLio.Client
                         if (retCode == 0)
                         {
                             sendBuffer = new StringBuilder();
-                            num3 = 0;
+                            batchCount = 0;
                         }
                         else if (this._bRun)
                         {
-                            dcSessionStatusCode = errNumberLast;
+                            messageID = savedMessageID;
                             // Waits 10000 ms before the next try, as 10000 / _nSendInterval ticks.
                             // That is 100 ticks of 100 ms with the defaults. The wait checks _bRun
                             // on each tick so Stop or Detach can cut it short.
-                            int num14 = 0x2710;
-                            num5 = num14 / this._nSendInterval;
-                            num6 = 0;
+                            waitTicks = 0x2710 / this._nSendInterval;
+                            ticks = 0;
                             while (this._bRun)
                             {
-                                if (num6 >= num5)
+                                if (ticks >= waitTicks)
                                 {
                                     break;
                                 }
                                 Thread.Sleep(this._nSendInterval);
-                                num6++;
+                                ticks++;
                             }
                         }
-                        num13++;
+                        tryCount++;
                     }
-                    while (Errors.IsCommunicationError(retCode) && ((num13 < maxTries) && this._bRun));
+                    while (Errors.IsCommunicationError(retCode) && ((tryCount < maxTries) && this._bRun));
                     // Retries are used up or the error is not a communication error. Sending is
                     // suspended until ReTry or Quit, and the error handler is told. Incoming data
                     // is still handled while suspended.
@@ -655,21 +654,21 @@ namespace NordeDor.ElviLio.Client
                             this._sessionErrorHandler(retCode, errMsg);
                         }
                     }
-                    // A changed status code means the server has more to report. The next pass
+                    // A changed message ID means the server has more to report. The next pass
                     // skips the idle wait.
-                    if (num12 != dcSessionStatusCode)
+                    if (messageIDBefore != messageID)
                     {
                         this._bData = true;
                     }
                 }
                 // Incoming objects are handed on only after the session document exists. Until
-                // then they stay in objToSend and are delivered on a later pass.
+                // then they stay in receivedObjects and are delivered on a later pass.
                 if (this._bRun && this.bSesDocCreated)
                 {
-                    int count = objToSend.Count;
+                    int count = receivedObjects.Count;
                     for (int j = 0; j < count; j++)
                     {
-                        string strXML = (string) objToSend.Dequeue();
+                        string strXML = (string) receivedObjects.Dequeue();
                         if (this._sessionDataHandler != null)
                         {
                             // GetObjectTree returns null when parsing fails, so handlers can
@@ -694,16 +693,16 @@ namespace NordeDor.ElviLio.Client
         /// </summary>
         public int ReTry()
         {
-            int num = 0;
+            int retCode = 0;
             try
             {
                 this._bSuspend = false;
-                return num;
+                return retCode;
             }
             catch (Exception exception)
             {
                 string message = exception.Message;
-                return num;
+                return retCode;
             }
         }
 
@@ -713,18 +712,18 @@ namespace NordeDor.ElviLio.Client
         /// </summary>
         public int Quit()
         {
-            int num = 0;
+            int retCode = 0;
             try
             {
                 this._bSuspend = false;
                 this._bRun = false;
                 Thread.Sleep(200);
-                return num;
+                return retCode;
             }
             catch (Exception exception)
             {
                 string message = exception.Message;
-                return num;
+                return retCode;
             }
         }
 
@@ -780,8 +779,7 @@ namespace NordeDor.ElviLio.Client
                 {
                     if (this.oSessionMedia != null)
                     {
-                        bool isRunning = this.oSessionMedia.IsRunning;
-                        return isRunning;
+                        return this.oSessionMedia.IsRunning;
                     }
                 }
                 catch
@@ -796,8 +794,7 @@ namespace NordeDor.ElviLio.Client
         {
             get
             {
-                int count = this._qSyncOutQue.Count;
-                return count;
+                return this._qSyncOutQue.Count;
             }
         }
 
@@ -952,11 +949,11 @@ namespace NordeDor.ElviLio.Client
                 {
                     throw new Exception("SESSION NOT RUNNING - ASYNC MESSAGES NOT ENABLED");
                 }
-                AsyncCallObj obj2 = new AsyncCallObj();
-                obj2.Tran = 14;
-                obj2.Node = gNodeID;
-                obj2.obj_1 = o;
-                this.AsyncQueue.Enqueue(obj2);
+                AsyncCallObj asyncCall = new AsyncCallObj();
+                asyncCall.Tran = 14;
+                asyncCall.Node = gNodeID;
+                asyncCall.obj_1 = o;
+                this.AsyncQueue.Enqueue(asyncCall);
             }
             catch (Exception exception)
             {
@@ -977,11 +974,11 @@ namespace NordeDor.ElviLio.Client
                 {
                     throw new Exception("SESSION NOT RUNNING - ASYNC MESSAGES NOT ENABLED");
                 }
-                AsyncCallObj obj2 = new AsyncCallObj();
-                obj2.Tran = 0x35;
-                obj2.Node = gNodeID;
-                obj2.Guid_1 = imgID;
-                this.AsyncQueue.Enqueue(obj2);
+                AsyncCallObj asyncCall = new AsyncCallObj();
+                asyncCall.Tran = 0x35;
+                asyncCall.Node = gNodeID;
+                asyncCall.Guid_1 = imgID;
+                this.AsyncQueue.Enqueue(asyncCall);
             }
             catch (Exception exception)
             {
@@ -999,14 +996,14 @@ namespace NordeDor.ElviLio.Client
                 {
                     throw new Exception("SESSION NOT RUNNING - ASYNC MESSAGES NOT ENABLED");
                 }
-                AsyncCallObj obj2 = new AsyncCallObj();
-                obj2.Tran = 0x2d;
-                obj2.Node = gNodeID;
-                obj2.Guid_1 = gClassID;
+                AsyncCallObj asyncCall = new AsyncCallObj();
+                asyncCall.Tran = 0x2d;
+                asyncCall.Node = gNodeID;
+                asyncCall.Guid_1 = gClassID;
                 // 0x10 is passed to GetSessionUsers as it stands.
-                obj2.Int_1 = 0x10;
-                obj2.obj_1 = al;
-                this.AsyncQueue.Enqueue(obj2);
+                asyncCall.Int_1 = 0x10;
+                asyncCall.obj_1 = al;
+                this.AsyncQueue.Enqueue(asyncCall);
             }
             catch (Exception exception)
             {
@@ -1029,8 +1026,8 @@ namespace NordeDor.ElviLio.Client
                 int retCode = 0;
                 retCode = this.mes.GetSessionUsers(aob.Node, aob.Guid_1, ref statusDataDataSet, aob.Int_1);
                 List<uStatus> list = (List<uStatus>) aob.obj_1;
-                List<StatusUpdate> queue = new List<StatusUpdate>();
-                bool flag = false;
+                List<StatusUpdate> updates = new List<StatusUpdate>();
+                bool found = false;
                 if (retCode == 0)
                 {
                     if (statusDataDataSet.Tables.Count > 0 && statusDataDataSet.Tables[0].Rows.Count > 0)
@@ -1046,34 +1043,34 @@ namespace NordeDor.ElviLio.Client
                             });
                             if (prt.userID == null)
                             {
-                                StatusUpdate yu = new StatusUpdate(dr["duserid"].ToString(), new Guid(dr["nodeid"].ToString()), false, dr["lastname"].ToString(), dr["firstname"].ToString(), false);
-                                queue.Add(yu);
+                                StatusUpdate added = new StatusUpdate(dr["duserid"].ToString(), new Guid(dr["nodeid"].ToString()), false, dr["lastname"].ToString(), dr["firstname"].ToString(), false);
+                                updates.Add(added);
                             }
                         }
                         foreach (uStatus prt in list)
                         {
-                            flag = false;
-                            foreach (DataRow dr2 in statusDataDataSet.Tables[0].Rows)
+                            found = false;
+                            foreach (DataRow serverRow in statusDataDataSet.Tables[0].Rows)
                             {
-                                if (dr2["duserid"].Equals(prt.userID))
+                                if (serverRow["duserid"].Equals(prt.userID))
                                 {
-                                    flag = true;
+                                    found = true;
                                     break;
                                 }
                             }
-                            if (!flag)
+                            if (!found)
                             {
-                                StatusUpdate su = new StatusUpdate(prt.userID, new Guid(prt.nodeID), true, prt.lname, prt.fname, false);
-                                queue.Add(su);
+                                StatusUpdate removed = new StatusUpdate(prt.userID, new Guid(prt.nodeID), true, prt.lname, prt.fname, false);
+                                updates.Add(removed);
                             }
                         }
                     }
                     else
                     {
-                        foreach (uStatus prt2 in list)
+                        foreach (uStatus participant in list)
                         {
-                            StatusUpdate y = new StatusUpdate(prt2.userID, new Guid(prt2.nodeID), true, prt2.lname, prt2.fname, false);
-                            queue.Add(y);
+                            StatusUpdate removed = new StatusUpdate(participant.userID, new Guid(participant.nodeID), true, participant.lname, participant.fname, false);
+                            updates.Add(removed);
                         }
                     }
                 }
@@ -1083,9 +1080,9 @@ namespace NordeDor.ElviLio.Client
                     // event.
                     throw new Exception(Errors.getMessage(retCode));
                 }
-                if (queue.Count > 0)
+                if (updates.Count > 0)
                 {
-                    aob.obj_1 = queue;
+                    aob.obj_1 = updates;
                     this._asyncReturnHandler(aob);
                 }
             }
@@ -1134,22 +1131,22 @@ namespace NordeDor.ElviLio.Client
         /// </summary>
         private string GetXmlImage(SessionDataInfo sData, ref string toNode, ref bool isVolatile, ref int toUserType, ref int toGroup)
         {
-            string str = null;
+            string xml = null;
             try
             {
                 toNode = sData.GetToNodeInfo();
                 isVolatile = sData.bVolatile;
                 toUserType = sData.nToUserType;
                 toGroup = Convert.ToInt32(sData.Group);
-                NordeDorSerializeArgs argsw = new NordeDorSerializeArgs(str, NordeDorArgType.SerializeString);
+                NordeDorSerializeArgs argsw = new NordeDorSerializeArgs(xml, NordeDorArgType.SerializeString);
                 sData.Serialize(argsw);
-                str = argsw.Data;
+                xml = argsw.Data;
             }
             catch (Exception exception)
             {
                 Log.WriteException(exception);
             }
-            return str;
+            return xml;
         }
 
         /// <summary>
@@ -1158,7 +1155,6 @@ namespace NordeDor.ElviLio.Client
         /// </summary>
         private SessionDataInfo GetObjectTree(string strXML)
         {
-            string str4;
             SessionDataInfo info = null;
             try
             {
@@ -1168,8 +1164,7 @@ namespace NordeDor.ElviLio.Client
                 reader.Read();
                 while (reader.MoveToNextAttribute())
                 {
-                    str4 = reader.Name;
-                    if (str4 == "MID")
+                    if (reader.Name == "MID")
                     {
                         dclassMID = Convert.ToInt32(reader.Value);
                     }
@@ -1195,7 +1190,7 @@ namespace NordeDor.ElviLio.Client
         /// </summary>
         private int InitializeMediaInterface()
         {
-            int num = 0;
+            int retCode = 0;
             switch (ServerConnection.User.nMediaType)
             {
                 case 0:
@@ -1205,7 +1200,7 @@ namespace NordeDor.ElviLio.Client
                     break;
 
                 case 2:
-                    num = this.InitializeFlashMedia();
+                    retCode = this.InitializeFlashMedia();
                     break;
 
                 default:
@@ -1215,7 +1210,7 @@ namespace NordeDor.ElviLio.Client
             {
                 this.oSessionMedia.Advise(new IMediaEvent(this.HandleMediaStatusChange));
             }
-            return num;
+            return retCode;
         }
 
         private int InitializeFlashMedia()
@@ -1238,63 +1233,63 @@ namespace NordeDor.ElviLio.Client
         /// </summary>
         private int StopMedia()
         {
-            int num = 0;
+            int retCode = 0;
             try
             {
                 if ((this.oSessionMedia != null) && this.oSessionMedia.IsRunning)
                 {
                     if (this.oSessionMedia.IsHost)
                     {
-                        num = this.oSessionMedia.StopSender();
+                        retCode = this.oSessionMedia.StopSender();
                     }
                     else
                     {
-                        num = this.oSessionMedia.StopListener();
+                        retCode = this.oSessionMedia.StopListener();
                     }
                 }
             }
             catch (Exception exception)
             {
                 Log.WriteException(exception);
-                num = 900020008;
+                retCode = 900020008;
             }
-            return num;
+            return retCode;
         }
 
         private int StartMediaSender(ref string sAppName)
         {
-            int num = this.InitializeMediaInterface();
-            if (num != 0)
+            int retCode = this.InitializeMediaInterface();
+            if (retCode != 0)
             {
-                return num;
+                return retCode;
             }
-            num = this.oSessionMedia.GetInstConfig();
-            if (num != 0)
+            retCode = this.oSessionMedia.GetInstConfig();
+            if (retCode != 0)
             {
-                return num;
+                return retCode;
             }
-            num = this.oSessionMedia.StartSender(this._gDClassID, ref sAppName);
+            retCode = this.oSessionMedia.StartSender(this._gDClassID, ref sAppName);
             this.lastMediaAction = SessionAction.Start;
             this.oSessionMedia.BringToFront();
-            return num;
+            return retCode;
         }
 
         private int StartMediaReceiver(ref string sAppName)
         {
-            int num = this.InitializeMediaInterface();
-            if (num != 0)
+            int retCode = this.InitializeMediaInterface();
+            if (retCode != 0)
             {
-                return num;
+                return retCode;
             }
-            num = this.oSessionMedia.GetInstConfig();
-            if (num != 0)
+            retCode = this.oSessionMedia.GetInstConfig();
+            if (retCode != 0)
             {
-                return num;
+                return retCode;
             }
-            num = this.oSessionMedia.StartListener(this._gDClassID, ref sAppName);
+            retCode = this.oSessionMedia.StartListener(this._gDClassID, ref sAppName);
             this.lastMediaAction = SessionAction.Join;
             this.oSessionMedia.BringToFront();
-            return num;
+            return retCode;
         }
 
         /// <summary>
@@ -1339,18 +1334,18 @@ namespace NordeDor.ElviLio.Client
         public int LateStartMedia(ref string sAppName)
         {
             sAppName = "NordeDor Audio Broadcaster";
-            int num = 0;
-            num = this.mes.MediaLateStart(this._gNodeID, this._gDClassID);
-            if (num != 0)
+            int retCode = 0;
+            retCode = this.mes.MediaLateStart(this._gNodeID, this._gDClassID);
+            if (retCode != 0)
             {
-                return num;
+                return retCode;
             }
             this._bUseMedia = true;
-            num = this.StartMediaSender(ref sAppName);
+            retCode = this.StartMediaSender(ref sAppName);
             this.bReLaunch = true;
             SessionDataInfo sData = new SessionDataInfo(ServerConnection.User.strUserID, new MediaLateStart());
             this.Transmit(sData);
-            return num;
+            return retCode;
         }
 
         /// <summary>

@@ -146,7 +146,7 @@ namespace NordeDor.ElviLio.Controls
 					TimeSpan tSpan = DateTime.Now.Subtract(start);
 					if (retVal == 0)
 					{						
-						string data1 = string.Empty;
+						string averageMs = string.Empty;
 						// The last four per-nugget times are kept in a ring indexed by i%4 to give
 						// a moving average of the round-trip time.
 						nRate[i%4] = (int)tSpan.TotalMilliseconds;
@@ -159,25 +159,25 @@ namespace NordeDor.ElviLio.Controls
 								// samples. For example, times of 200 and 300 ms at i=1 give 500/2
 								// = 250.
 								int n = (nRate[0] + nRate[1] + nRate[2] + nRate[3]) / (i+1) ;
-								data1 = n.ToString();
+								averageMs = n.ToString();
 							}
 							else
 							{
 								int n = (nRate[0] + nRate[1] + nRate[2] + nRate[3]) / 4;
-								data1 = n.ToString();
+								averageMs = n.ToString();
 							}
 						}
 						catch (Exception exc)
 						{
 							Log.WriteException(exc);
-							data1 = "100";
+							averageMs = "100";
 						}
 							
 						strmWriter.Write(nugData, 0,nugData.Length);
 						aed = new AudioEventData();
 						aed.EventType = AudioEventCode.NuggetDownloaded;
 						// The progress payload is "total:requested:averageMs".
-						aed.data = dataLength.ToString()+":"+numNuggetsRequested.ToString()+":"+data1;
+						aed.data = dataLength.ToString()+":"+numNuggetsRequested.ToString()+":"+averageMs;
 						RaiseAudioEvent(aed);
 					}
 					else

@@ -1080,38 +1080,38 @@ namespace NordeDor.ElviLio.Controls
                     switch (r.dwDisplayType)
                     {
                         case RESOURCE_DISPLAYTYPE.RESOURCEDISPLAYTYPE_NETWORK:
-                            ListViewItem iLst1 = new ListViewItem(r.lpProvider, 17);
-                            iLst1.SubItems.Add(r.lpComment);
-                            iLst1.Tag = r;
-                            lvExplorer.Items.Add(iLst1);
+                            ListViewItem networkItem = new ListViewItem(r.lpProvider, 17);
+                            networkItem.SubItems.Add(r.lpComment);
+                            networkItem.Tag = r;
+                            lvExplorer.Items.Add(networkItem);
                             break;
                         case RESOURCE_DISPLAYTYPE.RESOURCEDISPLAYTYPE_SERVER:
                             // Server names arrive as "\\srv" and lose their first two characters,
                             // leaving "srv". Share names arrive as "\\srv\docs", whose fourth
                             // split part is "docs". The image indices here point into the drive
                             // image lists, which hold images 0 to 18.
-                            ListViewItem iLst2 = new ListViewItem(r.lpRemoteName.Substring(2, r.lpRemoteName.Length - 2), 15);
-                            iLst2.SubItems.Add(r.lpComment);
-                            iLst2.Tag = r;
-                            lvExplorer.Items.Add(iLst2);
+                            ListViewItem serverItem = new ListViewItem(r.lpRemoteName.Substring(2, r.lpRemoteName.Length - 2), 15);
+                            serverItem.SubItems.Add(r.lpComment);
+                            serverItem.Tag = r;
+                            lvExplorer.Items.Add(serverItem);
                             break;
                         case RESOURCE_DISPLAYTYPE.RESOURCEDISPLAYTYPE_DOMAIN:
-                            ListViewItem iLst3 = new ListViewItem(r.lpRemoteName, 16);
-                            iLst3.SubItems.Add(r.lpComment);
-                            iLst3.Tag = r;
-                            lvExplorer.Items.Add(iLst3);
+                            ListViewItem domainItem = new ListViewItem(r.lpRemoteName, 16);
+                            domainItem.SubItems.Add(r.lpComment);
+                            domainItem.Tag = r;
+                            lvExplorer.Items.Add(domainItem);
                             break;
                         case RESOURCE_DISPLAYTYPE.RESOURCEDISPLAYTYPE_SHARE:
-                            ListViewItem iLst4 = new ListViewItem(r.lpRemoteName.Split(new char[] { '\\' })[3], 18);
-                            iLst4.SubItems.Add(r.lpComment);
-                            iLst4.Tag = r;
-                            lvExplorer.Items.Add(iLst4);
+                            ListViewItem shareItem = new ListViewItem(r.lpRemoteName.Split(new char[] { '\\' })[3], 18);
+                            shareItem.SubItems.Add(r.lpComment);
+                            shareItem.Tag = r;
+                            lvExplorer.Items.Add(shareItem);
                             break;
                         default:
-                            ListViewItem iLst5 = new ListViewItem(r.lpProvider, 1);
-                            iLst5.SubItems.Add(r.lpComment);
-                            iLst5.Tag = r;
-                            lvExplorer.Items.Add(iLst5);
+                            ListViewItem otherItem = new ListViewItem(r.lpProvider, 1);
+                            otherItem.SubItems.Add(r.lpComment);
+                            otherItem.Tag = r;
+                            lvExplorer.Items.Add(otherItem);
                             break;
                     }
                 }

@@ -233,7 +233,7 @@ namespace NordeDor.ElviLio.Controls
 		/// <returns>Returns description or extension + " File" if no descrptions exist</returns>
 		public static string GetFileType(string strExtension)
 		{
-			RegistryKey rk1;
+			RegistryKey classesRoot;
 			RegistryKey rkSub = null;
 			string strFileType = "";
 			//
@@ -251,11 +251,11 @@ namespace NordeDor.ElviLio.Controls
 				//
 				// Open Classes root key
 				//
-				rk1 = Registry.ClassesRoot;
+				classesRoot = Registry.ClassesRoot;
 				//
 				// Open extension established subkey
 				//
-				rkSub = rk1.OpenSubKey(strExtension);
+				rkSub = classesRoot.OpenSubKey(strExtension);
 				//
 				// Get the type of extension
 				//
@@ -264,7 +264,7 @@ namespace NordeDor.ElviLio.Controls
 				//
 				// Open the extension type subkey under classes root
 				//
-				rkSub = rk1.OpenSubKey(strExtKey);
+				rkSub = classesRoot.OpenSubKey(strExtKey);
 				//
 				// Retrieve default value of this key, which contains the
 				// description of the file type.
@@ -277,7 +277,7 @@ namespace NordeDor.ElviLio.Controls
 				//
 				// Close classes root key
 				//
-				rk1.Close();
+				classesRoot.Close();
 				return strFileType;
 			}
 			catch

@@ -345,7 +345,7 @@ namespace NordeDor.ElviLio.Controls
                         }
                     }
                 }
-                catch(Exception e2){Log.WriteException(e2);}
+                catch(Exception exc){Log.WriteException(exc);}
             }
             return false;
         }

@@ -1522,7 +1522,7 @@ namespace NordeDor.ElviLio.Controls
                 if (allUsers.Count > 0)
                 {
                     Bitmap bm = new Bitmap(picPie.Width, picPie.Height);
-                    System.Drawing.Graphics g = System.Drawing.Graphics.FromImage((Image)bm);
+                    System.Drawing.Graphics g = System.Drawing.Graphics.FromImage(bm);
                     g.InterpolationMode = InterpolationMode.HighQualityBicubic;
                     g.SmoothingMode = SmoothingMode.AntiAlias;
                     float[] percentages = GetPercentages();

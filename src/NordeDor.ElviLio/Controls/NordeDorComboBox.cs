@@ -24,7 +24,7 @@ namespace NordeDor.ElviLio.Controls
                 // case-sensitive match wins. With no match, the selection stays unchanged.
                 if (((NordeDorComboItem)oItem).FullPath == strPath)
                 {
-                    this.SelectedItem = (object)oItem;
+                    this.SelectedItem = oItem;
                     break;
                 }
             }

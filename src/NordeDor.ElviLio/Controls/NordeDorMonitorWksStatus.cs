@@ -739,11 +739,11 @@ namespace NordeDor.ElviLio.Controls
                 bUseName = value;
                 if (value)
                 {
-                    dlvWks.Columns[1].Text = Properties.Resources.Name;
+                    dlvWks.Columns[nPrimaryCol].Text = Properties.Resources.Name;
                 }
                 else
                 {
-                    dlvWks.Columns[1].Text = Properties.Resources.UserID;
+                    dlvWks.Columns[nPrimaryCol].Text = Properties.Resources.UserID;
                 }
                 NeedRefresh = true;
                 lbStatusLog.Refresh();
@@ -2571,12 +2571,12 @@ namespace NordeDor.ElviLio.Controls
 
             private void ScrollMe(int x, int y)
             {
-                SendMessage(this.Handle, (UInt32)LVM_SCROLL, x, y);
+                SendMessage(this.Handle, LVM_SCROLL, x, y);
             }
 
             public void AddControlToSubItem(Control control, NordeDorControlListViewSubItem subitem)
             {
-                this.Controls.Add((Control)control);
+                this.Controls.Add(control);
                 subitem.MyControl = control;
                 EmbeddedControl ec;
                 ec.MyControl = control;
@@ -2799,14 +2799,14 @@ namespace NordeDor.ElviLio.Controls
                         SolidBrush textBrush = new SolidBrush(colValue);
                         if (width > this.Columns[this._primarycol].Width)
                         {
-                            double key = (double)this.Columns[this._primarycol].Width / (double)width;
-                            int num = (int)((double)e.SubItem.Text.Length * key);
-                            int num2 = 3;
-                            if (num < 3)
+                            double ratio = (double)this.Columns[this._primarycol].Width / (double)width;
+                            int fitLength = (int)((double)e.SubItem.Text.Length * ratio);
+                            int cutLength = 3;
+                            if (fitLength < 3)
                             {
-                                num2 = num;
+                                cutLength = fitLength;
                             }
-                            e.Graphics.DrawString(e.SubItem.Text.Substring(0, num - num2) + "...", fontValue, textBrush, (float)x, (float)y);
+                            e.Graphics.DrawString(e.SubItem.Text.Substring(0, fitLength - cutLength) + "...", fontValue, textBrush, (float)x, (float)y);
                         }
                         else
                         {

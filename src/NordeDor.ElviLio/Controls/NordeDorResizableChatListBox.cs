@@ -84,14 +84,14 @@ namespace NordeDor.ElviLio.Controls
         /// </summary>
         public void InitializeModeratorCopyAll()
         {
-            if (base.Parent != null && ((NordeDorChatWindow2)(object)base.Parent).IsMonitorChat && ((NordeDorChatWindow2)(object)base.Parent).Moderator)
+            if (base.Parent != null && ((NordeDorChatWindow2)base.Parent).IsMonitorChat && ((NordeDorChatWindow2)base.Parent).Moderator)
             {
-                MenuItem item = new MenuItem(Resources.CopyAll);
-                item.Click += new EventHandler(mnuCopyAll_Click);
-                this.CopyMenu.MenuItems.Add(item);
-                MenuItem item2 = new MenuItem(Resources.SaveAllToFile);
-                item2.Click += new EventHandler(this.mnuSaveToText_Click);
-                this.CopyMenu.MenuItems.Add(item2);
+                MenuItem copyAllItem = new MenuItem(Resources.CopyAll);
+                copyAllItem.Click += new EventHandler(mnuCopyAll_Click);
+                this.CopyMenu.MenuItems.Add(copyAllItem);
+                MenuItem saveAllItem = new MenuItem(Resources.SaveAllToFile);
+                saveAllItem.Click += new EventHandler(this.mnuSaveToText_Click);
+                this.CopyMenu.MenuItems.Add(saveAllItem);
             }
         }
 
@@ -159,10 +159,10 @@ namespace NordeDor.ElviLio.Controls
                     this.CopyMenu.Show(this, new System.Drawing.Point(e.X, e.Y));
                 }
             }
-            catch (Exception ex_C6)
+            catch (Exception ex)
             {
-                Common.Log.WriteException(ex_C6);
-                MessageBox.Show(this, ex_C6.Message, Resources.Error);
+                Common.Log.WriteException(ex);
+                MessageBox.Show(this, ex.Message, Resources.Error);
             }
         }
 
@@ -191,11 +191,11 @@ namespace NordeDor.ElviLio.Controls
         /// </summary>
         private int GetItemHit(int x, int y)
         {
-            int num = base.AutoScrollPosition.Y;
+            int itemBottom = base.AutoScrollPosition.Y;
             for (int i = 0; i < this._myMessageList.Count; i++)
             {
-                num += this._myMessageList[i].MessageHeight;
-                if (y < num)
+                itemBottom += this._myMessageList[i].MessageHeight;
+                if (y < itemBottom)
                 {
                     return i;
                 }
@@ -217,11 +217,11 @@ namespace NordeDor.ElviLio.Controls
                 base.OnPaint(e);
                 // The parent is cast to NordeDorChatWindow2 here and in drawing, measuring and
                 // copying; hosting the control in any other parent makes the cast throw.
-                if (((NordeDorChatWindow2)(object)base.Parent).IsActive)
+                if (((NordeDorChatWindow2)base.Parent).IsActive)
                 {
                     Rectangle bounds = default(Rectangle);
-                    int num = this.AutoScrollPosition.Y;
-                    int num2 = 0;
+                    int itemTop = this.AutoScrollPosition.Y;
+                    int totalHeight = 0;
                     using (Brush brush = new SolidBrush(this.BackColor))
                     {
                         e.Graphics.FillRectangle(brush, base.ClientRectangle);
@@ -230,42 +230,39 @@ namespace NordeDor.ElviLio.Controls
                     {
                         if (!this._myMessageList[i].HeightIsValid)
                         {
-                            MeasureItemEventArgs e2 = new MeasureItemEventArgs(e.Graphics, i);
-                            this.OnMeasureItem(e2);
+                            this.OnMeasureItem(new MeasureItemEventArgs(e.Graphics, i));
                         }
                         int messageHeight = this._myMessageList[i].MessageHeight;
                         // Only messages that overlap the client area are drawn; the rest still add
                         // to the running offset and the total height.
-                        if (num + messageHeight >= 0 && num < base.ClientRectangle.Height)
+                        if (itemTop + messageHeight >= 0 && itemTop < base.ClientRectangle.Height)
                         {
-                            bounds.Location = new System.Drawing.Point(this.AutoScrollPosition.X, num);
+                            bounds.Location = new System.Drawing.Point(this.AutoScrollPosition.X, itemTop);
                             bounds.Size = new System.Drawing.Size(base.ClientRectangle.Right, messageHeight);
                             DrawItemState state = (this._selectedIndex == i) ? DrawItemState.Selected : DrawItemState.Default;
-                            DrawItemEventArgs e3 = new DrawItemEventArgs(e.Graphics, this.Font, bounds, i, state, this.ForeColor, this.BackColor);
-                            this.OnDrawItem(e3);
+                            this.OnDrawItem(new DrawItemEventArgs(e.Graphics, this.Font, bounds, i, state, this.ForeColor, this.BackColor));
                         }
-                        num += messageHeight;
-                        num2 += messageHeight;
+                        itemTop += messageHeight;
+                        totalHeight += messageHeight;
                     }
                     // The scroll height is the sum of all message heights. The width is kept under
                     // the control width so no horizontal scrolling appears.
-                    this.AutoScrollMinSize = new System.Drawing.Size(this.Width - 30, num2);
+                    this.AutoScrollMinSize = new System.Drawing.Size(this.Width - 30, totalHeight);
                     return;
                 }
                 // When the parent window is not active, the whole area is gray and one item shows
                 // the notice text instead of the messages.
-                Rectangle bounds2 = default(Rectangle);
-                int num3 = this.AutoScrollPosition.Y;
-                int num4 = 0;
-                using (Brush brush2 = new SolidBrush(Color.LightGray))
+                Rectangle noticeBounds = default(Rectangle);
+                int noticeTop = this.AutoScrollPosition.Y;
+                int noticeIndex = 0;
+                using (Brush grayBrush = new SolidBrush(Color.LightGray))
                 {
-                    e.Graphics.FillRectangle(brush2, base.ClientRectangle);
+                    e.Graphics.FillRectangle(grayBrush, base.ClientRectangle);
                 }
-                bounds2.Location = new System.Drawing.Point(this.AutoScrollPosition.X, num3);
-                bounds2.Size = new System.Drawing.Size(base.ClientRectangle.Right, base.ClientRectangle.Height);
-                DrawItemState state2 = (this._selectedIndex == num4) ? DrawItemState.Selected : DrawItemState.Default;
-                DrawItemEventArgs e4 = new DrawItemEventArgs(e.Graphics, this.Font, bounds2, num4, state2, this.ForeColor, this.BackColor);
-                this.OnDrawItem(e4);
+                noticeBounds.Location = new System.Drawing.Point(this.AutoScrollPosition.X, noticeTop);
+                noticeBounds.Size = new System.Drawing.Size(base.ClientRectangle.Right, base.ClientRectangle.Height);
+                DrawItemState noticeState = (this._selectedIndex == noticeIndex) ? DrawItemState.Selected : DrawItemState.Default;
+                this.OnDrawItem(new DrawItemEventArgs(e.Graphics, this.Font, noticeBounds, noticeIndex, noticeState, this.ForeColor, this.BackColor));
             }
             catch (Exception ex)
             {
@@ -310,10 +307,10 @@ namespace NordeDor.ElviLio.Controls
             {
                 try
                 {
-                    int num = this._myMessageList.IndexOf(value);
-                    if (num >= 0)
+                    int index = this._myMessageList.IndexOf(value);
+                    if (index >= 0)
                     {
-                        this._selectedIndex = num;
+                        this._selectedIndex = index;
                     }
                 }
                 catch (Exception ex)
@@ -357,7 +354,7 @@ namespace NordeDor.ElviLio.Controls
         {
             try
             {
-                if (((NordeDorChatWindow2)(object)base.Parent).IsActive)
+                if (((NordeDorChatWindow2)base.Parent).IsActive)
                 {
                     if (!this.needScrollToBottom)
                     {
@@ -381,233 +378,233 @@ namespace NordeDor.ElviLio.Controls
                     // Name colours: NoSend blue, own message salmon when selected and red
                     // otherwise, moderator white when selected and black otherwise, everyone else
                     // sky blue when selected and blue otherwise.
-                    Brush brush2;
+                    Brush nameBrush;
                     if (chat.SendCode == NordeDor.ElviLio.Commands.SCode.NoSend)
                     {
-                        brush2 = Brushes.Blue;
+                        nameBrush = Brushes.Blue;
                     }
-                    else if (chat.SenderName == ((NordeDorChatWindow2)(object)base.Parent).UserName && e.State == DrawItemState.Selected)
+                    else if (chat.SenderName == ((NordeDorChatWindow2)base.Parent).UserName && e.State == DrawItemState.Selected)
                     {
-                        brush2 = Brushes.Salmon;
+                        nameBrush = Brushes.Salmon;
                     }
-                    else if (chat.SenderName == ((NordeDorChatWindow2)(object)base.Parent).UserName)
+                    else if (chat.SenderName == ((NordeDorChatWindow2)base.Parent).UserName)
                     {
                         // In a monitor chat the same user name can come from another node; only
                         // messages whose SenderID matches this NodeID are red.
-                        if (((NordeDorChatWindow2)(object)base.Parent).IsMonitorChat)
+                        if (((NordeDorChatWindow2)base.Parent).IsMonitorChat)
                         {
-                            if (chat.SenderID == ((NordeDorChatWindow2)(object)base.Parent).NodeID.ToString())
+                            if (chat.SenderID == ((NordeDorChatWindow2)base.Parent).NodeID.ToString())
                             {
-                                brush2 = Brushes.Red;
+                                nameBrush = Brushes.Red;
                             }
                             else
                             {
-                                brush2 = Brushes.Blue;
+                                nameBrush = Brushes.Blue;
                             }
                         }
                         else
                         {
-                            brush2 = Brushes.Red;
+                            nameBrush = Brushes.Red;
                         }
                     }
                     else if (chat.Moderator && e.State == DrawItemState.Selected)
                     {
-                        brush2 = Brushes.White;
+                        nameBrush = Brushes.White;
                     }
                     else if (chat.Moderator)
                     {
-                        brush2 = Brushes.Black;
+                        nameBrush = Brushes.Black;
                     }
                     else if (e.State == DrawItemState.Selected)
                     {
-                        brush2 = Brushes.SkyBlue;
+                        nameBrush = Brushes.SkyBlue;
                     }
                     else
                     {
-                        brush2 = Brushes.Blue;
+                        nameBrush = Brushes.Blue;
                     }
-                    Brush brush3;
+                    Brush textBrush;
                     if (chat.SendCode == NordeDor.ElviLio.Commands.SCode.NoSend)
                     {
-                        brush3 = Brushes.Blue;
+                        textBrush = Brushes.Blue;
                     }
                     else if (e.State == DrawItemState.Selected)
                     {
-                        brush3 = Brushes.White;
+                        textBrush = Brushes.White;
                     }
                     else
                     {
-                        brush3 = Brushes.Black;
+                        textBrush = Brushes.Black;
                     }
-                    string text = string.Empty;
-                    if (((NordeDorChatWindow2)(object)base.Parent).useFullName)
+                    string senderText = string.Empty;
+                    if (((NordeDorChatWindow2)base.Parent).useFullName)
                     {
                         if (chat.SendCode == NordeDor.ElviLio.Commands.SCode.Target)
                         {
-                            text = string.Format(Resources.MessageSenderName, chat.SenderFullName, chat.ReceiverFullName);
+                            senderText = string.Format(Resources.MessageSenderName, chat.SenderFullName, chat.ReceiverFullName);
                         }
                         else
                         {
-                            text = string.Format(Resources.MessageSenderShort, chat.SenderFullName);
+                            senderText = string.Format(Resources.MessageSenderShort, chat.SenderFullName);
                         }
                     }
                     else if (chat.SendCode == NordeDor.ElviLio.Commands.SCode.Target)
                     {
-                        text = string.Format(Resources.MessageSenderName, chat.SenderName, chat.ReceiverName);
+                        senderText = string.Format(Resources.MessageSenderName, chat.SenderName, chat.ReceiverName);
                     }
                     else
                     {
-                        text = string.Format(Resources.MessageSenderShort, chat.SenderName);
+                        senderText = string.Format(Resources.MessageSenderShort, chat.SenderName);
                     }
-                    e.Graphics.DrawString(text, this.fontUserID, brush2, e.Bounds, typographic);
-                    int num = Convert.ToInt32(e.Graphics.MeasureString(text, this.fontUserID).Width);
+                    e.Graphics.DrawString(senderText, this.fontUserID, nameBrush, e.Bounds, typographic);
+                    int nameWidth = Convert.ToInt32(e.Graphics.MeasureString(senderText, this.fontUserID).Width);
                     // The text area starts right of the sender name, so quote and message begin on
                     // the same line as the name.
-                    System.Drawing.Size layoutArea = new System.Drawing.Size(this.Width - (num + 35), this.fontMessage.Height);
-                    int num2 = 0;
-                    int num3 = 0;
-                    int num4 = 0;
-                    int num5 = 0;
-                    int num6 = 0;
-                    int num7 = bounds.Top;
-                    StringBuilder stringBuilder;
-                    string text2;
+                    System.Drawing.Size layoutArea = new System.Drawing.Size(this.Width - (nameWidth + 35), this.fontMessage.Height);
+                    int linesFilled = 0;
+                    int charsFitted = 0;
+                    int lineStart = 0;
+                    int remainingLength = 0;
+                    int lineLength = 0;
+                    int lineTop = bounds.Top;
+                    StringBuilder remainingText;
+                    string lineText;
                     if (chat.Quote != "")
                     {
-                        stringBuilder = new StringBuilder(chat.Quote);
-                        while (stringBuilder.Length > 0)
+                        remainingText = new StringBuilder(chat.Quote);
+                        while (remainingText.Length > 0)
                         {
-                            num5 = stringBuilder.Length;
-                            num6 = num5;
-                            text2 = stringBuilder.ToString();
+                            remainingLength = remainingText.Length;
+                            lineLength = remainingLength;
+                            lineText = remainingText.ToString();
                             if (layoutArea.Width > 0)
                             {
                                 // MeasureString in a one-line layout gives the characters that fit
-                                // (num3). If some do not fit, the line ends after the last space
+                                // (charsFitted). If some do not fit, the line ends after the last space
                                 // among them. "hello world again" with 13 fitting characters
                                 // becomes "hello world " (12 chars), and "again" wraps to the next
                                 // line. With no space, the word is cut at the fitted count.
-                                e.Graphics.MeasureString(text2, this.fontQuote, layoutArea, StringFormat.GenericDefault, out num3, out num2);
-                                if (num3 < num5)
+                                e.Graphics.MeasureString(lineText, this.fontQuote, layoutArea, StringFormat.GenericDefault, out charsFitted, out linesFilled);
+                                if (charsFitted < remainingLength)
                                 {
-                                    int num8 = text2.LastIndexOf(' ', num3 - 1, num3);
-                                    if (num8 != -1)
+                                    int lastSpace = lineText.LastIndexOf(' ', charsFitted - 1, charsFitted);
+                                    if (lastSpace != -1)
                                     {
-                                        num6 = num8 + 1;
+                                        lineLength = lastSpace + 1;
                                     }
                                     else
                                     {
-                                        num6 = num3;
+                                        lineLength = charsFitted;
                                     }
-                                    text2 = stringBuilder.ToString(num4, num6 - num4);
+                                    lineText = remainingText.ToString(lineStart, lineLength - lineStart);
                                 }
-                                e.Graphics.DrawString(text2, this.fontQuote, brush3, (float)(bounds.Left + num), (float)num7);
+                                e.Graphics.DrawString(lineText, this.fontQuote, textBrush, (float)(bounds.Left + nameWidth), (float)lineTop);
                             }
                             else
                             {
-                                num4 = 0;
-                                num6 = stringBuilder.Length;
+                                lineStart = 0;
+                                lineLength = remainingText.Length;
                             }
-                            num7 += this.fontQuote.Height;
-                            // num4 stays 0 here, so each pass removes the line just drawn from the
+                            lineTop += this.fontQuote.Height;
+                            // lineStart stays 0 here, so each pass removes the line just drawn from the
                             // front of the text.
-                            stringBuilder = stringBuilder.Remove(num4, num6);
+                            remainingText = remainingText.Remove(lineStart, lineLength);
                         }
-                        num2 = 0;
-                        num3 = 0;
-                        num4 = 0;
-                        num5 = 0;
-                        num6 = 0;
-                        text2 = string.Empty;
+                        linesFilled = 0;
+                        charsFitted = 0;
+                        lineStart = 0;
+                        remainingLength = 0;
+                        lineLength = 0;
+                        lineText = string.Empty;
                     }
-                    stringBuilder = null;
-                    stringBuilder = new StringBuilder(chat.ChatMessage);
-                    while (stringBuilder.Length > 0)
+                    remainingText = null;
+                    remainingText = new StringBuilder(chat.ChatMessage);
+                    while (remainingText.Length > 0)
                     {
-                        num5 = stringBuilder.Length;
-                        num6 = num5;
-                        text2 = stringBuilder.ToString();
+                        remainingLength = remainingText.Length;
+                        lineLength = remainingLength;
+                        lineText = remainingText.ToString();
                         if (layoutArea.Width > 0)
                         {
-                            e.Graphics.MeasureString(text2, this.fontMessage, layoutArea, StringFormat.GenericDefault, out num3, out num2);
-                            if (num3 < num5)
+                            e.Graphics.MeasureString(lineText, this.fontMessage, layoutArea, StringFormat.GenericDefault, out charsFitted, out linesFilled);
+                            if (charsFitted < remainingLength)
                             {
-                                int num9 = text2.LastIndexOf(' ', num3 - 1, num3);
-                                if (num9 != -1)
+                                int lastSpace = lineText.LastIndexOf(' ', charsFitted - 1, charsFitted);
+                                if (lastSpace != -1)
                                 {
-                                    num6 = num9 + 1;
+                                    lineLength = lastSpace + 1;
                                 }
                                 else
                                 {
-                                    num6 = num3;
+                                    lineLength = charsFitted;
                                 }
-                                text2 = stringBuilder.ToString(num4, num6 - num4);
+                                lineText = remainingText.ToString(lineStart, lineLength - lineStart);
                             }
-                            e.Graphics.DrawString(text2, this.fontMessage, brush3, (float)(bounds.Left + num), (float)num7);
+                            e.Graphics.DrawString(lineText, this.fontMessage, textBrush, (float)(bounds.Left + nameWidth), (float)lineTop);
                         }
                         else
                         {
-                            num4 = 0;
-                            num6 = stringBuilder.Length;
+                            lineStart = 0;
+                            lineLength = remainingText.Length;
                         }
-                        num7 += this.fontMessage.Height;
-                        stringBuilder = stringBuilder.Remove(num4, num6);
+                        lineTop += this.fontMessage.Height;
+                        remainingText = remainingText.Remove(lineStart, lineLength);
                     }
-                    stringBuilder = null;
-                    text2 = null;
+                    remainingText = null;
+                    lineText = null;
                     return;
                 }
                 e.DrawBackground();
                 e.DrawFocusRectangle();
-                StringFormat typographic2 = StringFormat.GenericTypographic;
-                Rectangle bounds2 = e.Bounds;
-                Brush brush4 = new SolidBrush(Color.LightGray);
-                e.Graphics.FillRectangle(brush4, e.Bounds);
-                brush4.Dispose();
+                StringFormat noticeFormat = StringFormat.GenericTypographic;
+                Rectangle noticeBounds = e.Bounds;
+                Brush grayBrush = new SolidBrush(Color.LightGray);
+                e.Graphics.FillRectangle(grayBrush, e.Bounds);
+                grayBrush.Dispose();
                 // The notice wraps to the control width less 30 px and is drawn from the left
                 // edge.
-                System.Drawing.Size layoutArea2 = new System.Drawing.Size(this.Width - 30, this.fontMessage.Height);
-                StringBuilder stringBuilder2 = new StringBuilder(this._nonSessMsg);
-                string text3;
-                int num10 = 0;
-                int num11 = 0;
-                int num12 = 0;
-                int num13 = 0;
-                int num14 = 0;
-                int num15 = bounds2.Top;
-                while (stringBuilder2.Length > 0)
+                System.Drawing.Size noticeLayoutArea = new System.Drawing.Size(this.Width - 30, this.fontMessage.Height);
+                StringBuilder noticeRemaining = new StringBuilder(this._nonSessMsg);
+                string noticeLine;
+                int noticeLinesFilled = 0;
+                int noticeCharsFitted = 0;
+                int noticeLineStart = 0;
+                int noticeRemainingLength = 0;
+                int noticeLineLength = 0;
+                int noticeLineTop = noticeBounds.Top;
+                while (noticeRemaining.Length > 0)
                 {
-                    num13 = stringBuilder2.Length;
-                    num14 = num13;
-                    text3 = stringBuilder2.ToString();
-                    if (layoutArea2.Width > 0)
+                    noticeRemainingLength = noticeRemaining.Length;
+                    noticeLineLength = noticeRemainingLength;
+                    noticeLine = noticeRemaining.ToString();
+                    if (noticeLayoutArea.Width > 0)
                     {
-                        e.Graphics.MeasureString(text3, this.fontMessage, layoutArea2, StringFormat.GenericDefault, out num11, out num10);
-                        if (num11 < num13)
+                        e.Graphics.MeasureString(noticeLine, this.fontMessage, noticeLayoutArea, StringFormat.GenericDefault, out noticeCharsFitted, out noticeLinesFilled);
+                        if (noticeCharsFitted < noticeRemainingLength)
                         {
-                            int num16 = text3.LastIndexOf(' ', num11 - 1, num11);
-                            if (num16 != -1)
+                            int lastSpace = noticeLine.LastIndexOf(' ', noticeCharsFitted - 1, noticeCharsFitted);
+                            if (lastSpace != -1)
                             {
-                                num14 = num16 + 1;
+                                noticeLineLength = lastSpace + 1;
                             }
                             else
                             {
-                                num14 = num11;
+                                noticeLineLength = noticeCharsFitted;
                             }
-                            text3 = stringBuilder2.ToString(num12, num14 - num12);
+                            noticeLine = noticeRemaining.ToString(noticeLineStart, noticeLineLength - noticeLineStart);
                         }
-                        e.Graphics.DrawString(text3, this.fontMessage, Brushes.Maroon, (float)bounds2.Left, (float)num15, typographic2);
+                        e.Graphics.DrawString(noticeLine, this.fontMessage, Brushes.Maroon, (float)noticeBounds.Left, (float)noticeLineTop, noticeFormat);
                     }
                     else
                     {
-                        num12 = 0;
-                        num14 = stringBuilder2.Length;
+                        noticeLineStart = 0;
+                        noticeLineLength = noticeRemaining.Length;
                     }
-                    num15 += this.fontMessage.Height;
-                    stringBuilder2 = stringBuilder2.Remove(num12, num14);
+                    noticeLineTop += this.fontMessage.Height;
+                    noticeRemaining = noticeRemaining.Remove(noticeLineStart, noticeLineLength);
                 }
-                stringBuilder2 = null;
-                text3 = null;
+                noticeRemaining = null;
+                noticeLine = null;
             }
             catch (Exception ex)
             {
@@ -642,68 +639,64 @@ namespace NordeDor.ElviLio.Controls
         /// </summary>
         private void OnMeasureItem(object sender, MeasureItemEventArgs e)
         {
-            int num = 0;
-            if (((NordeDorChatWindow2)(object)base.Parent).IsActive)
+            int textHeight = 0;
+            if (((NordeDorChatWindow2)base.Parent).IsActive)
             {
                 Chat chat = this._myMessageList.Messages[e.Index];
-                int num2 = 0;
-                int num3 = 0;
-                int num4;
-                if (((NordeDorChatWindow2)(object)base.Parent).useFullName)
+                int linesFilled = 0;
+                int charsFitted = 0;
+                int nameWidth;
+                if (((NordeDorChatWindow2)base.Parent).useFullName)
                 {
                     if (chat.SendCode == NordeDor.ElviLio.Commands.SCode.Target)
                     {
-                        SizeF sizeF = e.Graphics.MeasureString(string.Format(Resources.MessageSenderName, chat.SenderFullName, chat.ReceiverFullName), this.fontUserID);
                         // The name width is padded by 5 px here but not in OnDrawItem, so
                         // measuring wraps 5 px narrower than drawing.
-                        num4 = Convert.ToInt32(sizeF.Width) + 5;
+                        nameWidth = Convert.ToInt32(e.Graphics.MeasureString(string.Format(Resources.MessageSenderName, chat.SenderFullName, chat.ReceiverFullName), this.fontUserID).Width) + 5;
                     }
                     else
                     {
-                        SizeF sizeF2 = e.Graphics.MeasureString(string.Format(Resources.MessageSenderShort, chat.SenderFullName), this.fontUserID);
-                        num4 = Convert.ToInt32(sizeF2.Width) + 5;
+                        nameWidth = Convert.ToInt32(e.Graphics.MeasureString(string.Format(Resources.MessageSenderShort, chat.SenderFullName), this.fontUserID).Width) + 5;
                     }
                 }
                 else if (chat.SendCode == NordeDor.ElviLio.Commands.SCode.Target)
                 {
-                    SizeF sizeF3 = e.Graphics.MeasureString(string.Format(Resources.MessageSenderName, chat.SenderName, chat.ReceiverName), this.fontUserID);
-                    num4 = Convert.ToInt32(sizeF3.Width) + 5;
+                    nameWidth = Convert.ToInt32(e.Graphics.MeasureString(string.Format(Resources.MessageSenderName, chat.SenderName, chat.ReceiverName), this.fontUserID).Width) + 5;
                 }
                 else
                 {
-                    SizeF sizeF4 = e.Graphics.MeasureString(string.Format(Resources.MessageSenderShort, chat.SenderName), this.fontUserID);
-                    num4 = Convert.ToInt32(sizeF4.Width) + 5;
+                    nameWidth = Convert.ToInt32(e.Graphics.MeasureString(string.Format(Resources.MessageSenderShort, chat.SenderName), this.fontUserID).Width) + 5;
                 }
-                System.Drawing.Size layoutArea = new System.Drawing.Size(this.Width - (num4 + 35), this.fontQuote.Height);
-                int num5 = 0;
-                int num6 = 0;
-                int num7 = 0;
-                int num8 = 0;
-                StringBuilder stringBuilder;
-                string text;
+                System.Drawing.Size layoutArea = new System.Drawing.Size(this.Width - (nameWidth + 35), this.fontQuote.Height);
+                int lineStart = 0;
+                int remainingLength = 0;
+                int lineLength = 0;
+                int lineCount = 0;
+                StringBuilder remainingText;
+                string lineText;
                 if (chat.Quote != "")
                 {
-                    stringBuilder = new StringBuilder(chat.Quote);
-                    while (stringBuilder.Length > 0)
+                    remainingText = new StringBuilder(chat.Quote);
+                    while (remainingText.Length > 0)
                     {
-                        num6 = stringBuilder.Length;
-                        num7 = num6;
-                        text = stringBuilder.ToString();
-                        if (text != string.Empty)
+                        remainingLength = remainingText.Length;
+                        lineLength = remainingLength;
+                        lineText = remainingText.ToString();
+                        if (lineText != string.Empty)
                         {
                             if (layoutArea.Width > 0)
                             {
-                                e.Graphics.MeasureString(text, this.fontQuote, layoutArea, System.Drawing.StringFormat.GenericDefault, out num3, out num2);
-                                if (num3 < num6)
+                                e.Graphics.MeasureString(lineText, this.fontQuote, layoutArea, System.Drawing.StringFormat.GenericDefault, out charsFitted, out linesFilled);
+                                if (charsFitted < remainingLength)
                                 {
-                                    int num9 = text.LastIndexOf(' ', num3 - 1, num3);
-                                    if (num9 != -1)
+                                    int lastSpace = lineText.LastIndexOf(' ', charsFitted - 1, charsFitted);
+                                    if (lastSpace != -1)
                                     {
-                                        num7 = num9 + 1;
+                                        lineLength = lastSpace + 1;
                                     }
                                     else
                                     {
-                                        num7 = num3;
+                                        lineLength = charsFitted;
                                     }
                                 }
                             }
@@ -711,111 +704,111 @@ namespace NordeDor.ElviLio.Controls
                             {
                                 // With no width left, the rest of the text counts as one line so
                                 // the height stays above the 6 px padding.
-                                num2 = 1;
-                                num5 = 0;
-                                num7 = stringBuilder.Length;
+                                linesFilled = 1;
+                                lineStart = 0;
+                                lineLength = remainingText.Length;
                             }
                         }
-                        num8 += num2;
-                        stringBuilder = stringBuilder.Remove(num5, num7);
+                        lineCount += linesFilled;
+                        remainingText = remainingText.Remove(lineStart, lineLength);
                     }
-                    stringBuilder = null;
-                    text = null;
-                    num = num8 * this.fontQuote.Height;
-                    text = string.Empty;
-                    num5 = 0;
-                    num6 = 0;
-                    num7 = 0;
-                    num8 = 0;
+                    remainingText = null;
+                    lineText = null;
+                    textHeight = lineCount * this.fontQuote.Height;
+                    lineText = string.Empty;
+                    lineStart = 0;
+                    remainingLength = 0;
+                    lineLength = 0;
+                    lineCount = 0;
                 }
-                stringBuilder = new StringBuilder(chat.ChatMessage);
-                while (stringBuilder.Length > 0)
+                remainingText = new StringBuilder(chat.ChatMessage);
+                while (remainingText.Length > 0)
                 {
-                    num6 = stringBuilder.Length;
-                    num7 = num6;
-                    text = stringBuilder.ToString();
-                    if (text != string.Empty)
+                    remainingLength = remainingText.Length;
+                    lineLength = remainingLength;
+                    lineText = remainingText.ToString();
+                    if (lineText != string.Empty)
                     {
                         if (layoutArea.Width > 0)
                         {
-                            e.Graphics.MeasureString(text, this.fontMessage, layoutArea, System.Drawing.StringFormat.GenericDefault, out num3, out num2);
-                            if (num3 < num6)
+                            e.Graphics.MeasureString(lineText, this.fontMessage, layoutArea, System.Drawing.StringFormat.GenericDefault, out charsFitted, out linesFilled);
+                            if (charsFitted < remainingLength)
                             {
-                                int num10 = text.LastIndexOf(' ', num3 - 1, num3);
-                                if (num10 != -1)
+                                int lastSpace = lineText.LastIndexOf(' ', charsFitted - 1, charsFitted);
+                                if (lastSpace != -1)
                                 {
-                                    num7 = num10 + 1;
+                                    lineLength = lastSpace + 1;
                                 }
                                 else
                                 {
-                                    num7 = num3;
+                                    lineLength = charsFitted;
                                 }
                             }
                         }
                         else
                         {
-                            num2 = 1;
-                            num5 = 0;
-                            num7 = stringBuilder.Length;
+                            linesFilled = 1;
+                            lineStart = 0;
+                            lineLength = remainingText.Length;
                         }
                     }
-                    num8 += num2;
-                    stringBuilder = stringBuilder.Remove(num5, num7);
+                    lineCount += linesFilled;
+                    remainingText = remainingText.Remove(lineStart, lineLength);
                 }
-                stringBuilder = null;
-                text = null;
-                num += num8 * this.fontMessage.Height;
-                e.ItemHeight = num + 6;
+                remainingText = null;
+                lineText = null;
+                textHeight += lineCount * this.fontMessage.Height;
+                e.ItemHeight = textHeight + 6;
                 e.ItemWidth = layoutArea.Width;
                 return;
             }
-            System.Drawing.Size layoutArea2 = new System.Drawing.Size(this.Width - 30, this.fontMessage.Height);
-            int num11 = 0;
-            int num12 = 0;
-            StringBuilder stringBuilder2 = new StringBuilder(this._nonSessMsg);
-            string text2;
-            int num13 = 0;
-            int num14 = 0;
-            int num15 = 0;
-            int num16 = 0;
-            while (stringBuilder2.Length > 0)
+            System.Drawing.Size noticeLayoutArea = new System.Drawing.Size(this.Width - 30, this.fontMessage.Height);
+            int noticeLinesFilled = 0;
+            int noticeCharsFitted = 0;
+            StringBuilder noticeRemaining = new StringBuilder(this._nonSessMsg);
+            string noticeLine;
+            int noticeLineStart = 0;
+            int noticeRemainingLength = 0;
+            int noticeLineLength = 0;
+            int noticeLineCount = 0;
+            while (noticeRemaining.Length > 0)
             {
-                num14 = stringBuilder2.Length;
-                num15 = num14;
-                text2 = stringBuilder2.ToString();
-                if (text2 != string.Empty)
+                noticeRemainingLength = noticeRemaining.Length;
+                noticeLineLength = noticeRemainingLength;
+                noticeLine = noticeRemaining.ToString();
+                if (noticeLine != string.Empty)
                 {
-                    if (layoutArea2.Width > 0)
+                    if (noticeLayoutArea.Width > 0)
                     {
-                        e.Graphics.MeasureString(text2, this.fontMessage, layoutArea2, System.Drawing.StringFormat.GenericDefault, out num12, out num11);
-                        if (num12 < num14)
+                        e.Graphics.MeasureString(noticeLine, this.fontMessage, noticeLayoutArea, System.Drawing.StringFormat.GenericDefault, out noticeCharsFitted, out noticeLinesFilled);
+                        if (noticeCharsFitted < noticeRemainingLength)
                         {
-                            int num17 = text2.LastIndexOf(' ', num12 - 1, num12);
-                            if (num17 != -1)
+                            int lastSpace = noticeLine.LastIndexOf(' ', noticeCharsFitted - 1, noticeCharsFitted);
+                            if (lastSpace != -1)
                             {
-                                num15 = num17 + 1;
+                                noticeLineLength = lastSpace + 1;
                             }
                             else
                             {
-                                num15 = num12;
+                                noticeLineLength = noticeCharsFitted;
                             }
                         }
                     }
                     else
                     {
-                        num11 = 1;
-                        num13 = 0;
-                        num15 = stringBuilder2.Length;
+                        noticeLinesFilled = 1;
+                        noticeLineStart = 0;
+                        noticeLineLength = noticeRemaining.Length;
                     }
                 }
-                num16 += num11;
-                stringBuilder2 = stringBuilder2.Remove(num13, num15);
+                noticeLineCount += noticeLinesFilled;
+                noticeRemaining = noticeRemaining.Remove(noticeLineStart, noticeLineLength);
             }
-            stringBuilder2 = null;
-            text2 = null;
-            num = num16 * this.fontMessage.Height;
-            e.ItemHeight = num + 6;
-            e.ItemWidth = layoutArea2.Width;
+            noticeRemaining = null;
+            noticeLine = null;
+            textHeight = noticeLineCount * this.fontMessage.Height;
+            e.ItemHeight = textHeight + 6;
+            e.ItemWidth = noticeLayoutArea.Width;
         }
 
         public void setScroll()
@@ -880,19 +873,19 @@ namespace NordeDor.ElviLio.Controls
         /// </summary>
         public int calculatePages(System.Drawing.Graphics grfx, Rectangle pageSize)
         {
-            int num = 0;
-            int num2 = 0;
-            int num3 = 0;
-            int num4 = 0;
-            int num5 = 0;
-            int num6 = 0;
-            int num7 = pageSize.Top;
+            int pageCount = 0;
+            int linesFilled = 0;
+            int lineStart = 0;
+            int charsFitted = 0;
+            int remainingLength = 0;
+            int lineLength = 0;
+            int lineTop = pageSize.Top;
             if (this.ChatList.Count > 0)
             {
-                num++;
+                pageCount++;
             }
-            string text;
-            StringBuilder stringBuilder;
+            string lineText;
+            StringBuilder remainingText;
             for (int i = 0; i < this.ChatList.Count; i++)
             {
                 Chat chat = this.ChatList[i];
@@ -900,85 +893,85 @@ namespace NordeDor.ElviLio.Controls
                 {
                     continue;
                 }
-                string empty = string.Empty;
+                string senderText = string.Empty;
                 if (chat.SendCode == NordeDor.ElviLio.Commands.SCode.Target)
                 {
-                    empty = string.Format(Resources.MessageSenderName, chat.SenderName, chat.ReceiverName);
+                    senderText = string.Format(Resources.MessageSenderName, chat.SenderName, chat.ReceiverName);
                 }
                 else
                 {
-                    empty = string.Format(Resources.MessageSenderShort, chat.SenderName);
+                    senderText = string.Format(Resources.MessageSenderShort, chat.SenderName);
                 }
-                int num8 = Convert.ToInt32(grfx.MeasureString(empty, this.fontUserID).Width);
+                int nameWidth = Convert.ToInt32(grfx.MeasureString(senderText, this.fontUserID).Width);
                 // Wrap width is the page width minus the name indent and a 35 px margin. The
                 // one-line height makes MeasureString report only what fits on a single line.
-                System.Drawing.Size layoutArea = new System.Drawing.Size(pageSize.Width - (num8 + 35), this.fontMessage.Height);
+                System.Drawing.Size layoutArea = new System.Drawing.Size(pageSize.Width - (nameWidth + 35), this.fontMessage.Height);
                 if (!string.IsNullOrEmpty(chat.Quote))
                 {
-                    stringBuilder = new StringBuilder(chat.Quote);
-                    while (stringBuilder.Length > 0)
+                    remainingText = new StringBuilder(chat.Quote);
+                    while (remainingText.Length > 0)
                     {
-                        if (num7 + this.fontQuote.Height > pageSize.Bottom)
+                        if (lineTop + this.fontQuote.Height > pageSize.Bottom)
                         {
-                            num++;
-                            num7 = pageSize.Top;
+                            pageCount++;
+                            lineTop = pageSize.Top;
                         }
-                        num5 = stringBuilder.Length;
-                        num6 = num5;
-                        text = stringBuilder.ToString();
+                        remainingLength = remainingText.Length;
+                        lineLength = remainingLength;
+                        lineText = remainingText.ToString();
                         if (layoutArea.Width > 0)
                         {
-                            grfx.MeasureString(text, this.fontQuote, layoutArea, StringFormat.GenericDefault, out num4, out num2);
-                            if (num4 < num5)
+                            grfx.MeasureString(lineText, this.fontQuote, layoutArea, StringFormat.GenericDefault, out charsFitted, out linesFilled);
+                            if (charsFitted < remainingLength)
                             {
-                                int num9 = text.LastIndexOf(' ', num4 - 1, num4);
-                                num6 = ((num9 != -1) ? (num9 + 1) : num4);
-                                text = stringBuilder.ToString(num3, num6 - num3);
+                                int lastSpace = lineText.LastIndexOf(' ', charsFitted - 1, charsFitted);
+                                lineLength = ((lastSpace != -1) ? (lastSpace + 1) : charsFitted);
+                                lineText = remainingText.ToString(lineStart, lineLength - lineStart);
                             }
                         }
                         else
                         {
-                            num3 = 0;
-                            num6 = stringBuilder.Length;
+                            lineStart = 0;
+                            lineLength = remainingText.Length;
                         }
-                        num7 += this.fontQuote.Height;
-                        stringBuilder = stringBuilder.Remove(num3, num6);
+                        lineTop += this.fontQuote.Height;
+                        remainingText = remainingText.Remove(lineStart, lineLength);
                     }
                 }
-                stringBuilder = null;
-                stringBuilder = new StringBuilder(chat.ChatMessage);
-                while (stringBuilder.Length > 0)
+                remainingText = null;
+                remainingText = new StringBuilder(chat.ChatMessage);
+                while (remainingText.Length > 0)
                 {
-                    if (num7 + this.fontQuote.Height > pageSize.Bottom)
+                    if (lineTop + this.fontQuote.Height > pageSize.Bottom)
                     {
-                        num++;
-                        num7 = pageSize.Top;
+                        pageCount++;
+                        lineTop = pageSize.Top;
                     }
-                    num5 = stringBuilder.Length;
-                    num6 = num5;
-                    text = stringBuilder.ToString();
+                    remainingLength = remainingText.Length;
+                    lineLength = remainingLength;
+                    lineText = remainingText.ToString();
                     if (layoutArea.Width > 0)
                     {
-                        grfx.MeasureString(text, this.fontMessage, layoutArea, StringFormat.GenericDefault, out num4, out num2);
-                        if (num4 < num5)
+                        grfx.MeasureString(lineText, this.fontMessage, layoutArea, StringFormat.GenericDefault, out charsFitted, out linesFilled);
+                        if (charsFitted < remainingLength)
                         {
-                            int num10 = text.LastIndexOf(' ', num4 - 1, num4);
-                            num6 = ((num10 != -1) ? (num10 + 1) : num4);
-                            text = stringBuilder.ToString(num3, num6 - num3);
+                            int lastSpace = lineText.LastIndexOf(' ', charsFitted - 1, charsFitted);
+                            lineLength = ((lastSpace != -1) ? (lastSpace + 1) : charsFitted);
+                            lineText = remainingText.ToString(lineStart, lineLength - lineStart);
                         }
                     }
                     else
                     {
-                        num3 = 0;
-                        num6 = stringBuilder.Length;
+                        lineStart = 0;
+                        lineLength = remainingText.Length;
                     }
-                    num7 += this.fontMessage.Height;
-                    stringBuilder = stringBuilder.Remove(num3, num6);
+                    lineTop += this.fontMessage.Height;
+                    remainingText = remainingText.Remove(lineStart, lineLength);
                 }
             }
-            stringBuilder = null;
-            text = null;
-            return num;
+            remainingText = null;
+            lineText = null;
+            return pageCount;
         }
 
         /// <summary>
@@ -986,12 +979,12 @@ namespace NordeDor.ElviLio.Controls
         /// needed. The caller keeps the three ref values between pages, starting them at 0, false
         /// and 0. DrawChatItem moves the top of printArea down as each chat is drawn.
         /// </summary>
-        public bool PrintChatList(System.Drawing.Graphics e, Rectangle printArea, string UserName, ref int currentChatIndex, ref bool currentChatIsSplit, ref int currentChatNextLine)
+        public bool PrintChatList(System.Drawing.Graphics grfx, Rectangle printArea, string UserName, ref int currentChatIndex, ref bool currentChatIsSplit, ref int currentChatNextLine)
         {
             int nextLine = 0;
             bool isSplit = false;
-            int num = currentChatIndex;
-            if (num >= this.ChatList.Count)
+            int chatIndex = currentChatIndex;
+            if (chatIndex >= this.ChatList.Count)
             {
                 return false;
             }
@@ -999,23 +992,23 @@ namespace NordeDor.ElviLio.Controls
             // the sender name.
             if (currentChatIsSplit)
             {
-                this.DrawSplitChatItem(this.ChatList[num], currentChatNextLine, e, ref printArea, ref isSplit, ref nextLine);
+                this.DrawSplitChatItem(this.ChatList[chatIndex], currentChatNextLine, grfx, ref printArea, ref isSplit, ref nextLine);
                 // The rest still does not fit, so stay on this chat and save the new resume line
                 // for the next page.
                 if (isSplit && nextLine != 0)
                 {
                     currentChatIsSplit = isSplit;
                     currentChatNextLine = nextLine;
-                    currentChatIndex = num;
+                    currentChatIndex = chatIndex;
                     return true;
                 }
-                num++;
+                chatIndex++;
             }
             nextLine = 0;
             isSplit = false;
-            while (num < this.ChatList.Count && !isSplit)
+            while (chatIndex < this.ChatList.Count && !isSplit)
             {
-                this.DrawChatItem(this.ChatList[num], UserName, e, ref printArea, ref isSplit, ref nextLine);
+                this.DrawChatItem(this.ChatList[chatIndex], UserName, grfx, ref printArea, ref isSplit, ref nextLine);
                 if (isSplit)
                 {
                     // nextLine 0 means not even the first line fitted. The whole chat, sender name
@@ -1030,13 +1023,13 @@ namespace NordeDor.ElviLio.Controls
                         currentChatIsSplit = false;
                         currentChatNextLine = 0;
                     }
-                    currentChatIndex = num;
+                    currentChatIndex = chatIndex;
                     return true;
                 }
-                num++;
+                chatIndex++;
             }
-            currentChatIndex = num;
-            if (num == this.ChatList.Count)
+            currentChatIndex = chatIndex;
+            if (chatIndex == this.ChatList.Count)
             {
                 return false;
             }
@@ -1054,95 +1047,95 @@ namespace NordeDor.ElviLio.Controls
         {
             isSplit = false;
             nextLine = 0;
-            int num = 0;
-            int num2 = 0;
+            int usedHeight = 0;
+            int lineNumber = 0;
             Brush brush = Brushes.Black;
-            string empty = string.Empty;
+            string senderText = string.Empty;
             if (msg.SendCode == NordeDor.ElviLio.Commands.SCode.Target)
             {
-                empty = string.Format(Resources.MessageSenderName, msg.SenderName, msg.ReceiverName);
+                senderText = string.Format(Resources.MessageSenderName, msg.SenderName, msg.ReceiverName);
             }
             else
             {
-                empty = string.Format(Resources.MessageSenderShort, msg.SenderName);
+                senderText = string.Format(Resources.MessageSenderShort, msg.SenderName);
             }
-            int num3 = Convert.ToInt32(grfx.MeasureString(empty, this.fontUserID).Width);
-            System.Drawing.Size layoutArea = new System.Drawing.Size(area.Width - (num3 + 35), this.fontMessage.Height);
-            int num4 = 0;
-            int num5 = 0;
-            int num6 = 0;
-            int num7 = 0;
-            int num8 = 0;
-            int num9 = area.Top;
-            string text;
+            int nameWidth = Convert.ToInt32(grfx.MeasureString(senderText, this.fontUserID).Width);
+            System.Drawing.Size layoutArea = new System.Drawing.Size(area.Width - (nameWidth + 35), this.fontMessage.Height);
+            int linesFilled = 0;
+            int charsFitted = 0;
+            int lineStart = 0;
+            int remainingLength = 0;
+            int lineLength = 0;
+            int lineTop = area.Top;
+            string quoteLine;
             if (msg.Quote != "")
             {
-                StringBuilder stringBuilder = new StringBuilder(msg.Quote);
-                while (stringBuilder.Length > 0)
+                StringBuilder remainingQuote = new StringBuilder(msg.Quote);
+                while (remainingQuote.Length > 0)
                 {
-                    if (num9 + this.fontQuote.Height > area.Bottom)
+                    if (lineTop + this.fontQuote.Height > area.Bottom)
                     {
                         isSplit = true;
                         // nextLine is the line count reached so far, including the lines skipped
                         // at the start.
-                        nextLine = num2;
+                        nextLine = lineNumber;
                         return;
                     }
-                    num7 = stringBuilder.Length;
-                    num8 = num7;
-                    text = stringBuilder.ToString();
-                    grfx.MeasureString(text, this.fontQuote, layoutArea, StringFormat.GenericDefault, out num5, out num4);
-                    if (num5 < num7)
+                    remainingLength = remainingQuote.Length;
+                    lineLength = remainingLength;
+                    quoteLine = remainingQuote.ToString();
+                    grfx.MeasureString(quoteLine, this.fontQuote, layoutArea, StringFormat.GenericDefault, out charsFitted, out linesFilled);
+                    if (charsFitted < remainingLength)
                     {
-                        int num10 = text.LastIndexOf(' ', num5 - 1, num5);
-                        num8 = ((num10 != -1) ? (num10 + 1) : num5);
-                        text = stringBuilder.ToString(num6, num8 - num6);
+                        int lastSpace = quoteLine.LastIndexOf(' ', charsFitted - 1, charsFitted);
+                        lineLength = ((lastSpace != -1) ? (lastSpace + 1) : charsFitted);
+                        quoteLine = remainingQuote.ToString(lineStart, lineLength - lineStart);
                     }
-                    if (num2 >= line)
+                    if (lineNumber >= line)
                     {
-                        grfx.DrawString(text, this.fontQuote, brush, new RectangleF((float)(area.Left + num3), (float)num9, (float)area.Width, (float)(area.Height - (num9 - area.Top))));
-                        num9 += this.fontQuote.Height;
+                        grfx.DrawString(quoteLine, this.fontQuote, brush, new RectangleF((float)(area.Left + nameWidth), (float)lineTop, (float)area.Width, (float)(area.Height - (lineTop - area.Top))));
+                        lineTop += this.fontQuote.Height;
                     }
-                    num2++;
-                    stringBuilder = stringBuilder.Remove(num6, num8);
+                    lineNumber++;
+                    remainingQuote = remainingQuote.Remove(lineStart, lineLength);
                 }
-                num4 = 0;
-                num5 = 0;
-                num6 = 0;
-                num7 = 0;
-                num8 = 0;
-                text = string.Empty;
+                linesFilled = 0;
+                charsFitted = 0;
+                lineStart = 0;
+                remainingLength = 0;
+                lineLength = 0;
+                quoteLine = string.Empty;
             }
-            StringBuilder stringBuilder2 = new StringBuilder(msg.ChatMessage);
-            while (stringBuilder2.Length > 0)
+            StringBuilder remainingMessage = new StringBuilder(msg.ChatMessage);
+            while (remainingMessage.Length > 0)
             {
-                if (num9 + this.fontQuote.Height > area.Bottom)
+                if (lineTop + this.fontQuote.Height > area.Bottom)
                 {
                     isSplit = true;
-                    nextLine = num2;
+                    nextLine = lineNumber;
                     return;
                 }
-                num7 = stringBuilder2.Length;
-                num8 = num7;
-                string text2 = stringBuilder2.ToString();
-                grfx.MeasureString(text2, this.fontMessage, layoutArea, StringFormat.GenericDefault, out num5, out num4);
-                if (num5 < num7)
+                remainingLength = remainingMessage.Length;
+                lineLength = remainingLength;
+                string messageLine = remainingMessage.ToString();
+                grfx.MeasureString(messageLine, this.fontMessage, layoutArea, StringFormat.GenericDefault, out charsFitted, out linesFilled);
+                if (charsFitted < remainingLength)
                 {
-                    int num11 = text2.LastIndexOf(' ', num5 - 1, num5);
-                    num8 = ((num11 != -1) ? (num11 + 1) : num5);
-                    text2 = stringBuilder2.ToString(num6, num8 - num6);
+                    int lastSpace = messageLine.LastIndexOf(' ', charsFitted - 1, charsFitted);
+                    lineLength = ((lastSpace != -1) ? (lastSpace + 1) : charsFitted);
+                    messageLine = remainingMessage.ToString(lineStart, lineLength - lineStart);
                 }
-                if (num2 >= line)
+                if (lineNumber >= line)
                 {
-                    grfx.DrawString(text2, this.fontMessage, brush, new System.Drawing.PointF((float)(area.Left + num3), (float)num9));
-                    num9 += this.fontMessage.Height;
+                    grfx.DrawString(messageLine, this.fontMessage, brush, new System.Drawing.PointF((float)(area.Left + nameWidth), (float)lineTop));
+                    lineTop += this.fontMessage.Height;
                 }
-                num2++;
-                stringBuilder2 = stringBuilder2.Remove(num6, num8);
+                lineNumber++;
+                remainingMessage = remainingMessage.Remove(lineStart, lineLength);
             }
             // Move the top of area below the drawn lines so the next chat starts there.
-            num = num9 - area.Top;
-            area = new Rectangle(area.Left, num9, area.Width, area.Height - num);
+            usedHeight = lineTop - area.Top;
+            area = new Rectangle(area.Left, lineTop, area.Width, area.Height - usedHeight);
         }
 
         /// <summary>
@@ -1155,119 +1148,119 @@ namespace NordeDor.ElviLio.Controls
         {
             if (msg.SendCode != NordeDor.ElviLio.Commands.SCode.NoSend)
             {
-                int num = 0;
-                int num2 = 0;
-                int num3 = 0;
-                int num4 = 0;
-                int num5 = 0;
-                int num6 = area.Top;
+                int linesFilled = 0;
+                int charsFitted = 0;
+                int remainingLength = 0;
+                int lineLength = 0;
+                int lineStart = 0;
+                int lineTop = area.Top;
                 isSplit = false;
                 nextLine = 0;
                 // If not even one line fits, nothing is drawn and nextLine stays 0, so the caller
                 // moves the whole chat to the next page.
-                if (num6 + this.fontQuote.Height > area.Bottom)
+                if (lineTop + this.fontQuote.Height > area.Bottom)
                 {
                     isSplit = true;
                     nextLine = 0;
                     return;
                 }
-                int num7 = 0;
-                int num8 = 0;
+                int usedHeight = 0;
+                int linesPrinted = 0;
                 StringFormat typographic = StringFormat.GenericTypographic;
-                Brush brush;
+                Brush nameBrush;
                 if (msg.SendCode == NordeDor.ElviLio.Commands.SCode.NoSend)
                 {
-                    brush = Brushes.Blue;
+                    nameBrush = Brushes.Blue;
                 }
                 else if (msg.SenderName == UserName)
                 {
-                    brush = Brushes.Red;
+                    nameBrush = Brushes.Red;
                 }
                 else if (msg.Moderator)
                 {
-                    brush = Brushes.Black;
+                    nameBrush = Brushes.Black;
                 }
                 else
                 {
-                    brush = Brushes.Blue;
+                    nameBrush = Brushes.Blue;
                 }
-                Brush brush2 = Brushes.Black;
-                string text = string.Empty;
+                Brush textBrush = Brushes.Black;
+                string senderText = string.Empty;
                 if (msg.SendCode == NordeDor.ElviLio.Commands.SCode.Target)
                 {
-                    text = string.Format(Resources.MessageSenderName, msg.SenderName, msg.ReceiverName);
+                    senderText = string.Format(Resources.MessageSenderName, msg.SenderName, msg.ReceiverName);
                 }
                 else
                 {
-                    text = string.Format(Resources.MessageSenderShort, msg.SenderName);
+                    senderText = string.Format(Resources.MessageSenderShort, msg.SenderName);
                 }
-                grfx.DrawString(text, this.fontUserID, brush, area, typographic);
-                int num9 = Convert.ToInt32(grfx.MeasureString(text, this.fontUserID).Width);
-                System.Drawing.Size layoutArea = new System.Drawing.Size(area.Width - (num9 + 35), this.fontMessage.Height);
-                string text2;
+                grfx.DrawString(senderText, this.fontUserID, nameBrush, area, typographic);
+                int nameWidth = Convert.ToInt32(grfx.MeasureString(senderText, this.fontUserID).Width);
+                System.Drawing.Size layoutArea = new System.Drawing.Size(area.Width - (nameWidth + 35), this.fontMessage.Height);
+                string quoteLine;
                 if (msg.Quote != "")
                 {
-                    StringBuilder stringBuilder2 = new StringBuilder(msg.Quote);
-                    while (stringBuilder2.Length > 0)
+                    StringBuilder remainingQuote = new StringBuilder(msg.Quote);
+                    while (remainingQuote.Length > 0)
                     {
-                        if (num6 + this.fontQuote.Height > area.Bottom)
+                        if (lineTop + this.fontQuote.Height > area.Bottom)
                         {
                             isSplit = true;
-                            nextLine = num8;
+                            nextLine = linesPrinted;
                             return;
                         }
-                        num3 = stringBuilder2.Length;
-                        num4 = num3;
-                        text2 = stringBuilder2.ToString();
-                        grfx.MeasureString(text2, this.fontQuote, layoutArea, StringFormat.GenericDefault, out num2, out num);
-                        if (num2 < num3)
+                        remainingLength = remainingQuote.Length;
+                        lineLength = remainingLength;
+                        quoteLine = remainingQuote.ToString();
+                        grfx.MeasureString(quoteLine, this.fontQuote, layoutArea, StringFormat.GenericDefault, out charsFitted, out linesFilled);
+                        if (charsFitted < remainingLength)
                         {
-                            int num10 = text2.LastIndexOf(' ', num2 - 1, num2);
-                            num4 = ((num10 != -1) ? (num10 + 1) : num2);
-                            text2 = stringBuilder2.ToString(num5, num4 - num5);
+                            int lastSpace = quoteLine.LastIndexOf(' ', charsFitted - 1, charsFitted);
+                            lineLength = ((lastSpace != -1) ? (lastSpace + 1) : charsFitted);
+                            quoteLine = remainingQuote.ToString(lineStart, lineLength - lineStart);
                         }
-                        grfx.DrawString(text2, this.fontQuote, brush2, new RectangleF((float)(area.Left + num9), (float)num6, (float)area.Width, (float)(area.Height - (num6 - area.Top))));
-                        num8++;
-                        num6 += this.fontQuote.Height;
-                        stringBuilder2 = stringBuilder2.Remove(num5, num4);
+                        grfx.DrawString(quoteLine, this.fontQuote, textBrush, new RectangleF((float)(area.Left + nameWidth), (float)lineTop, (float)area.Width, (float)(area.Height - (lineTop - area.Top))));
+                        linesPrinted++;
+                        lineTop += this.fontQuote.Height;
+                        remainingQuote = remainingQuote.Remove(lineStart, lineLength);
                     }
-                    num = 0;
-                    num2 = 0;
-                    num3 = 0;
-                    num4 = 0;
-                    num5 = 0;
-                    text2 = string.Empty;
+                    linesFilled = 0;
+                    charsFitted = 0;
+                    remainingLength = 0;
+                    lineLength = 0;
+                    lineStart = 0;
+                    quoteLine = string.Empty;
                 }
-                StringBuilder stringBuilder3 = null;
-                stringBuilder3 = new StringBuilder(msg.ChatMessage);
-                string text3;
-                while (stringBuilder3.Length > 0)
+                StringBuilder remainingMessage = null;
+                remainingMessage = new StringBuilder(msg.ChatMessage);
+                string messageLine;
+                while (remainingMessage.Length > 0)
                 {
-                    if (num6 + this.fontQuote.Height > area.Bottom)
+                    if (lineTop + this.fontQuote.Height > area.Bottom)
                     {
                         isSplit = true;
-                        nextLine = num8;
+                        nextLine = linesPrinted;
                         return;
                     }
-                    num4 = stringBuilder3.Length;
-                    num5 = num4;
-                    text3 = stringBuilder3.ToString();
-                    grfx.MeasureString(text3, this.fontMessage, layoutArea, StringFormat.GenericDefault, out num2, out num);
-                    if (num2 < num4)
+                    remainingLength = remainingMessage.Length;
+                    lineLength = remainingLength;
+                    messageLine = remainingMessage.ToString();
+                    grfx.MeasureString(messageLine, this.fontMessage, layoutArea, StringFormat.GenericDefault, out charsFitted, out linesFilled);
+                    if (charsFitted < remainingLength)
                     {
-                        int num11 = text3.LastIndexOf(' ', num2 - 1, num2);
-                        num5 = ((num11 != -1) ? (num11 + 1) : num2);
-                        text3 = stringBuilder3.ToString(num3, num5 - num3);
+                        int lastSpace = messageLine.LastIndexOf(' ', charsFitted - 1, charsFitted);
+                        lineLength = ((lastSpace != -1) ? (lastSpace + 1) : charsFitted);
+                        messageLine = remainingMessage.ToString(lineStart, lineLength - lineStart);
                     }
-                    grfx.DrawString(text3, this.fontMessage, brush2, (float)(area.Left + num9), (float)num6);
-                    num8++;
-                    num6 += this.fontMessage.Height;
-                    stringBuilder3 = stringBuilder3.Remove(num3, num5);
+                    grfx.DrawString(messageLine, this.fontMessage, textBrush, (float)(area.Left + nameWidth), (float)lineTop);
+                    linesPrinted++;
+                    lineTop += this.fontMessage.Height;
+                    remainingMessage = remainingMessage.Remove(lineStart, lineLength);
                 }
-                stringBuilder3 = null;
-                text3 = null;
-                num7 = num6 - area.Top;
-                area = new Rectangle(area.Left, num6, area.Width, area.Height - num7);
+                remainingMessage = null;
+                messageLine = null;
+                usedHeight = lineTop - area.Top;
+                area = new Rectangle(area.Left, lineTop, area.Width, area.Height - usedHeight);
             }
         }
 
@@ -1315,8 +1308,7 @@ namespace NordeDor.ElviLio.Controls
         {
             try
             {
-                StringBuilder stringBuilder = this.serializeAllMessages();
-                Clipboard.SetDataObject(stringBuilder.ToString(), true);
+                Clipboard.SetDataObject(this.serializeAllMessages().ToString(), true);
             }
             catch (Exception ex)
             {
@@ -1344,39 +1336,38 @@ namespace NordeDor.ElviLio.Controls
         /// otherwise. A quote is placed before the message, which continues on a new line after a
         /// tab. Full or short names follow the parent's useFullName setting.
         /// </summary>
-        private void serializeMessage(StringBuilder sb, Chat sC)
+        private void serializeMessage(StringBuilder sb, Chat chat)
         {
-            if (((NordeDorChatWindow2)(object)base.Parent).useFullName)
+            if (((NordeDorChatWindow2)base.Parent).useFullName)
             {
-                sb.Append(sC.SenderFullName);
-                if (sC.SendCode == NordeDor.ElviLio.Commands.SCode.Target)
+                sb.Append(chat.SenderFullName);
+                if (chat.SendCode == NordeDor.ElviLio.Commands.SCode.Target)
                 {
-                    sb.Append(" (" + sC.ReceiverFullName + ")");
+                    sb.Append(" (" + chat.ReceiverFullName + ")");
                 }
             }
             else
             {
-                sb.Append(sC.SenderName);
-                if (sC.SendCode == NordeDor.ElviLio.Commands.SCode.Target)
+                sb.Append(chat.SenderName);
+                if (chat.SendCode == NordeDor.ElviLio.Commands.SCode.Target)
                 {
-                    sb.Append(" (" + sC.ReceiverName + ")");
+                    sb.Append(" (" + chat.ReceiverName + ")");
                 }
             }
             sb.Append(": ");
-            if (!string.IsNullOrEmpty(sC.Quote))
+            if (!string.IsNullOrEmpty(chat.Quote))
             {
-                sb.Append(sC.Quote + Environment.NewLine + "\t");
+                sb.Append(chat.Quote + Environment.NewLine + "\t");
             }
-            sb.Append(sC.ChatMessage);
+            sb.Append(chat.ChatMessage);
         }
 
         private void mnuSaveToText_Click(object sender, EventArgs e)
         {
             // The parent is told only after a successful save.
-            bool flag = this.SaveChatsToFile();
-            if (flag)
+            if (this.SaveChatsToFile())
             {
-                ((NordeDorChatWindow2)(object)this.Parent).RaiseMonitorChatsSaved();
+                ((NordeDorChatWindow2)this.Parent).RaiseMonitorChatsSaved();
             }
         }
 
@@ -1391,8 +1382,7 @@ namespace NordeDor.ElviLio.Controls
             {
                 saveFileDialog.Filter = Resources.TextDocumentFilter;
                 saveFileDialog.Title = Resources.SaveMonitorChat;
-                DialogResult dialogResult = saveFileDialog.ShowDialog();
-                if (dialogResult == DialogResult.OK && saveFileDialog.FileName != string.Empty)
+                if (saveFileDialog.ShowDialog() == DialogResult.OK && saveFileDialog.FileName != string.Empty)
                 {
                     // The wait cursor is reset in the finally block even when the write fails.
                     Cursor.Current = Cursors.WaitCursor;

@@ -12,8 +12,8 @@ namespace NordeDor.ElviLio.Graphics
     [XmlRoot(ElementName = "PEN")]
     public class Pen : GraphicsObject
     {
-        private byte[] data52;
-        public byte[] ByteData { get { return data52; } }
+        private byte[] byteData;
+        public byte[] ByteData { get { return byteData; } }
 
         /// <summary>
         /// Stored as an attribute whose text is "base64:" followed by the encoded stroke bytes.
@@ -25,13 +25,13 @@ namespace NordeDor.ElviLio.Graphics
             {
                 StringBuilder bob = new StringBuilder();
                 bob.Append("base64:");
-                bob.Append(Convert.ToBase64String(data52));
+                bob.Append(Convert.ToBase64String(byteData));
                 return bob.ToString();
             }
             set {
                 // Skips the 7-character "base64:" prefix without checking it, so a value shorter
                 // than 7 characters throws.
-                this.data52 = Convert.FromBase64String(value.Substring(7));
+                this.byteData = Convert.FromBase64String(value.Substring(7));
             }
         }
         public Pen()
@@ -55,7 +55,7 @@ namespace NordeDor.ElviLio.Graphics
             m_IsColor = false;
             m_IsThick = false;
             MyType = NordeDorType.Pen;
-            this.data52 = data;
+            this.byteData = data;
         }
         public override GraphicsObject Copy()
         {
