@@ -14,7 +14,7 @@ Public Class GroupCreator
     Private Const DUSERID As String = "DuserID"
     Private Const LASTNAME As String = "LastName"
     Private Const FIRSTNAME As String = "FirstName"
-    Private m_hashDataTable As New Dictionary(Of String, String)
+    Private m_userDictionary As New Dictionary(Of String, String)
     ''' <summary>
     ''' IDs of every participant currently placed in a group. Each move into the tree adds an ID and
     ''' each move back to the list removes one. The refresh uses it to keep grouped users out of the
@@ -37,16 +37,16 @@ Public Class GroupCreator
     End Property
     Public Property UserDictionary As Dictionary(Of String, String)
         Get
-            Return m_hashDataTable
+            Return m_userDictionary
         End Get
         Set(ByVal Value As Dictionary(Of String, String))
             If Value Is Nothing Then
-                m_hashDataTable.Clear()
+                m_userDictionary.Clear()
             Else
                 ' The caller's instance is kept, so this control's later Clear and Add calls
                 ' change that same dictionary. Passing Nothing empties the current map instead, so
                 ' the field is never Nothing.
-                m_hashDataTable = Value
+                m_userDictionary = Value
             End If
         End Set
     End Property
@@ -89,7 +89,7 @@ Public Class GroupCreator
     Public Event Modified()
 
     Private Sub ErrorOutAndClear()
-        m_hashDataTable.Clear()
+        m_userDictionary.Clear()
         tvGroupings.Nodes.Clear()
         m_listOfUsersInGroups.Clear()
         clbParticipants.Items.Clear()
@@ -104,15 +104,15 @@ Public Class GroupCreator
             Dim dsNewUserData As New DataSet
             Dim dtData As DataTable = Nothing
             Dim errorcode As Int32
-            m_hashDataTable.Clear()
+            m_userDictionary.Clear()
             Try
                 RaiseEvent NeedUserInfo(dsNewUserData, errorcode)
                 If errorcode = 0 Then
                     dtData = dsNewUserData.Tables(DEX)
                     If Not dtData Is Nothing Then
                         For Each drUserData As DataRow In dtData.Rows
-                            If Not m_hashDataTable.ContainsKey(drUserData(DUSERID)) Then
-                                m_hashDataTable.Add(drUserData(DUSERID), drUserData(LASTNAME) & ", " & drUserData(FIRSTNAME))
+                            If Not m_userDictionary.ContainsKey(drUserData(DUSERID)) Then
+                                m_userDictionary.Add(drUserData(DUSERID), drUserData(LASTNAME) & ", " & drUserData(FIRSTNAME))
                             End If
                         Next
                     End If
@@ -136,7 +136,7 @@ Public Class GroupCreator
             For Each lviClient As ListViewItem In clbParticipants.Items
                 Dim strUser As String = lviClient.Tag
                 If usename Then
-                    lviClient.Text = m_hashDataTable.Item(strUser)
+                    lviClient.Text = m_userDictionary.Item(strUser)
                 Else
                     lviClient.Text = strUser
                 End If
@@ -145,7 +145,7 @@ Public Class GroupCreator
             For Each groupingNode As TreeNode In tvGroupings.Nodes
                 For Each tnUserNode As TreeNode In groupingNode.Nodes
                     If usename Then
-                        tnUserNode.Text = m_hashDataTable.Item(tnUserNode.Tag)
+                        tnUserNode.Text = m_userDictionary.Item(tnUserNode.Tag)
                     Else
                         tnUserNode.Text = tnUserNode.Tag
                     End If
@@ -172,7 +172,7 @@ Public Class GroupCreator
         Me.tvGroupings.Invalidate()
     End Sub
 
-    Sub TreeView1_DragEnter(ByVal sender As System.Object, _
+    Sub tvGroupings_DragEnter(ByVal sender As System.Object, _
                             ByVal e As System.Windows.Forms.DragEventArgs) Handles tvGroupings.DragEnter
         Try
             e.Effect = DragDropEffects.Move
@@ -181,7 +181,7 @@ Public Class GroupCreator
         End Try
     End Sub
 
-    Sub TreeView1_DragDrop(ByVal sender As Object, _
+    Sub tvGroupings_DragDrop(ByVal sender As Object, _
                          ByVal e As System.Windows.Forms.DragEventArgs) Handles tvGroupings.DragDrop
         Try
             If e.Data.GetDataPresent("System.Windows.Forms.TreeNode", True) Then
@@ -226,7 +226,7 @@ Public Class GroupCreator
         End Try
     End Sub
 
-    Sub TreeView1_ItemDrag(ByVal sender As System.Object, _
+    Sub tvGroupings_ItemDrag(ByVal sender As System.Object, _
                                 ByVal e As System.Windows.Forms.ItemDragEventArgs) Handles tvGroupings.ItemDrag
         Try
             ' Only member nodes can be dragged; group nodes stay fixed.
@@ -239,7 +239,7 @@ Public Class GroupCreator
         End Try
     End Sub
 
-    Private Sub TreeView1_NodeMouseHover(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseHoverEventArgs) Handles tvGroupings.NodeMouseHover
+    Private Sub tvGroupings_NodeMouseHover(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseHoverEventArgs) Handles tvGroupings.NodeMouseHover
         Try
             If e.Node.Parent Is Nothing Then
                 Dim index As Integer = 0
@@ -264,7 +264,7 @@ Public Class GroupCreator
     ''' Selection is shown by hand-set colors, so the previous node is reset to normal before the
     ''' new one is painted.
     ''' </summary>
-    Private Sub TreeView1_BeforeSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles tvGroupings.BeforeSelect
+    Private Sub tvGroupings_BeforeSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles tvGroupings.BeforeSelect
         Try
             If Me.tvGroupings.SelectedNode IsNot Nothing Then
                 Me.tvGroupings.SelectedNode.BackColor = Color.White
@@ -279,7 +279,7 @@ Public Class GroupCreator
     ''' Only user clicks and keys get the highlight here. Code that sets SelectedNode raises Unknown
     ''' and colors the node itself, as the drag and drop does.
     ''' </summary>
-    Private Sub TreeView1_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvGroupings.AfterSelect
+    Private Sub tvGroupings_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvGroupings.AfterSelect
         Try
             If e.Action = TreeViewAction.Unknown Then Exit Sub
             tvGroupings.SelectedNode.BackColor = Color.Blue
@@ -290,7 +290,7 @@ Public Class GroupCreator
         End Try
     End Sub
 
-    Private Sub TreeView1_AfterExpand(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvGroupings.AfterExpand
+    Private Sub tvGroupings_AfterExpand(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvGroupings.AfterExpand
         Try
             handleStateChange()
         Catch ex As Exception
@@ -298,7 +298,7 @@ Public Class GroupCreator
         End Try
     End Sub
 
-    Private Sub TreeView1_AfterCollapse(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvGroupings.AfterCollapse
+    Private Sub tvGroupings_AfterCollapse(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvGroupings.AfterCollapse
         Try
             handleStateChange()
         Catch ex As Exception
@@ -317,7 +317,7 @@ Public Class GroupCreator
                 Dim groupNumber As Integer = Me.tvGroupings.SelectedNode.Index
                 For Each children As TreeNode In Me.tvGroupings.SelectedNode.Nodes
                     If m_UseNames Then
-                        clbParticipants.Items.Add(m_hashDataTable(children.Tag))
+                        clbParticipants.Items.Add(m_userDictionary(children.Tag))
                     Else
                         clbParticipants.Items.Add(CStr(children.Tag))
                     End If
@@ -355,7 +355,7 @@ Public Class GroupCreator
                 groupNode = tvGroupings.Nodes.Add(String.Format(My.Resources.welleto.WorkGroup, nextGroupNum))
                 For Each lviItem As ListViewItem In clbParticipants.CheckedItems
                     If m_UseNames Then
-                        groupNode.Nodes.Add(m_hashDataTable.Item(lviItem.Tag))
+                        groupNode.Nodes.Add(m_userDictionary.Item(lviItem.Tag))
                     Else
                         groupNode.Nodes.Add(lviItem.Tag)
                     End If
@@ -380,7 +380,7 @@ Public Class GroupCreator
             If Not groupNode Is Nothing AndAlso groupNode.Parent Is Nothing Then
                 For Each lviParticipant As ListViewItem In clbParticipants.CheckedItems
                     If m_UseNames Then
-                        groupNode.Nodes.Add(m_hashDataTable(lviParticipant.Tag))
+                        groupNode.Nodes.Add(m_userDictionary(lviParticipant.Tag))
                     Else
                         groupNode.Nodes.Add(lviParticipant.Tag)
                     End If
@@ -406,7 +406,7 @@ Public Class GroupCreator
                     MessageBox.Show(Me, My.Resources.velravex.YouCantDeleteTheWorkGroupNumber)
                 Else
                     If m_UseNames Then
-                        clbParticipants.Items.Add(m_hashDataTable(CStr(tvGroupings.SelectedNode.Tag)))
+                        clbParticipants.Items.Add(m_userDictionary(CStr(tvGroupings.SelectedNode.Tag)))
                     Else
                         clbParticipants.Items.Add(CStr(tvGroupings.SelectedNode.Tag))
                     End If
@@ -455,7 +455,7 @@ Public Class GroupCreator
         Try
             clbParticipants.BeginUpdate()
             clbParticipants.Items.Clear()
-            m_hashDataTable.Clear()
+            m_userDictionary.Clear()
             tvGroupings.Nodes.Clear()
             m_listOfUsersInGroups.Clear()
 
@@ -469,7 +469,7 @@ Public Class GroupCreator
                     For Each drUserData As DataRow In dtData.Rows
                         ' A repeated DuserID makes Add throw, so the rows after it are not loaded.
                         ' The Finally still ends the update and refreshes button state.
-                        m_hashDataTable.Add(drUserData(DUSERID), drUserData(LASTNAME) & ", " & drUserData(FIRSTNAME))
+                        m_userDictionary.Add(drUserData(DUSERID), drUserData(LASTNAME) & ", " & drUserData(FIRSTNAME))
                         If Not m_UseNames Then
                             clbParticipants.Items.Add(drUserData(DUSERID))
                         Else
@@ -503,7 +503,7 @@ Public Class GroupCreator
     ''' </summary>
     Private Sub addUsersNotInGroupsToListView()
         clbParticipants.Items.Clear()
-        For Each kvpUser As KeyValuePair(Of String, String) In m_hashDataTable
+        For Each kvpUser As KeyValuePair(Of String, String) In m_userDictionary
             If Not m_listOfUsersInGroups.Contains(kvpUser.Key) Then
                 If m_UseNames Then
                     clbParticipants.Items.Add(kvpUser.Value)
@@ -525,7 +525,7 @@ Public Class GroupCreator
             Dim dsNewUserData As New DataSet
             Dim dtData As DataTable = Nothing
             Dim errorcode As Int32
-            m_hashDataTable.Clear()
+            m_userDictionary.Clear()
             clbParticipants.Items.Clear()
             RaiseEvent NeedUserInfo(dsNewUserData, errorcode)
             If errorcode = 0 Then
@@ -533,8 +533,8 @@ Public Class GroupCreator
                 If Not dtData Is Nothing Then
                     For Each drUserData As DataRow In dtData.Rows
                         ' The first row for a repeated ID wins.
-                        If Not m_hashDataTable.ContainsKey(drUserData(DUSERID)) Then
-                            m_hashDataTable.Add(drUserData(DUSERID), String.Format(My.Resources.welleto.LastnameFirstname, drUserData(LASTNAME).ToString, drUserData(FIRSTNAME).ToString))
+                        If Not m_userDictionary.ContainsKey(drUserData(DUSERID)) Then
+                            m_userDictionary.Add(drUserData(DUSERID), String.Format(My.Resources.welleto.LastnameFirstname, drUserData(LASTNAME).ToString, drUserData(FIRSTNAME).ToString))
                             If Not m_listOfUsersInGroups.Contains(drUserData(DUSERID)) Then
                                 If m_UseNames Then
                                     clbParticipants.Items.Add(String.Format(My.Resources.welleto.LastnameFirstname, drUserData(LASTNAME).ToString, drUserData(FIRSTNAME).ToString))
@@ -572,7 +572,7 @@ Public Class GroupCreator
             clbParticipants.Items.Clear()
             tvGroupings.Nodes.Clear()
             m_listOfUsersInGroups.Clear()
-            m_hashDataTable.Clear()
+            m_userDictionary.Clear()
             Dim dsNewUserData As New DataSet
             Dim dtData As DataTable = Nothing
             Dim bAddButton As Boolean = False
@@ -585,7 +585,7 @@ Public Class GroupCreator
                     For Each drUserData As DataRow In dtData.Rows
                         ' Unlike the refresh, duplicate ID rows are not skipped here; Add throws
                         ' and the load stops at that row.
-                        m_hashDataTable.Add(drUserData(DUSERID), drUserData(LASTNAME) & ", " & drUserData(FIRSTNAME))
+                        m_userDictionary.Add(drUserData(DUSERID), drUserData(LASTNAME) & ", " & drUserData(FIRSTNAME))
                         bAddButton = True
                         For index As Integer = 0 To GroupList.Count - 1
                             If GroupList(index).Contains(drUserData(DUSERID)) Then
@@ -617,10 +617,10 @@ Public Class GroupCreator
                     Dim userId As String = GroupList(groupNumber).Item(userIndex)
                     ' IDs missing from the loaded user data are dropped from their group. After a
                     ' non-special error the map is empty, so the groups come out with no members.
-                    If m_hashDataTable.ContainsKey(userId) Then
+                    If m_userDictionary.ContainsKey(userId) Then
                         m_listOfUsersInGroups.Add(userId)
                         If m_UseNames Then
-                            groupNode.Nodes.Add(m_hashDataTable.Item(userId))
+                            groupNode.Nodes.Add(m_userDictionary.Item(userId))
                         Else
                             groupNode.Nodes.Add(userId)
                         End If
@@ -744,7 +744,7 @@ Public Class GroupCreator
 
                 groupNode = tvGroupings.Nodes(numOffset)
                 If m_UseNames Then
-                    groupNode.Nodes.Add(m_hashDataTable(participantLVI.Tag))
+                    groupNode.Nodes.Add(m_userDictionary(participantLVI.Tag))
                 Else
                     groupNode.Nodes.Add(participantLVI.Tag)
                 End If

@@ -92,8 +92,7 @@ Public Class LogSender
             ' against the original file sizes, not the compressed ones.
             Dim nMaxLogFileSize As Int32 = 50 * 1024 * 1024 * 10 'When this size is reached no more files will be sent
             Dim nCurrentSendSize As Int32 = 0
-            ' 100*1024 = 102,400 bytes. The same number is written out in the numOfChunks
-            ' calculation, so both must change together.
+            ' 100*1024 = 102,400 bytes. The numOfChunks calculation divides by this size too.
             Dim nMaxChunkSize As Int32 = 100 * 1024 'this is the chunk size being sent every time a webservice call occurs
             Dim nChunkBytesRead As Int32 = 0
 
@@ -178,7 +177,7 @@ Public Class LogSender
                 If Not s.Equals(String.Empty) Then
                     Dim fileinfo As New IO.FileInfo(s)
                     ' For example, 250,000 bytes / 102,400 = 2.44, which rounds up to 3 chunks.
-                    Dim numOfChunks As Integer = Math.Ceiling(fileinfo.Length / 102400)
+                    Dim numOfChunks As Integer = Math.Ceiling(fileinfo.Length / nMaxChunkSize)
                     If Not CloseDialog Then
                         statusUpdate = New UpdateStatusDel(AddressOf Me.UpdateStatus)
                         Try
@@ -340,9 +339,9 @@ Public Class LogSender
 
                                 '// close dialog if error
                                 If nErrCode <> 0 And Not CloseDialog Then
-                                    Dim errSend2 As New ErrorSendDel(AddressOf Me.ErrorSend)
+                                    Dim errSend As New ErrorSendDel(AddressOf Me.ErrorSend)
                                     Try
-                                        Me.Invoke(errSend2, nErrCode, sRetMessage)
+                                        Me.Invoke(errSend, nErrCode, sRetMessage)
                                     Catch ex As Exception
                                         NordeDor.Common.Log.WriteException(ex)
                                     End Try
@@ -369,8 +368,8 @@ Public Class LogSender
                         ' Runs after both Using blocks have closed the file, and also after an
                         ' error or a cancel.
                         IO.File.Delete(s)
-                    Catch ex2 As Exception
-                        NordeDor.Common.Log.WriteException(ex2)
+                    Catch ex As Exception
+                        NordeDor.Common.Log.WriteException(ex)
                     End Try
 
                 End If

@@ -759,11 +759,11 @@ Partial Public Class NordeDorControls
         If PrivateNotesIsUndocked Then
             ' Undocked means the panel is not in Me.Controls. The assignment expects its parent to
             ' be a FloatingTaskPane and throws otherwise.
-            Dim x As FloatingTaskPane = pnlPrivateNotes.Parent
-            If x.WindowState = Windows.Forms.FormWindowState.Minimized Then
-                x.WindowState = Windows.Forms.FormWindowState.Normal
+            Dim floatingPane As FloatingTaskPane = pnlPrivateNotes.Parent
+            If floatingPane.WindowState = Windows.Forms.FormWindowState.Minimized Then
+                floatingPane.WindowState = Windows.Forms.FormWindowState.Normal
             End If
-            x.Activate()
+            floatingPane.Activate()
         Else
             SelectPrivateNotes()
         End If
@@ -778,11 +778,11 @@ Partial Public Class NordeDorControls
 
     Private Sub ActivateChat()
         If ChatIsUndocked Then
-            Dim x As FloatingTaskPane = pnlChat.Parent
-            If x.WindowState = Windows.Forms.FormWindowState.Minimized Then
-                x.WindowState = Windows.Forms.FormWindowState.Normal
+            Dim floatingPane As FloatingTaskPane = pnlChat.Parent
+            If floatingPane.WindowState = Windows.Forms.FormWindowState.Minimized Then
+                floatingPane.WindowState = Windows.Forms.FormWindowState.Normal
             End If
-            x.Activate()
+            floatingPane.Activate()
         Else
             SelectChat()
         End If

@@ -139,7 +139,7 @@ Public Class ServerCon
     Friend Shared ReadOnly Property SessionDoc() As frmDocument
         Get
 
-            For Each child As Form In CType(NordeDor.UI.mdiNORDEDOR.Instance, Form).MdiChildren
+            For Each child As Form In NordeDor.UI.mdiNORDEDOR.Instance.MdiChildren
                 If TypeOf child Is frmDocument AndAlso CType(child, frmDocument).Inboxes.dScroll IsNot Nothing Then
                     If CType(child, frmDocument).Inboxes.dScroll.InSession Then
                         Return CType(child, frmDocument)
@@ -197,7 +197,7 @@ Public Class ServerCon
         Set(ByVal Value As Boolean)
             m_SignedOn = Value
 
-            CType(mdiNORDEDOR.Instance, mdiNORDEDOR).SetMenusAndToolbarState()
+            mdiNORDEDOR.Instance.SetMenusAndToolbarState()
         End Set
     End Property
 
@@ -224,7 +224,7 @@ Public Class ServerCon
         Set(ByVal Value As Boolean)
             'kill menu items
             If Value = False Then
-                CType(mdiNORDEDOR.Instance, mdiNORDEDOR).RaiseCloseSessionWindows()
+                mdiNORDEDOR.Instance.RaiseCloseSessionWindows()
                 ' This must run before the loop below clears the documents' InSession flags. After
                 ' that, InSession is False and SessionDoc is Nothing. A participant leaving gets
                 ' browsing and non-session notebook viewing back.
@@ -232,7 +232,7 @@ Public Class ServerCon
                     ParticipantBrowsing = True
                     CanViewNonSessionNB = True
                 End If
-                For Each child As Form In CType(mdiNORDEDOR.Instance, Form).MdiChildren
+                For Each child As Form In mdiNORDEDOR.Instance.MdiChildren
                     If TypeOf child Is frmDocument Then
                         Dim mdiChild As frmDocument = CType(child, frmDocument)
                         If mdiChild.Inboxes.dScroll IsNot Nothing AndAlso mdiChild.Inboxes.dScroll.InSession Then
@@ -247,7 +247,7 @@ Public Class ServerCon
                                 mdiChild.AnimationTimeline.InSession = False
                             End If
                             ' Only the active document's items are re-enabled here.
-                            If CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild Is mdiChild Then
+                            If mdiNORDEDOR.Instance.ActiveMdiChild Is mdiChild Then
                                 mdiChild.EnableDocumentItems()
                             End If
                         End If
@@ -352,15 +352,15 @@ Public Class ServerCon
             ' For a participant, non-session notebooks are turned on or off here. The session
             ' document itself is never touched.
             If (Not SessionDoc Is Nothing) AndAlso (SessionDoc.Moderator = False) Then
-                For Each child As Form In CType(mdiNORDEDOR.Instance, Form).MdiChildren
+                For Each child As Form In mdiNORDEDOR.Instance.MdiChildren
                     If TypeOf child Is frmDocument AndAlso (CType(child, frmDocument).Inboxes.dScroll Is Nothing OrElse Not CType(child, frmDocument).Inboxes.dScroll.InSession) Then
 
                         ' A notebook is active only if viewing is allowed and the client is not
                         ' synch-locked. For example, Value True while locked still gives Active
                         ' False.
                         CType(child, frmDocument).Active = Value AndAlso NordeDor.UI.mdiNORDEDOR.MySynchState <> SynchState.synchLocked
-                        If child Is CType(mdiNORDEDOR.Instance, Form).ActiveMdiChild Then
-                            CType(mdiNORDEDOR.Instance, mdiNORDEDOR).SetMenusAndToolbarState()
+                        If child Is mdiNORDEDOR.Instance.ActiveMdiChild Then
+                            mdiNORDEDOR.Instance.SetMenusAndToolbarState()
                             If TypeOf child Is frmDocument Then
                                 CType(child, frmDocument).EnableDocumentItems()
                             End If

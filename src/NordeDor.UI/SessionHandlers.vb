@@ -46,10 +46,10 @@ Partial Public Class SessionHandlers
         ' Only one session is allowed per client. retValue stays False, and the cursor is reset at
         ' the end.
         If ServerCon.InSession Then
-            MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.YouMayOnlyBeInOneSessionAtATime, My.Resources.Session, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show(mdiNORDEDOR.Instance.ActiveMdiChild, My.Resources.YouMayOnlyBeInOneSessionAtATime, My.Resources.Session, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Cursor.Current = Cursors.WaitCursor
         ElseIf mInSession Then
-            Dim rValue As DialogResult = MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.SessionExistsJoin, My.Resources.Session, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            Dim rValue As DialogResult = MessageBox.Show(mdiNORDEDOR.Instance.ActiveMdiChild, My.Resources.SessionExistsJoin, My.Resources.Session, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
             Cursor.Current = Cursors.WaitCursor
             If rValue = DialogResult.Yes Then
                 retValue = JoinSession(mClassID, mClassName, mModerator, mInSession, False, mUsingMedia)
@@ -118,7 +118,7 @@ Partial Public Class SessionHandlers
         Cursor.Current = Cursors.WaitCursor
 
         If inSession Then
-            Dim rValue As DialogResult = MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.SessionExistsJoin, My.Resources.Session, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            Dim rValue As DialogResult = MessageBox.Show(mdiNORDEDOR.Instance.ActiveMdiChild, My.Resources.SessionExistsJoin, My.Resources.Session, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
             If rValue = DialogResult.Yes Then
                 retValue = Session_Join(mClassID, mClassName, mModerator)
             Else
@@ -169,7 +169,7 @@ Partial Public Class SessionHandlers
         Dim retValue As Boolean = False
         Try
             If isBlocked Then
-                MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.AccessToClassBlocked, My.Resources.Resources.Warning)
+                MessageBox.Show(mdiNORDEDOR.Instance.ActiveMdiChild, My.Resources.AccessToClassBlocked, My.Resources.Resources.Warning)
                 Cursor.Current = Cursors.WaitCursor
                 retValue = False
                 ' Exit Try jumps to the code after End Try, where retValue is still False.
@@ -177,7 +177,7 @@ Partial Public Class SessionHandlers
             End If
 
             If ServerCon.InSession Then
-                MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.YouMayOnlyBeInOneSessionAtATime, My.Resources.Session, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(mdiNORDEDOR.Instance.ActiveMdiChild, My.Resources.YouMayOnlyBeInOneSessionAtATime, My.Resources.Session, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Cursor.Current = Cursors.WaitCursor
                 retValue = False
                 Exit Try
@@ -193,7 +193,7 @@ Partial Public Class SessionHandlers
                 ' The caller's isUsingMedia is replaced by the server's value for the class.
                 isUsingMedia = av.GetClassUsingMedia(mClassID)
                 If confirmedSession = False Then
-                    MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.SorryClassNoLonger, My.Resources.Resources.Warning, MessageBoxButtons.OK)
+                    MessageBox.Show(mdiNORDEDOR.Instance.ActiveMdiChild, My.Resources.SorryClassNoLonger, My.Resources.Resources.Warning, MessageBoxButtons.OK)
                     retValue = False
                 ' Do we have a moderator?
                 ElseIf Not (mModerator = CUserType.GUEST) Then
@@ -238,7 +238,7 @@ Partial Public Class SessionHandlers
             End If
         Catch ex As Exception
             Log.WriteException(ex)
-            MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.ErrorOccuredJoingSession & ex.Message, My.Resources.JoinSession)
+            MessageBox.Show(mdiNORDEDOR.Instance.ActiveMdiChild, My.Resources.ErrorOccuredJoingSession & ex.Message, My.Resources.JoinSession)
             retValue = False
         End Try
 
@@ -246,7 +246,7 @@ Partial Public Class SessionHandlers
         If retValue AndAlso ServerCon.InSession Then
             ' Only non-guests get the answer-management image changed.
             If Not mModerator = CUserType.GUEST Then
-                CType(mdiNORDEDOR.Instance, mdiNORDEDOR).bAnswerManagement.ImageIndex = 3
+                mdiNORDEDOR.Instance.bAnswerManagement.ImageIndex = 3
             End If
             If ServerCon.SessionX.MediaActive Then
                 ServerCon.SessionX.oSessionMedia.BringToFront()
@@ -275,7 +275,7 @@ Partial Public Class SessionHandlers
             Log.WriteException(ex)
             MessageBox.Show(My.Resources.ErrorCreatingPrepareNotesFilm, My.Resources.ErrorMsg, MessageBoxButtons.OK)
         End Try
-        CType(mdiNORDEDOR.Instance, mdiNORDEDOR).Activate()
+        mdiNORDEDOR.Instance.Activate()
         Cursor.Current = Cursors.Default
         ServerCon.SessionX.bSesDocCreated = True
     End Sub
@@ -288,9 +288,9 @@ Partial Public Class SessionHandlers
     Private Shared Sub ErrorHandling(ByVal RetCode As Integer)
 #Region "Item Condition Code"
         If RetCode = 900000102 Then
-            CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ForcedOffline(RetCode)
+            mdiNORDEDOR.Instance.ForcedOffline(RetCode)
         ElseIf Errors.IsCommunicationError(RetCode) Then
-            CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ForcedOffline(RetCode)
+            mdiNORDEDOR.Instance.ForcedOffline(RetCode)
         Else
             Log.WriteError(Errors.getMessage(RetCode))
             MessageBox.Show(Errors.getMessage(RetCode), My.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -330,7 +330,7 @@ Partial Public Class SessionHandlers
     ''' closingDocument: the session notebook is closing, so its title is left alone.
     ''' </summary>
     Public Shared Sub Session_End(ByVal mClassID As Guid, ByVal closingDocument As Boolean)
-        Dim main As mdiNORDEDOR = CType(mdiNORDEDOR.Instance, mdiNORDEDOR)
+        Dim main As mdiNORDEDOR = mdiNORDEDOR.Instance
         Try
             If ServerCon.InSession AndAlso ServerCon.SessionX IsNot Nothing Then
                 Dim doc As frmDocument = ServerCon.SessionDoc
@@ -375,7 +375,7 @@ Partial Public Class SessionHandlers
     ''' panes join the main window; they leave it when the session ends (ServerCon.InSession).
     ''' </summary>
     Private Shared Function OpenSession(ByVal session As SessionClass, ByVal mClassName As String, ByVal mClassID As Guid, ByVal mUserType As CUserType, ByVal isSession As Boolean, ByVal join As Boolean) As Boolean
-        Dim main As mdiNORDEDOR = CType(mdiNORDEDOR.Instance, mdiNORDEDOR)
+        Dim main As mdiNORDEDOR = mdiNORDEDOR.Instance
         Try
             session.Advise(AddressOf main.ProcessEvent)
             session.AdviseErrorEvent(AddressOf main.ProcessErrorEvent)

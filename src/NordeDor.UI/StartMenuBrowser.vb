@@ -307,7 +307,7 @@ Public Class StartMenuBrowser
 
 #Region "Private properties..."
 
-    Private m_ImageKeyTree As Integer = 2
+    Private m_ImageKeyTree As Integer = IMAGESTARTPOS
     Private m_ImageKeyList As Integer = 2
 
 #End Region
@@ -317,7 +317,7 @@ Public Class StartMenuBrowser
     Private Sub Initialize()
         ' Per-program icon keys restart after the fixed ones, so the first icon added gets key
         ' "3".
-        ImageKeyTree = 2
+        ImageKeyTree = IMAGESTARTPOS
 
         InitializeStartmenuTreeView()
     End Sub

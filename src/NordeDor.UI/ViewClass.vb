@@ -200,8 +200,7 @@ Public Class ViewClass
     Public Overridable Function GetUserID(ByVal UserName As String) As Guid
         ' If no row has this name, FindString yields an empty string and the Guid constructor
         ' throws FormatException.
-        Dim temp As New Guid(FindString("NAME", "DCLASSID", UserName, ViewData))
-        Return temp
+        Return New Guid(FindString("NAME", "DCLASSID", UserName, ViewData))
 
     End Function
     Public Overridable Function ModeratorPrivelages(ByVal ClassID As Guid) As Boolean

@@ -43,20 +43,20 @@ Public Class audioManager
     Dim result As Integer = 0
 
     Try
-      Dim audiofilename As EncodeFile
+      Dim testEncodeFile As EncodeFile
 
-      audiofilename = New EncodeFile(Guid.NewGuid())
+      testEncodeFile = New EncodeFile(Guid.NewGuid())
 
-      If audiofilename.Success = False Then
+      If testEncodeFile.Success = False Then
         ' Only the exception message text is inspected. Any other encoder failure reports the
         ' generic code.
-        If audiofilename.ex.Message.Contains("80040154") Then
+        If testEncodeFile.ex.Message.Contains("80040154") Then
           result = 900000316    'NO Media Encoder MP3 Codec
         Else
           result = 900000317    'Encountered an unexpected problem encoding
         End If
       End If
-      audiofilename.Stop()
+      testEncodeFile.Stop()
 
       Dim devices As List(Of String)
 
@@ -308,8 +308,7 @@ Public Class audioManager
         Dim myAudioEvent As New StartAudio(False, audioID)
         ' Elapsed time since the warm-up-adjusted start. A start of 10:00:00 shifted by 1.5 s,
         ' committed at 10:30:00, gives "00:30:01.5000000".
-        Dim intoSession As String = DateTime.Now.Subtract(ServerCon.SessionDoc.Inboxes.dScroll.audioStartTime).ToString
-        myAudioEvent.intoSessionString = intoSession
+        myAudioEvent.intoSessionString = DateTime.Now.Subtract(ServerCon.SessionDoc.Inboxes.dScroll.audioStartTime).ToString
 
         ' The end event is transmitted while syncing is still active; syncing stops only
         ' afterwards.

@@ -222,7 +222,7 @@ Public Class clsDemonstrationMode
             ' The bandwidth mode must be set before HandleDemoCommand below, because
             ' StartDemonstration calls createFrame at once and createFrame reads theBandwidthMode.
             ' Bandwidth 1 means Low and any other value means High.
-            If cmd.Bandwidth = 1 Then
+            If cmd.Bandwidth = BandwidthMode.BandwidthType.Low Then
                 theBandwidthMode = New BandwidthMode("Low")
             Else
                 theBandwidthMode = New BandwidthMode("High")

@@ -13,8 +13,7 @@ Public Class exceptionHandling
 
     Public Shared Sub OnUnhandledException(ByVal sender As Object, ByVal e As UnhandledExceptionEventArgs)
 
-        Dim ex As Exception = CType(e.ExceptionObject, Exception)
-        If handleThisException(ex) = True Then
+        If handleThisException(CType(e.ExceptionObject, Exception)) = True Then
             Environment.Exit(-1)
         End If
 
@@ -22,8 +21,7 @@ Public Class exceptionHandling
 
 
     Public Shared Sub OnThreadException(ByVal sender As Object, ByVal e As ThreadExceptionEventArgs)
-        Dim ex As Exception = e.Exception
-        If handleThisException(ex) = True Then
+        If handleThisException(e.Exception) = True Then
             Environment.Exit(-1)
         End If
 
@@ -31,16 +29,14 @@ Public Class exceptionHandling
 
 
     Public Shared Sub MyApplication_UnhandledException(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs)
-        Dim ex As Exception = e.Exception
-        e.ExitApplication = handleThisException(ex)
+        e.ExitApplication = handleThisException(e.Exception)
         If e.ExitApplication Then Environment.Exit(-1)
     End Sub
 
     Public Shared Sub OnDispatcherException(sender As Object, e As DispatcherUnhandledExceptionEventArgs)
-        Dim ex As Exception = e.Exception
         ' Handled is the inverse of the exit decision, so the dispatcher keeps running only for
         ' cases that were absorbed here.
-        e.Handled = Not handleThisException(ex)
+        e.Handled = Not handleThisException(e.Exception)
         If Not e.Handled Then Environment.Exit(-1)
     End Sub
 

@@ -52,10 +52,9 @@ Partial Public Class mdiNORDEDOR
     End Sub
 
     Private Sub SetNotebookName(theNameObj As DefaultNotebookName)
-        Dim ct = ServerCon.SessionDoc.Inboxes
         ' The default title is applied only to a notebook with no file name, so a saved notebook
         ' keeps its own title.
-        If ct.dScroll.Book.fileName = String.Empty Then
+        If ServerCon.SessionDoc.Inboxes.dScroll.Book.fileName = String.Empty Then
             ServerCon.SessionDoc.Text = String.Format(My.Resources.eldemex.SessionFileNameFormat, theNameObj.DefaultName)
         End If
     End Sub

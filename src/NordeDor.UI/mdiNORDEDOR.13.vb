@@ -164,14 +164,14 @@ Partial Public Class mdiNORDEDOR
         ' Mode flags: MTI has vision, monitor and part control; MI has vision and part control
         ' without monitor; MTMode has monitor without vision; MT has vision without part control;
         ' Other covers the rest. bPartControl already implies vision.
-        Dim bool As Boolean = ServerCon.SignedOn AndAlso ServerCon.Srv.bVision
+        Dim bVision As Boolean = ServerCon.SignedOn AndAlso ServerCon.Srv.bVision
         Dim bMonitor As Boolean = ServerCon.SignedOn AndAlso ServerCon.Srv.bMonitor AndAlso ServerCon.User.nDUserTypeID <> 0
         Dim isStudentClass As Boolean = ServerCon.SignedOn AndAlso ServerCon.SessionDoc IsNot Nothing AndAlso ServerCon.SessionDoc.ClassUserType = 0
-        Dim bPartControl As Boolean = ServerCon.SignedOn AndAlso bool AndAlso HasModClass AndAlso Not isStudentClass
-        Dim MTI As Boolean = bool And bMonitor And bPartControl
-        Dim MI = bool And Not bMonitor And bPartControl
-        Dim MTMode = Not bool And bMonitor
-        Dim MT As Boolean = bool And Not bPartControl
+        Dim bPartControl As Boolean = ServerCon.SignedOn AndAlso bVision AndAlso HasModClass AndAlso Not isStudentClass
+        Dim MTI As Boolean = bVision And bMonitor And bPartControl
+        Dim MI = bVision And Not bMonitor And bPartControl
+        Dim MTMode = Not bVision And bMonitor
+        Dim MT As Boolean = bVision And Not bPartControl
         Dim Other = Not (MTI Or MI Or MTMode Or MT)
 
         rbLastColorsUsed.Left = 3
@@ -389,11 +389,11 @@ Partial Public Class mdiNORDEDOR
         Dim pushedItemsList As List(Of ElviLio.Commands.AManagement) = frmBasicPartPanelManagement.PushedItems
         Dim notebook As New NoteBook
         Try
-            For Each amagament As ElviLio.Commands.AManagement In pushedItemsList
+            For Each pushedItem As ElviLio.Commands.AManagement In pushedItemsList
                 ' One decrement per management entry, not per page. An exception partway leaves
                 ' the counter partly reduced and nothing saved.
                 frmBasicPartPanelManagement.countNewPushed -= 1
-                Dim pageList = amagament.ReceivedPages
+                Dim pageList = pushedItem.ReceivedPages
                 For Each page In pageList
                     ' Fresh IDs keep pages from different submissions distinct inside the one
                     ' notebook. An empty list still saves an empty notebook.

@@ -53,7 +53,7 @@ Partial Public Class mdiNORDEDOR
                             ' saved state, so it is handled as unsaved work.
                             nb.isModified = True
                             nb.fileName = Nothing
-                            Dim docUIGood As New frmDocument(newName, Nothing, String.Empty, CUserType.utTeacher, nb)
+                            Dim recoveredDoc As New frmDocument(newName, Nothing, String.Empty, CUserType.utTeacher, nb)
                             nb.hasBeenSaved = False
                             ' The autosave file is deleted only after the document window has been
                             ' built from it. If loading fails (RetCode <> 0) or the window
@@ -427,11 +427,11 @@ Partial Public Class mdiNORDEDOR
 
     Private Sub StudentMargin_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles StudentMargin.LostFocus
         If TypeOf (Me.ActiveMdiChild) Is frmDocument Then
-            Dim mdm As frmDocument = CType(Me.ActiveMdiChild, frmDocument)
-            If mdm IsNot Nothing Then
-                Dim canInsert = mdm.Inboxes.canInsert
+            Dim activeDoc As frmDocument = CType(Me.ActiveMdiChild, frmDocument)
+            If activeDoc IsNot Nothing Then
+                Dim canInsert = activeDoc.Inboxes.canInsert
                 ' A background can be inserted outside a session, or in one only by the moderator.
-                Dim insertBackground = canInsert AndAlso (Not mdm.Inboxes.dScroll.InSession Or mdm.Moderator)
+                Dim insertBackground = canInsert AndAlso (Not activeDoc.Inboxes.dScroll.InSession Or activeDoc.Moderator)
 
                 mnuInsertLink.Enabled = canInsert
                 mnuInsertImage.Enabled = canInsert
@@ -440,7 +440,7 @@ Partial Public Class mdiNORDEDOR
 
                 mnuInsertBackground.Enabled = Not InReplay And insertBackground
                 ' Embedded polls are never inserted during replay or inside a session.
-                btnInsertEmbeddedPoll.Enabled = (Not InReplay) AndAlso canInsert AndAlso Not mdm.Inboxes.dScroll.InSession
+                btnInsertEmbeddedPoll.Enabled = (Not InReplay) AndAlso canInsert AndAlso Not activeDoc.Inboxes.dScroll.InSession
 
             End If
         End If
@@ -567,13 +567,13 @@ Partial Public Class mdiNORDEDOR
             With Instance
                 .Enabled_WebBrowser()
                 If TypeOf (.ActiveMdiChild) Is frmDocument Then
-                    Dim self As frmDocument = TryCast(Me.ActiveMdiChild, frmDocument)
+                    Dim activeDoc As frmDocument = TryCast(Me.ActiveMdiChild, frmDocument)
                     .mnuInsertLink.Enabled = StudentMargin.canInsert
                     .mnuInsertImage.Enabled = StudentMargin.canInsert
                     .mnuInsertBackground.Enabled = Not InReplay() And (StudentMargin.canInsert)
                     .bPalette.Enabled = StudentMargin.canInsert
                     .mnuInsertScreenGrab.Enabled = StudentMargin.canInsert
-                    btnInsertEmbeddedPoll.Enabled = (Not InReplay()) AndAlso self.Inboxes.canInsert AndAlso Not self.Inboxes.dScroll.InSession
+                    btnInsertEmbeddedPoll.Enabled = (Not InReplay()) AndAlso activeDoc.Inboxes.canInsert AndAlso Not activeDoc.Inboxes.dScroll.InSession
                 End If
             End With
 
@@ -602,7 +602,7 @@ Partial Public Class mdiNORDEDOR
             StatusWindow.ResetNotificationsQueue()
             ' Both handlers are removed whichever fires first, so neither runs again for this
             ' popup.
-            RemoveHandler CType(_NotifyIcon, Form).FormClosing, AddressOf _notifyIcon_Formclosing
+            RemoveHandler _NotifyIcon.FormClosing, AddressOf _notifyIcon_Formclosing
             RemoveHandler _NotifyIcon.CloseButtonClick, AddressOf _notifyIcon_CloseButtonClick
         Catch ex As Exception
             Log.WriteException(ex)
@@ -611,7 +611,7 @@ Partial Public Class mdiNORDEDOR
 
     Private Sub _notifyIcon_CloseButtonClick(sender As Object, e As EventArgs)
         Try
-            RemoveHandler CType(_NotifyIcon, Form).FormClosing, AddressOf _notifyIcon_Formclosing
+            RemoveHandler _NotifyIcon.FormClosing, AddressOf _notifyIcon_Formclosing
             RemoveHandler _NotifyIcon.CloseButtonClick, AddressOf _notifyIcon_CloseButtonClick
             ' tClosedTime is set to 30 seconds after the close click.
             tClosedTime = DateTime.Now.AddSeconds(30)

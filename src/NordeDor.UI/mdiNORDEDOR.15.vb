@@ -212,66 +212,66 @@ Partial Public Class mdiNORDEDOR
         If frmMonitor2.Instance IsNot Nothing Then
             ' Monitor actions are passed to the monitor window by command name. When that window
             ' isn't open, the click does nothing.
-            CType(frmMonitor2.Instance, frmMonitor2).ExecuteCommand("WksList_AppBlock_Click", Nothing)
+            frmMonitor2.Instance.ExecuteCommand("WksList_AppBlock_Click", Nothing)
         End If
     End Sub
 
     Private Sub WksStatusWindow_Attention_Click(ByVal arr As ArrayList) Handles WksStatusWindow.Attention_Click
         If frmMonitor2.Instance IsNot Nothing Then
-            CType(frmMonitor2.Instance, frmMonitor2).ExecuteCommand("WksList_Attention_Click", Nothing)
+            frmMonitor2.Instance.ExecuteCommand("WksList_Attention_Click", Nothing)
         End If
     End Sub
 
     Private Sub WksStatusWindow_DetailScreenshot_Click(ByVal arr As ArrayList) Handles WksStatusWindow.DetailScreenshot_Click
         If frmMonitor2.Instance IsNot Nothing Then
-            CType(frmMonitor2.Instance, frmMonitor2).ExecuteCommand("WksList_DetailSS_Click", Nothing)
+            frmMonitor2.Instance.ExecuteCommand("WksList_DetailSS_Click", Nothing)
         End If
     End Sub
 
     Private Sub WksStatusWindow_Refresh_Click() Handles WksStatusWindow.Refresh_Click
         If frmMonitor2.Instance IsNot Nothing Then
-            CType(frmMonitor2.Instance, frmMonitor2).ExecuteCommand("bRefresh", Nothing)
+            frmMonitor2.Instance.ExecuteCommand("bRefresh", Nothing)
         End If
     End Sub
 
     Private Sub WksStatusWindow_OpenURL_Click() Handles WksStatusWindow.OpenURL_Click
         If frmMonitor2.Instance IsNot Nothing Then
-            CType(frmMonitor2.Instance, frmMonitor2).ExecuteCommand("WksList_mnuOpenURL_Click", Nothing)
+            frmMonitor2.Instance.ExecuteCommand("WksList_mnuOpenURL_Click", Nothing)
         End If
     End Sub
 
     Private Sub WksStatusWindow_OpenApplications_Click() Handles WksStatusWindow.OpenApplications_Click
         If frmMonitor2.Instance IsNot Nothing Then
-            CType(frmMonitor2.Instance, frmMonitor2).ExecuteCommand("WksList_mnuOpenApplications_Click", Nothing)
+            frmMonitor2.Instance.ExecuteCommand("WksList_mnuOpenApplications_Click", Nothing)
         End If
     End Sub
 
     Private Sub WksStatusWindow_CloseApplications_Click() Handles WksStatusWindow.CloseApplications_Click
         If frmMonitor2.Instance IsNot Nothing Then
-            CType(frmMonitor2.Instance, frmMonitor2).ExecuteCommand("WksList_mnuCloseApplications_CLick", Nothing)
+            frmMonitor2.Instance.ExecuteCommand("WksList_mnuCloseApplications_CLick", Nothing)
         End If
     End Sub
 
     Private Sub WksStatusWindow_ShutdownWks_Click() Handles WksStatusWindow.ShutDownWks_Click
         If frmMonitor2.Instance IsNot Nothing Then
-            CType(frmMonitor2.Instance, frmMonitor2).ExecuteCommand("WksList_mnuShutdown_Click", Nothing)
+            frmMonitor2.Instance.ExecuteCommand("WksList_mnuShutdown_Click", Nothing)
         End If
     End Sub
 
     Private Sub WksStatusWindow_UrlFiltering_Click(ByVal arr As ArrayList) Handles WksStatusWindow.UrlFiltering_Click
         If frmMonitor2.Instance IsNot Nothing Then
-            CType(frmMonitor2.Instance, frmMonitor2).ExecuteCommand("WksList_UrlWhiteList_Click", Nothing)
+            frmMonitor2.Instance.ExecuteCommand("WksList_UrlWhiteList_Click", Nothing)
         End If
     End Sub
 
     Private Sub WksStatusWindow_SendFiles_Click() Handles WksStatusWindow.SendFiles_Click
         If frmMonitor2.Instance IsNot Nothing Then
-            CType(frmMonitor2.Instance, frmMonitor2).ExecuteCommand("WksList_SendFiles_Click", Nothing)
+            frmMonitor2.Instance.ExecuteCommand("WksList_SendFiles_Click", Nothing)
         End If
     End Sub
     Private Sub WksStatusWindow_RequestFiles_Click() Handles WksStatusWindow.RequestFiles_Click
         If frmMonitor2.Instance IsNot Nothing Then
-            CType(frmMonitor2.Instance, frmMonitor2).ExecuteCommand("WksList_RequestFiles_Click", Nothing)
+            frmMonitor2.Instance.ExecuteCommand("WksList_RequestFiles_Click", Nothing)
         End If
     End Sub
 #End Region
@@ -286,7 +286,7 @@ Partial Public Class mdiNORDEDOR
         Dim ds As DataSet = New DataSet()
 
         Dim dt As DataTable = New DataTable()
-        Dim oDelOut As New List(Of String)
+        Dim nodesInControl As New List(Of String)
         Dim bDenied As Boolean = False
 
         Dim remove As Boolean = False
@@ -304,11 +304,11 @@ Partial Public Class mdiNORDEDOR
                     For i As Integer = 0 To dt.Rows.Count - 1
 
                         If selectedUsers.ContainsKey(CStr(dt.Rows(i)("NodeID"))) Then
-                            oDelOut.Add(CStr(dt.Rows(i)("NodeID")))
+                            nodesInControl.Add(CStr(dt.Rows(i)("NodeID")))
 
                         ElseIf dt.Rows(i)("RoleTypeID") = RoleType.Teacher Then
 
-                            oDelOut.Add(CStr(dt.Rows(i)("NodeID")))
+                            nodesInControl.Add(CStr(dt.Rows(i)("NodeID")))
 
                         End If
 
@@ -319,7 +319,7 @@ Partial Public Class mdiNORDEDOR
                         If dt.Rows(i)("RoleTypeID") = RoleType.Teacher AndAlso Not selectedUsers.ContainsKey(CStr(dt.Rows(i)("NodeID"))) Then
 
 
-                            oDelOut.Add(CStr(dt.Rows(i)("NodeID")))
+                            nodesInControl.Add(CStr(dt.Rows(i)("NodeID")))
 
                         End If
 
@@ -329,11 +329,11 @@ Partial Public Class mdiNORDEDOR
             End If
 
             Dim participantCmd As ParticipantControl
-            participantCmd = New ParticipantControl(oDelOut)
+            participantCmd = New ParticipantControl(nodesInControl)
             SessionDoc.transmitCmd(participantCmd)
             '             If everyone that this was sent out to was denied control then the partpanelmanagement box should be closed
             Try
-                StatusWindow.ProcessControlList(oDelOut)
+                StatusWindow.ProcessControlList(nodesInControl)
             Catch ex As Exception
                 Log.WriteException(ex)
             End Try
@@ -362,7 +362,7 @@ Partial Public Class mdiNORDEDOR
 
             ' This count includes the teachers added above, so it is zero only when the list holds
             ' no node at all.
-            StatusWindow.inPartControl = oDelOut.Count
+            StatusWindow.inPartControl = nodesInControl.Count
 
 
             ' State 1 is used only when nobody is listed and the participant control window is
@@ -484,10 +484,10 @@ Partial Public Class mdiNORDEDOR
     Public Sub pAsyncReturn(info As AsyncCallObj)
         ' Only transaction 14 (image) and 45 (participant synch) are handled. Any other value is
         ' dropped without notice.
-        Dim i As Integer = info.Tran
-        If (i = 14) Then
+        Dim transaction As Integer = info.Tran
+        If (transaction = 14) Then
             ProcessAsyncImageReturn(info.obj_1)
-        ElseIf (i = 45) Then
+        ElseIf (transaction = 45) Then
             ProcessAsyncParticipantSynch(info.obj_1)
         End If
     End Sub

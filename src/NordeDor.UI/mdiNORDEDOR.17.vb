@@ -42,9 +42,9 @@ Partial Public Class mdiNORDEDOR
                 ' session carries on.
                 MessageBox.Show(Me, Errors.getMessage(ErrorCode), My.Resources.meltenex.AudioBroadcastErr)
             Case Else
-                Dim formClosed As DialogResult
-                formClosed = MessageBox.Show(Errors.getMessage(ErrorCode), My.Resources.meltenex.CommunicationError, MessageBoxButtons.RetryCancel)
-                If formClosed = DialogResult.Cancel Then
+                Dim response As DialogResult
+                response = MessageBox.Show(Errors.getMessage(ErrorCode), My.Resources.meltenex.CommunicationError, MessageBoxButtons.RetryCancel)
+                If response = DialogResult.Cancel Then
                     Dim res As DialogResult = MessageBox.Show(My.Resources.eldemex.WillTerminateSessionDoYouWantToQuit, My.Resources.Resources.NordeDor, MessageBoxButtons.YesNo)
                     If res = DialogResult.Yes Then
                         ' The demonstration is closed before the session quits. The document
@@ -64,7 +64,7 @@ Partial Public Class mdiNORDEDOR
                         ' Declining to quit keeps the session and retries the connection.
                         ServerCon.SessionX.ReTry()
                     End If
-                ElseIf formClosed = DialogResult.Retry Then
+                ElseIf response = DialogResult.Retry Then
                     ServerCon.SessionX.ReTry()
                 End If
         End Select
@@ -82,16 +82,16 @@ Partial Public Class mdiNORDEDOR
         ' is marked dirty, because this method does not look up which page holds the image.
         Dim d As frmDocument = Nothing
         ' CType throws if the argument is neither Nothing nor a GraphicsObject.
-        Dim i As GraphicsObject = CType(imgObject, GraphicsObject)
+        Dim loadedObject As GraphicsObject = CType(imgObject, GraphicsObject)
         If TypeOf ActiveMdiChild Is frmDocument Then
             d = CType(ActiveMdiChild, frmDocument)
 
             If Not d.Inboxes.localTool.activeReplay Then
-                Dim index As Integer = d.CurrentPage.iList.IndexOf(i)
+                Dim index As Integer = d.CurrentPage.iList.IndexOf(loadedObject)
                 If index <> -1 Then
-                    Dim np As Page = d.Inboxes.dScroll.CurrentPage
-                    If Not np Is Nothing Then
-                        np.IsDirty = True
+                    Dim currentPage As Page = d.Inboxes.dScroll.CurrentPage
+                    If Not currentPage Is Nothing Then
+                        currentPage.IsDirty = True
                     End If
                     d.Inboxes.dScroll.refresh()
 
@@ -101,9 +101,9 @@ Partial Public Class mdiNORDEDOR
                         frmProjectorMode.Instance.redraw()
                     End If
                 ElseIf ServerCon.SessionDoc IsNot Nothing Then
-                    For Each pded As Page In ServerCon.SessionDoc.Inboxes.dScroll.Book.GetPages()
-                        If Not pded.IsDirty Then
-                            pded.IsDirty = True
+                    For Each sessionPage As Page In ServerCon.SessionDoc.Inboxes.dScroll.Book.GetPages()
+                        If Not sessionPage.IsDirty Then
+                            sessionPage.IsDirty = True
                         End If
                     Next
                 End If
@@ -233,16 +233,16 @@ Partial Public Class mdiNORDEDOR
     Private Sub cbZoom_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbZoom.Click
         Dim combo As ComboBoxItem = DirectCast(sender, ComboBoxItem)
         Dim index As Integer = combo.SelectedIndex
-        Dim ri As ArrayList = RibbonControl1.RibbonStrip.GetItems(cbZoom.GlobalName, cbZoom.GetType(), True)
-        For Each t As Object In ri
-            Dim ct As ComboBoxItem = DirectCast(t, ComboBoxItem)
+        Dim zoomCombos As ArrayList = RibbonControl1.RibbonStrip.GetItems(cbZoom.GlobalName, cbZoom.GetType(), True)
+        For Each t As Object In zoomCombos
+            Dim zoomCombo As ComboBoxItem = DirectCast(t, ComboBoxItem)
             ' The handler is detached while the index is assigned, in case that assignment
             ' raises Click again. Removing and then re-adding leaves a copy with one
             ' subscription holding one. A copy with none gains one, so after the first click
             ' every copy is wired to this handler.
-            RemoveHandler ct.Click, AddressOf cbZoom_Click
-            ct.SelectedIndex = index
-            AddHandler ct.Click, AddressOf cbZoom_Click
+            RemoveHandler zoomCombo.Click, AddressOf cbZoom_Click
+            zoomCombo.SelectedIndex = index
+            AddHandler zoomCombo.Click, AddressOf cbZoom_Click
         Next
         SetZoom()
     End Sub
@@ -661,13 +661,13 @@ Partial Public Class mdiNORDEDOR
                         If classStart IsNot Nothing Then classStart.Dispose()
                     End Try
                 Else
-                    Dim student As frmSessionAdvanced2
+                    Dim classStart As frmSessionAdvanced2
                     If nb IsNot Nothing Then
-                        student = New frmSessionAdvanced2(nb, name, My.Resources.Resources.StartSession, False)
+                        classStart = New frmSessionAdvanced2(nb, name, My.Resources.Resources.StartSession, False)
                     Else
-                        student = New frmSessionAdvanced2
+                        classStart = New frmSessionAdvanced2
                     End If
-                    If student.RetCode = 0 Then
+                    If classStart.RetCode = 0 Then
                         Try
                             If Not frmMOD.Instance Is Nothing Then
                                 Dim mainCenter As Integer
@@ -682,16 +682,16 @@ Partial Public Class mdiNORDEDOR
                             Log.WriteException(ex)
                         End Try
                         Dim res As DialogResult = Windows.Forms.DialogResult.None
-                        res = student.ShowDialog(Me)
+                        res = classStart.ShowDialog(Me)
                         If (res = Windows.Forms.DialogResult.Cancel AndAlso sbpSave.Text = "Pending PPt Import...") Then
                             sbpSave.Text = String.Empty
                         End If
-                    ElseIf student.RetCode = 900000102 Then
+                    ElseIf classStart.RetCode = 900000102 Then
                         ForcedOffline(900000102)
                     Else
-                        MessageBox.Show(Me, Errors.getMessage(student.RetCode), My.Resources.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show(Me, Errors.getMessage(classStart.RetCode), My.Resources.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
-                    student.Dispose()
+                    classStart.Dispose()
                 End If
             End If
             ' Focus moves to the session document whenever one exists, even after a cancelled

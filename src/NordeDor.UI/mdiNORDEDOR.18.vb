@@ -416,11 +416,11 @@ Partial Public Class mdiNORDEDOR
         ' Only one print window exists at a time. If one is open it is brought forward and no
         ' second one is created.
         If frmPrint.instance Is Nothing Then
-            Dim prf As New frmPrint
-            prf.Owner = Me
+            Dim printForm As New frmPrint
+            printForm.Owner = Me
 
             Try
-                prf.ShowDialog()
+                printForm.ShowDialog()
             Catch ex As Exception
                 Log.WriteException(ex)
                 MessageBox.Show(My.Resources.welleto.OperationCancelled)
@@ -529,7 +529,7 @@ Partial Public Class mdiNORDEDOR
     Private Sub OpenPreparedNotes()
         UpdatePreviewAnimation()
         Me.Cursor = Cursors.WaitCursor
-        Dim abc As NoteBook
+        Dim preparedNotebook As NoteBook
         Dim dlgRes As DialogResult
         If ServerCon.InSession Then
             'if an active session then create prepare note dialog
@@ -565,7 +565,7 @@ Partial Public Class mdiNORDEDOR
             dlgRes = frmIO.ShowDialog()
             Me.Owner = ownerTemp
             If dlgRes = Windows.Forms.DialogResult.OK Then
-                abc = frmIO.OpenedNotebook
+                preparedNotebook = frmIO.OpenedNotebook
             Else
                 Me.Cursor = Cursors.Default
                 Exit Sub
@@ -575,7 +575,7 @@ Partial Public Class mdiNORDEDOR
             ' Outside a session, the form used to start a session from the chosen notes depends on
             ' the server's monitor setting.
             If ServerCon.Srv.bMonitor Then
-                Dim frmCreateSession As New frmVisionMonitorStart2(abc, abc.PreparedNotesFileName, My.Resources.StartSession, False)
+                Dim frmCreateSession As New frmVisionMonitorStart2(preparedNotebook, preparedNotebook.PreparedNotesFileName, My.Resources.StartSession, False)
                 ' The session form reports a return code before it is shown. It is shown only on
                 ' 0. Code 900000102 is passed to ForcedOffline, and any other code is shown as an
                 ' error message.
@@ -588,7 +588,7 @@ Partial Public Class mdiNORDEDOR
                 End If
                 frmCreateSession.Dispose()
             Else
-                Dim frmCreateSession As New frmSessionAdvanced2(abc, abc.PreparedNotesFileName, My.Resources.StartSession, False)
+                Dim frmCreateSession As New frmSessionAdvanced2(preparedNotebook, preparedNotebook.PreparedNotesFileName, My.Resources.StartSession, False)
                 If frmCreateSession.RetCode = 0 Then
                     frmCreateSession.ShowDialog(Me)
                 ElseIf frmCreateSession.RetCode = 900000102 Then
@@ -654,7 +654,7 @@ Partial Public Class mdiNORDEDOR
     Public Sub SaveAll()
         UpdatePreviewAnimation()
         Cursor.Current = Cursors.WaitCursor
-        Dim b As Boolean
+        Dim saveFailed As Boolean
 
         Dim documentList As New List(Of frmDocument)
         For Each childForm In Me.MdiChildren
@@ -670,8 +670,8 @@ Partial Public Class mdiNORDEDOR
             Dim notebookForm As frmDocument = CType(Me.ActiveMdiChild, frmDocument)
             ' The active notebook is saved first. The first notebook that fails to save stops the
             ' whole run, and later notebooks are left unsaved.
-            b = Not notebookForm.Save()
-            If b Then
+            saveFailed = Not notebookForm.Save()
+            If saveFailed Then
                 Cursor.Current = Cursors.Default
                 Exit Sub
             End If
@@ -679,8 +679,8 @@ Partial Public Class mdiNORDEDOR
         End If
 
         For Each notebookForm In documentList
-            b = Not notebookForm.Save()
-            If b Then
+            saveFailed = Not notebookForm.Save()
+            If saveFailed Then
                 Cursor.Current = Cursors.Default
                 Exit Sub
             End If

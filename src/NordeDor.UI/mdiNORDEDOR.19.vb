@@ -42,14 +42,14 @@ Partial Public Class mdiNORDEDOR
                         End If
                         monitor.Dispose()
                     Else
-                        Dim cu As New ChatTypeUpdate(ServerCon.Preferences.MonitorChatDefault, False)
+                        Dim chatUpdate As New ChatTypeUpdate(ServerCon.Preferences.MonitorChatDefault, False)
                         ' The toast appears only when the chat notification state changed and the
                         ' Windows 8 launcher is visible. The chat type is applied either way.
-                        If monitor.ChatControl.NotificationStateChangeHelper(cu.ChatType) AndAlso ModernUIManager.IsWin8AndLauncherVisible() Then
+                        If monitor.ChatControl.NotificationStateChangeHelper(chatUpdate.ChatType) AndAlso ModernUIManager.IsWin8AndLauncherVisible() Then
                             ModernUIManager.sendToast(My.Resources.ChatEnabled)
                         End If
-                        monitor.ChatControl.UpdateChatType(cu)
-                        cu = Nothing
+                        monitor.ChatControl.UpdateChatType(chatUpdate)
+                        chatUpdate = Nothing
                     End If
                 Else
                     MessageBox.Show(Me, My.Resources.welleto.PleaseCloseMCR, My.Resources.NordeDor)
@@ -90,7 +90,7 @@ Partial Public Class mdiNORDEDOR
         End If
 
         ' A selection in the projector window takes precedence over the active document.
-        If isProjectorMode AndAlso CType(frmProjectorMode.Instance.Inboxes, BaseBox).hasSelection Then
+        If isProjectorMode AndAlso frmProjectorMode.Instance.Inboxes.hasSelection Then
             frmProjectorMode.Instance.Inboxes.Delete()
             Return
         End If
@@ -147,7 +147,7 @@ Partial Public Class mdiNORDEDOR
             Return
         End If
 
-        If isProjectorMode AndAlso CType(frmProjectorMode.Instance.Inboxes, BaseBox).hasSelection Then
+        If isProjectorMode AndAlso frmProjectorMode.Instance.Inboxes.hasSelection Then
             frmProjectorMode.Instance.Inboxes.Cut()
             Return
         End If
@@ -156,7 +156,7 @@ Partial Public Class mdiNORDEDOR
             Dim aChild As frmDocument = Me.ActiveMdiChild
             ' The student margin is stored on the active page before cutting so it goes with the
             ' page to the clipboard. Paste reads it back.
-            CType(aChild.Inboxes, BaseBox).dScroll.Book.GetPages(CType(aChild.Inboxes, BaseBox).dScroll.activePage).margin = StudentMargin.dScroll.Margin
+            aChild.Inboxes.dScroll.Book.GetPages(aChild.Inboxes.dScroll.activePage).margin = StudentMargin.dScroll.Margin
             If Not aChild.BuildingFilmStrip Or aChild.BuildingFilmStrip And Not aChild.Inboxes.Selected Then
                 If aChild.Inboxes.Selected And Not aChild.Inboxes.dScroll.InSession Then
                     If (aChild.CancelFromExistingAudio()) Then
@@ -189,7 +189,7 @@ Partial Public Class mdiNORDEDOR
             StudentMargin.Copy()
         ElseIf ExpandableNordeDorControls1.ChatHasFocus Then
             If TypeOf ActiveMdiChild Is frmDocument Then CType(ActiveMdiChild, frmDocument).ChatControl.Copy()
-        ElseIf isProjectorMode AndAlso CType(frmProjectorMode.Instance.Inboxes, BaseBox).hasSelection Then
+        ElseIf isProjectorMode AndAlso frmProjectorMode.Instance.Inboxes.hasSelection Then
             frmProjectorMode.Instance.Inboxes.Copy()
         ElseIf (Not Me.ActiveMdiChild Is Nothing) AndAlso TypeOf ActiveMdiChild Is frmDocument Then
             ' The margin is stored on the page before copying, for the same reason as in Cut.
@@ -208,7 +208,7 @@ Partial Public Class mdiNORDEDOR
             StudentMargin.Paste()
         ElseIf ExpandableNordeDorControls1.ChatHasFocus Then
             If TypeOf ActiveMdiChild Is frmDocument Then CType(ActiveMdiChild, frmDocument).ChatControl.Paste()
-        ElseIf isProjectorMode AndAlso CType(frmProjectorMode.Instance.Inboxes, BaseBox).hasSelection Then
+        ElseIf isProjectorMode AndAlso frmProjectorMode.Instance.Inboxes.hasSelection Then
             frmProjectorMode.Instance.Inboxes.Paste()
         ElseIf Not frmEmbedPage.instance Is Nothing Then
             If Not frmEmbedPage.instance.ActiveControl Is Nothing AndAlso TypeOf frmEmbedPage.instance.ActiveControl Is TextBox Then
@@ -239,12 +239,12 @@ Partial Public Class mdiNORDEDOR
             ' A plain paste is always allowed. A copied page is refused only when the document is
             ' in session and its object user type is teacher.
             If Not Clipboard.GetDataObject().GetDataPresent("NordeDorPage") Or
-                (Clipboard.GetDataObject().GetDataPresent("NordeDorPage") AndAlso Not (CType(aChild.Inboxes, BaseBox).dScroll.InSession And aChild.ObjectUserType = ObjectUserType.teacher)) Then
+                (Clipboard.GetDataObject().GetDataPresent("NordeDorPage") AndAlso Not (aChild.Inboxes.dScroll.InSession And aChild.ObjectUserType = ObjectUserType.teacher)) Then
                 aChild.Inboxes.Paste()
                 If Clipboard.GetDataObject().GetDataPresent("NordeDorPage") Then
                     ' After a page paste, the student margin takes the pasted page's margin and
                     ' keeps its own when the page has none.
-                    StudentMargin.dScroll.Margin = IIf(CType(aChild.Inboxes, BaseBox).dScroll.CurrentPage.margin Is Nothing, StudentMargin.dScroll.Margin, CType(aChild.Inboxes, BaseBox).dScroll.CurrentPage.margin)
+                    StudentMargin.dScroll.Margin = IIf(aChild.Inboxes.dScroll.CurrentPage.margin Is Nothing, StudentMargin.dScroll.Margin, aChild.Inboxes.dScroll.CurrentPage.margin)
                     ' The filmstrip's active panel is given the pasted page's ID so the queued
                     ' image is filed under that page.
                     aChild.MyFilmStrip.ActivePanel.ID = aChild.Inboxes.dScroll.Book.GetPages(aChild.Inboxes.dScroll.activePage).UniqueID
@@ -312,7 +312,7 @@ Partial Public Class mdiNORDEDOR
         Try
             ' Tell the user he can't use replay while recording.
             Dim frmReplay As frmReplay2
-            Dim nb As ElviLio.Controls.NoteBook = CType(CType(ActiveMdiChild, frmDocument).Inboxes, BaseBox).dScroll.Book
+            Dim nb As ElviLio.Controls.NoteBook = CType(ActiveMdiChild, frmDocument).Inboxes.dScroll.Book
             Dim AID As String = nb.AID
             Dim lretcode As Integer = 0
             Dim audioRetriven As Boolean = False
@@ -320,7 +320,7 @@ Partial Public Class mdiNORDEDOR
             activeForm.CommitInboxChanges()
             ' Audio is only looked at when the book has audio and the document is not in session.
             ' Otherwise replay starts without it.
-            If nb.HasAudio And Not CType(activeForm.Inboxes, BaseBox).dScroll.InSession Then
+            If nb.HasAudio And Not activeForm.Inboxes.dScroll.InSession Then
                 If mdiNORDEDOR.Instance.audioController IsNot Nothing AndAlso mdiNORDEDOR.Instance.audioController.isRecording Then
                     ' While recording, OK goes on to replay without audio and Cancel aborts.
                     If MessageBox.Show(My.Resources.welleto.CannotUseReplayWhileRecording, My.Resources.Warning, MessageBoxButtons.OKCancel, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1) = System.Windows.Forms.DialogResult.Cancel Then
@@ -350,7 +350,7 @@ Partial Public Class mdiNORDEDOR
                     End If
                 End If
             End If
-            Dim currentPage As Page = nb.GetPages(CType(activeForm.Inboxes, BaseBox).dScroll.activePage)
+            Dim currentPage As Page = nb.GetPages(activeForm.Inboxes.dScroll.activePage)
             frmReplay = New frmReplay2
             frmReplay.setBook(nb)
             frmReplay.init(activeForm.Inboxes, currentPage, audioRetriven)
@@ -402,19 +402,19 @@ Partial Public Class mdiNORDEDOR
             If cbStatus.SelectedIndex = -1 Then
                 Exit Sub
             End If
-            Dim s As New StatusObject
+            Dim selectedStatus As New StatusObject
             Dim i As Integer = 0
             ' Statuses are matched by display name. If none matches, the new empty StatusObject
             ' made above is still sent.
             For i = 0 To statusArray.Count - 1
                 If statusArray.Item(i).StatusName = cbStatus.SelectedItem.ToString() Then
-                    s = statusArray.Item(i)
+                    selectedStatus = statusArray.Item(i)
                     Exit For
                 End If
             Next i
             ' Empty first or last names are sent as "None".
             Dim statusUpdate As New StatusUpdate(
-                ServerCon.User.strUserID, ServerCon.User.gNodeID, s,
+                ServerCon.User.strUserID, ServerCon.User.gNodeID, selectedStatus,
                 IIf(ServerCon.User.strLastName.Equals(String.Empty), "None", ServerCon.User.strLastName),
                 IIf(ServerCon.User.strFirstName.Equals(String.Empty), "None", ServerCon.User.strFirstName))
             ServerCon.SessionDoc.transmitCmd(statusUpdate)
@@ -426,7 +426,7 @@ Partial Public Class mdiNORDEDOR
         UpdatePreviewAnimation()
         Try
             ' The trailing percent sign is dropped, so "150%" becomes "150".
-            Dim val As String = CStr(cbZoom.SelectedItem.ToString).TrimEnd("%"c)
+            Dim val As String = cbZoom.SelectedItem.ToString.TrimEnd("%"c)
             If TypeOf (Me.ActiveMdiChild) Is frmDocument Then
                 Dim f As frmDocument = CType(Me.ActiveMdiChild, frmDocument)
                 If val = My.Resources.eldemex.ToFit Then
@@ -437,16 +437,16 @@ Partial Public Class mdiNORDEDOR
                         ' + 800/1024*100 = 77.125. A 1200x700 window fits height: -1 + 700/768*100
                         ' = 90.1.
                         If f.Width * 0.75 < f.Height Then
-                            CType(f.Inboxes, BaseBox).Zoom = (-1 + f.Width / 1024 * 100)
+                            f.Inboxes.Zoom = (-1 + f.Width / 1024 * 100)
                         Else
-                            CType(f.Inboxes, BaseBox).Zoom = (-1 + f.Height / 768 * 100)
+                            f.Inboxes.Zoom = (-1 + f.Height / 768 * 100)
                         End If
                     End If
                 Else
                     f.bZoomToFit = False
                     ' A non-numeric entry makes CInt throw after bZoomToFit was cleared. The catch
                     ' logs it and the resize is skipped.
-                    CType(f.Inboxes, BaseBox).Zoom = CInt(val)
+                    f.Inboxes.Zoom = CInt(val)
                 End If
                 f.ResizeAndRepositionInboxes()
             ElseIf TypeOf (Me.ActiveMdiChild) Is frmDMReceiver Then
@@ -475,30 +475,30 @@ Partial Public Class mdiNORDEDOR
     Public Sub UpdateZoom(ByVal val As Integer)
         ' Every copy of the zoom combo in the ribbon strip is found by its global name so all of
         ' them show the same value.
-        Dim lArr As ArrayList = RibbonControl1.RibbonStrip.GetItems(cbZoom.GlobalName, cbZoom.GetType, True)
-        For Each i As ComboBoxItem In lArr
+        Dim zoomCombos As ArrayList = RibbonControl1.RibbonStrip.GetItems(cbZoom.GlobalName, cbZoom.GetType, True)
+        For Each zoomCombo As ComboBoxItem In zoomCombos
             ' Click is detached while each copy's SelectedIndex is set and reattached after, so
             ' this sync runs without the click handler attached.
-            RemoveHandler i.Click, AddressOf cbZoom_Click
+            RemoveHandler zoomCombo.Click, AddressOf cbZoom_Click
             ' -1 stands for To Fit, matching the fit case set by SetZoom.
             If val = -1 Then 'ToFit
-                For j As Integer = 0 To i.Items.Count - 1
-                    If CType(i.Items(j), DevComponents.Editors.ComboItem).Text = My.Resources.eldemex.ToFit Then
-                        i.SelectedIndex = j
+                For j As Integer = 0 To zoomCombo.Items.Count - 1
+                    If CType(zoomCombo.Items(j), DevComponents.Editors.ComboItem).Text = My.Resources.eldemex.ToFit Then
+                        zoomCombo.SelectedIndex = j
                         Exit For
                     End If
                 Next
             Else
-                For j As Integer = 0 To i.Items.Count - 1
+                For j As Integer = 0 To zoomCombo.Items.Count - 1
                     ' A value of 150 matches the item "150%". If no item matches, that copy keeps
                     ' its current selection.
-                    If CType(i.Items(j), DevComponents.Editors.ComboItem).Text = CStr(val) & "%" Then
-                        i.SelectedIndex = j
+                    If CType(zoomCombo.Items(j), DevComponents.Editors.ComboItem).Text = CStr(val) & "%" Then
+                        zoomCombo.SelectedIndex = j
                         Exit For
                     End If
                 Next
             End If
-            AddHandler i.Click, AddressOf cbZoom_Click
+            AddHandler zoomCombo.Click, AddressOf cbZoom_Click
         Next
     End Sub
 

@@ -28,13 +28,13 @@ Partial Public Class mdiNORDEDOR
         UpdatePreviewAnimation()
 
         If sender.GlobalName = "mnuSmallHighlighter" Then
-            DirectCast(CType(Me.ActiveMdiChild, frmDocument).Inboxes, ElviLio.Controls.BaseBox).localTool.PixelHighLighterThickness = 15
+            CType(Me.ActiveMdiChild, frmDocument).Inboxes.localTool.PixelHighLighterThickness = 15
             StudentMargin.localTool.PixelHighLighterThickness = 15
             If isProjectorMode Then
                 frmProjectorMode.Instance.Inboxes.localTool.PixelHighLighterThickness = 15
             End If
         ElseIf sender.GlobalName = "mnuMediumHighlighter" Then
-            DirectCast(CType(Me.ActiveMdiChild, frmDocument).Inboxes, ElviLio.Controls.BaseBox).localTool.PixelHighLighterThickness = 30
+            CType(Me.ActiveMdiChild, frmDocument).Inboxes.localTool.PixelHighLighterThickness = 30
             StudentMargin.localTool.PixelHighLighterThickness = 30
             If isProjectorMode Then
                 frmProjectorMode.Instance.Inboxes.localTool.PixelHighLighterThickness = 30
@@ -42,7 +42,7 @@ Partial Public Class mdiNORDEDOR
         Else
             ' Any name other than the small and medium items falls here and gets the largest
             ' width, 45.
-            DirectCast(CType(Me.ActiveMdiChild, frmDocument).Inboxes, ElviLio.Controls.BaseBox).localTool.PixelHighLighterThickness = 45
+            CType(Me.ActiveMdiChild, frmDocument).Inboxes.localTool.PixelHighLighterThickness = 45
             StudentMargin.localTool.PixelHighLighterThickness = 45
             If isProjectorMode Then
                 frmProjectorMode.Instance.Inboxes.localTool.PixelHighLighterThickness = 45
@@ -110,7 +110,7 @@ Partial Public Class mdiNORDEDOR
     Sub SelectPrivateNotesBG(ByVal t As String)
         ' A failure to set the background is logged and swallowed, and the old background stays.
         Try
-            DirectCast(Instance.StudentMargin, ElviLio.Controls.BaseBox).dScroll.PrivateNotesBG = GetPrivateNotesBGGuid(t)
+            Instance.StudentMargin.dScroll.PrivateNotesBG = GetPrivateNotesBGGuid(t)
         Catch ex As System.Exception
             Log.WriteException(ex)
         End Try
@@ -173,22 +173,22 @@ Partial Public Class mdiNORDEDOR
             ' Set the current document's toolInstance and update checked states
             Select Case item
                 Case bSolid.GlobalName
-                    CType(frmDoc.Inboxes, BaseBox).straightLineType = BaseBox.LineType.Solid
+                    frmDoc.Inboxes.straightLineType = BaseBox.LineType.Solid
                     StudentMargin.straightLineType = BaseBox.LineType.Solid
                     ' Projector mode is detected here by a live instance rather than by
                     ' isProjectorMode.
                     If frmProjectorMode.Instance IsNot Nothing Then
-                        CType(frmProjectorMode.Instance.Inboxes, BaseBox).straightLineType = BaseBox.LineType.Solid
+                        frmProjectorMode.Instance.Inboxes.straightLineType = BaseBox.LineType.Solid
                     End If
                     bSolid.Checked = True
                     bDashed.Checked = False
 
                     Exit Select
                 Case bDashed.GlobalName
-                    CType(frmDoc.Inboxes, BaseBox).straightLineType = BaseBox.LineType.Dashed
+                    frmDoc.Inboxes.straightLineType = BaseBox.LineType.Dashed
                     StudentMargin.straightLineType = BaseBox.LineType.Dashed
                     If frmProjectorMode.Instance IsNot Nothing Then
-                        CType(frmProjectorMode.Instance.Inboxes, BaseBox).straightLineType = BaseBox.LineType.Dashed
+                        frmProjectorMode.Instance.Inboxes.straightLineType = BaseBox.LineType.Dashed
                     End If
                     bSolid.Checked = False
                     bDashed.Checked = True

@@ -79,13 +79,13 @@ Partial Public Class mdiNORDEDOR
         If ftSize <> -1 Then
             ' Sizes are rounded to whole numbers before matching. Math.Round uses banker's
             ' rounding: 10.5 becomes 10, 11.5 becomes 12, and 11.4 becomes 11.
-            Dim i As Integer = CInt(Math.Round(ftSize))
+            Dim roundedSize As Integer = CInt(Math.Round(ftSize))
             Dim cI As Integer
 
             For cI = 0 To bFontSize.Items.Count - 1
-                ' i is an Integer, so the item text is converted and compared as a number, e.g.
-                ' "12" matches 12.
-                If CType(bFontSize.Items(cI), DevComponents.Editors.ComboItem).Text = i Then
+                ' roundedSize is an Integer, so the item text is converted and compared as a number,
+                ' e.g. "12" matches 12.
+                If CType(bFontSize.Items(cI), DevComponents.Editors.ComboItem).Text = roundedSize Then
                     dontFireComboClick = True
                     bFontSize.SelectedIndex = cI
                     dontFireComboClick = False
@@ -126,7 +126,7 @@ Partial Public Class mdiNORDEDOR
                 Case "mnuToolbars"
                     ' After clear all items, get hidden bar label and add them to menu item
                     Dim item As DevComponents.DotNetBar.BaseItem
-                    Dim mnuBml As DevComponents.DotNetBar.ButtonItem
+                    Dim toggleItem As DevComponents.DotNetBar.ButtonItem
 
                     If senderItem.Expanded Then
                         ' First, clean up old menu item
@@ -146,33 +146,33 @@ Partial Public Class mdiNORDEDOR
                         Next
                         ' End cleanup
 
-                        For Each bml As DevComponents.DotNetBar.Bar In DotNetBarManager1.Bars
-                            Select Case (CType(bml, DevComponents.DotNetBar.Bar).Name)
+                        For Each bar As DevComponents.DotNetBar.Bar In DotNetBarManager1.Bars
+                            Select Case (bar.Name)
                                 ' Bars not named in these cases get no toggle entry.
                                 Case "AdvDrawingTools", "DrawingTools", "Navigation", "Commands", "Edit", "View", "textBar", "SpeedToolbar"
-                                    mnuBml = New DevComponents.DotNetBar.ButtonItem("toggle_" & CType(bml, DevComponents.DotNetBar.Bar).Name, CType(bml, DevComponents.DotNetBar.Bar).Text)
-                                    mnuBml.Checked = CType(bml, DevComponents.DotNetBar.Bar).Visible
-                                    senderItem.SubItems.Add(mnuBml)
+                                    toggleItem = New DevComponents.DotNetBar.ButtonItem("toggle_" & bar.Name, bar.Text)
+                                    toggleItem.Checked = bar.Visible
+                                    senderItem.SubItems.Add(toggleItem)
                                 Case "SessionTools"
 
-                                    mnuBml = New DevComponents.DotNetBar.ButtonItem("toggle_" & CType(bml, DevComponents.DotNetBar.Bar).Name, CType(bml, DevComponents.DotNetBar.Bar).Text)
-                                    mnuBml.Checked = CType(bml, DevComponents.DotNetBar.Bar).Visible
+                                    toggleItem = New DevComponents.DotNetBar.ButtonItem("toggle_" & bar.Name, bar.Text)
+                                    toggleItem.Checked = bar.Visible
                                     ' disable toolbar according to the state
                                     If Not ServerCon.SignedOn OrElse ServerCon.SessionX Is Nothing OrElse Not ServerCon.InSession Then
-                                        mnuBml.Enabled = False
+                                        toggleItem.Enabled = False
                                     End If
 
-                                    senderItem.SubItems.Add(mnuBml)
+                                    senderItem.SubItems.Add(toggleItem)
                                 Case "MonitorTools"
 
-                                    mnuBml = New DevComponents.DotNetBar.ButtonItem("toggle_" & CType(bml, DevComponents.DotNetBar.Bar).Name, CType(bml, DevComponents.DotNetBar.Bar).Text)
-                                    mnuBml.Checked = CType(bml, DevComponents.DotNetBar.Bar).Visible
+                                    toggleItem = New DevComponents.DotNetBar.ButtonItem("toggle_" & bar.Name, bar.Text)
+                                    toggleItem.Checked = bar.Visible
                                     ' disable toolbar according to the state
                                     If Not ServerCon.SignedOn OrElse frmMonitor2.Instance Is Nothing OrElse Not frmMonitor2.Instance.IsMdiChild Then
-                                        mnuBml.Enabled = False
+                                        toggleItem.Enabled = False
                                     End If
 
-                                    senderItem.SubItems.Add(mnuBml)
+                                    senderItem.SubItems.Add(toggleItem)
                             End Select
                         Next
                     End If
@@ -187,8 +187,8 @@ Partial Public Class mdiNORDEDOR
         Dim groupNum As Integer = -1
         If ServerCon.groupList.Count > 0 Then
             For i As Integer = 0 To ServerCon.groupList.Count - 1
-                Dim ary As List(Of String) = ServerCon.groupList.Item(i)
-                If ary.Contains(userId) Then
+                Dim members As List(Of String) = ServerCon.groupList.Item(i)
+                If members.Contains(userId) Then
                     groupNum = i
                     Exit For
                 End If
@@ -303,11 +303,11 @@ Partial Public Class mdiNORDEDOR
     Public Sub ExitGroupMode(ByVal showMsg As Boolean)
         Try
 
-            Dim InGM As Boolean = ServerCon.inGroup Or ServerCon.groupList.Count > 0
+            Dim inGroupMode As Boolean = ServerCon.inGroup Or ServerCon.groupList.Count > 0
 
             ' Captured before setGroupInfo resets the group to 0 and groupList is cleared, so the
             ' exit notice reflects whether groups were active when this was called.
-            Dim wasInGroup As Boolean = InGM Or (Not ServerCon.SessionX Is Nothing AndAlso ServerCon.SessionX.Group > 0)
+            Dim wasInGroup As Boolean = inGroupMode Or (Not ServerCon.SessionX Is Nothing AndAlso ServerCon.SessionX.Group > 0)
             setGroupInfo(0, Nothing, Nothing, False)
             ' setGroupInfo filled the caption from num 0; it is cleared here.
             GroupNum.Text = ""
@@ -564,9 +564,9 @@ Partial Public Class mdiNORDEDOR
     Private Sub btnSubmitPanel_Click(sender As Object, e As EventArgs) Handles bSubmitPanel.Click, btnSubmitPanelVision.Click
         UpdatePreviewAnimation()
         If frmPanelSubmission.instance Is Nothing Then
-            Dim startScreen As New frmPanelSubmission
-            startScreen.Owner = Me
-            startScreen.Show()
+            Dim submissionForm As New frmPanelSubmission
+            submissionForm.Owner = Me
+            submissionForm.Show()
         Else
             frmPanelSubmission.instance.Activate()
         End If

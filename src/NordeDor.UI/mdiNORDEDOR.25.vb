@@ -200,25 +200,25 @@ Partial Public Class mdiNORDEDOR
     ''' lock. The button image matches that state.
     ''' </summary>
     Private Sub btnFollowMe_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnFollowMe.Click
-        Dim bSync As Commands.AutoSync
+        Dim syncCmd As Commands.AutoSync
         UpdatePreviewAnimation()
         Try
             If Not ServerCon.SessionDoc Is Nothing Then
 
                 'turn on auto broadcast
                 If btnFollowMe.Checked = False Then
-                    bSync = New Commands.AutoSync(True, False)
+                    syncCmd = New Commands.AutoSync(True, False)
                     btnFollowMe.Image = My.Resources.followmeon32
-                    ServerCon.SessionDoc.transmitCmd(bSync)
+                    ServerCon.SessionDoc.transmitCmd(syncCmd)
                     btnFollowMe.Checked = True
 
                     'turn off autobroadcast
                 Else
                     ' Turning follow-me off also clears the lock, so the lock never shows checked
                     ' without follow-me.
-                    bSync = New Commands.AutoSync(False, False)
+                    syncCmd = New Commands.AutoSync(False, False)
                     btnFollowMe.Image = My.Resources.followme32
-                    ServerCon.SessionDoc.transmitCmd(bSync)
+                    ServerCon.SessionDoc.transmitCmd(syncCmd)
                     btnFollowMe.Checked = False
                     bFollowMeLock.Checked = False
                 End If
@@ -234,20 +234,20 @@ Partial Public Class mdiNORDEDOR
     ''' dropping back to plain follow-me.
     ''' </summary>
     Private Sub bFollowMeLock_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles bFollowMeLock.Click
-        Dim bSync As Commands.AutoSync
+        Dim syncCmd As Commands.AutoSync
 
 
         If ServerCon.SessionDoc Is Nothing Then Exit Sub
 
         If bFollowMeLock.Checked Then
-            bSync = New Commands.AutoSync(False, False)
-            ServerCon.SessionDoc.transmitCmd(bSync)
+            syncCmd = New Commands.AutoSync(False, False)
+            ServerCon.SessionDoc.transmitCmd(syncCmd)
             bFollowMeLock.Checked = False
             btnFollowMe.Checked = False
             btnFollowMe.Image = My.Resources.followme32
         Else
-            bSync = New Commands.AutoSync(True, True)
-            ServerCon.SessionDoc.transmitCmd(bSync)
+            syncCmd = New Commands.AutoSync(True, True)
+            ServerCon.SessionDoc.transmitCmd(syncCmd)
             btnFollowMe.Checked = True
             bFollowMeLock.Checked = True
             btnFollowMe.Image = My.Resources.followmelock32
@@ -365,7 +365,7 @@ Partial Public Class mdiNORDEDOR
             With DirectCast(Me.ActiveMdiChild, frmDocument)
                 ' Only the first selected element is checked. A private-ink rich text box there
                 ' blocks the animation for the whole selection.
-                If TypeOf (DirectCast(.Inboxes, BaseBox).MyInkCanvas.GetSelectedElements()(0)) Is NordeDorRichTextBox AndAlso CType(DirectCast(.Inboxes, BaseBox).MyInkCanvas.GetSelectedElements()(0), NordeDorRichTextBox).getContentsColor = Enums.ContentsColor.PrivateInk Then
+                If TypeOf (.Inboxes.MyInkCanvas.GetSelectedElements()(0)) Is NordeDorRichTextBox AndAlso CType(.Inboxes.MyInkCanvas.GetSelectedElements()(0), NordeDorRichTextBox).getContentsColor = Enums.ContentsColor.PrivateInk Then
                     MessageBox.Show(My.Resources.AnimationsNotAppliedPrivateInk, My.Resources.NordeDor, MessageBoxButtons.OK)
                     Exit Sub
                 End If
@@ -417,7 +417,7 @@ Partial Public Class mdiNORDEDOR
 
                 ' The same private-ink check as for appear-by-object, and it also looks only at
                 ' the first selected element.
-                If TypeOf (DirectCast(.Inboxes, BaseBox).MyInkCanvas.GetSelectedElements()(0)) Is NordeDorRichTextBox AndAlso CType(DirectCast(.Inboxes, BaseBox).MyInkCanvas.GetSelectedElements()(0), NordeDorRichTextBox).getContentsColor = Enums.ContentsColor.PrivateInk Then
+                If TypeOf (.Inboxes.MyInkCanvas.GetSelectedElements()(0)) Is NordeDorRichTextBox AndAlso CType(.Inboxes.MyInkCanvas.GetSelectedElements()(0), NordeDorRichTextBox).getContentsColor = Enums.ContentsColor.PrivateInk Then
                     MessageBox.Show(My.Resources.AnimationsNotAppliedPrivateInk, My.Resources.NordeDor, MessageBoxButtons.OK)
                     Exit Sub
                 End If
@@ -584,7 +584,7 @@ Partial Public Class mdiNORDEDOR
         End If
 
         If ExpandableNordeDorControls1.ChatVisible = False Then
-            ExpandableNordeDorControls1.ActivateControl(1)
+            ExpandableNordeDorControls1.ActivateControl(NordeDorControlType.Chat)
         End If
 
         ' A Tag of "att" marks the chat button as showing unread activity. Opening chat restores

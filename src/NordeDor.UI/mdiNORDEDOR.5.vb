@@ -161,32 +161,32 @@ Partial Public Class mdiNORDEDOR
             ' Only the notebook, options, find, view and sign-on/off items follow the replay
             ' flag.
             StudentMargin.IsEnabled = True
-            DirectCast(Me.bPen, BaseItem).Enabled = True
-            DirectCast(Me.bRichText, BaseItem).Enabled = True
-            DirectCast(Me.bHighlighter, BaseItem).Enabled = True
-            DirectCast(Me.bTextMode, BaseItem).Enabled = True
-            DirectCast(Me.bEraser, BaseItem).Enabled = True
-            DirectCast(Me.bColor, BaseItem).Enabled = True
-            DirectCast(Me.bSelection, BaseItem).Enabled = True
-            DirectCast(Me.sliderThickness, BaseItem).Enabled = True
-            DirectCast(Me.speed1, BaseItem).Enabled = True
-            DirectCast(Me.speed2, BaseItem).Enabled = True
-            DirectCast(Me.speed3, BaseItem).Enabled = True
-            DirectCast(Me.bNewNotebook, BaseItem).Enabled = Not inReplay
-            DirectCast(Me.bOpen, BaseItem).Enabled = Not inReplay
-            DirectCast(Me.bOpen2, BaseItem).Enabled = Not inReplay
-            DirectCast(Me.btnNordeDorOptions, BaseItem).Enabled = Not inReplay
-            DirectCast(Me.mnuNordeDorOptions, BaseItem).Enabled = Not inReplay
+            Me.bPen.Enabled = True
+            Me.bRichText.Enabled = True
+            Me.bHighlighter.Enabled = True
+            Me.bTextMode.Enabled = True
+            Me.bEraser.Enabled = True
+            Me.bColor.Enabled = True
+            Me.bSelection.Enabled = True
+            Me.sliderThickness.Enabled = True
+            Me.speed1.Enabled = True
+            Me.speed2.Enabled = True
+            Me.speed3.Enabled = True
+            Me.bNewNotebook.Enabled = Not inReplay
+            Me.bOpen.Enabled = Not inReplay
+            Me.bOpen2.Enabled = Not inReplay
+            Me.btnNordeDorOptions.Enabled = Not inReplay
+            Me.mnuNordeDorOptions.Enabled = Not inReplay
             '' DYKN-2322: When in replay, disable find, student start page, view by, 
             '' sign off, sign on, and close all notebooks
-            DirectCast(Me.btnFindHome, BaseItem).Enabled = Not inReplay
-            DirectCast(Me.btnUnDockedControls, BaseItem).Enabled = Not inReplay
-            DirectCast(Me.mnuFindText, BaseItem).Enabled = Not inReplay
-            DirectCast(Me.mnuStartPage, BaseItem).Enabled = Not inReplay
-            DirectCast(Me.mnuViewBy, BaseItem).Enabled = Not inReplay
-            DirectCast(Me.mnuSignOff, BaseItem).Enabled = Not inReplay
-            DirectCast(Me.mnuSignOn, BaseItem).Enabled = Not inReplay
-            DirectCast(Me.mnuCloseAllNotebooks, BaseItem).Enabled = Not inReplay
+            Me.btnFindHome.Enabled = Not inReplay
+            Me.btnUnDockedControls.Enabled = Not inReplay
+            Me.mnuFindText.Enabled = Not inReplay
+            Me.mnuStartPage.Enabled = Not inReplay
+            Me.mnuViewBy.Enabled = Not inReplay
+            Me.mnuSignOff.Enabled = Not inReplay
+            Me.mnuSignOn.Enabled = Not inReplay
+            Me.mnuCloseAllNotebooks.Enabled = Not inReplay
             ' DYKN-4044: Get the margin for current page
             StudentMargin.dScroll.Margin = doc.Inboxes.dScroll.Book.GetPages(doc.Inboxes.dScroll.activePage).margin
         End If
@@ -456,8 +456,7 @@ Partial Public Class mdiNORDEDOR
 
     Private Sub dotNetBarManager1_BarClosing(ByVal sender As System.Object, ByVal e As DevComponents.DotNetBar.BarClosingEventArgs) Handles DotNetBarManager1.BarClosing
         Dim bar As Bar = CType(sender, Bar)
-        Dim sKey As String = bar.Name
-        Select Case sKey
+        Select Case bar.Name
             ' Closing the status bar hides it and tags it "UserHidden". Other bars get no
             ' handling here.
             Case "barStatus"

@@ -52,13 +52,13 @@ Partial Public Class mdiNORDEDOR : Inherits DevComponents.DotNetBar.Office2007Ri
                 Me.rbNavigation.PerformLayout()
 
             ElseIf SyncContainer.SubItems.Count > ServerCon.SessionX.BoardConfig.MaxIndex Then
-                Dim temp As DevComponents.DotNetBar.ButtonItem
+                Dim oldButton As DevComponents.DotNetBar.ButtonItem
                 ' Surplus buttons are removed from the front until the count matches. For example,
                 ' 6 buttons and MaxIndex 4 removes the first two. Each handler is detached before
                 ' its button is dropped.
                 While SyncContainer.SubItems.Count - ServerCon.SessionX.BoardConfig.MaxIndex <> 0
-                    temp = CType(SyncContainer.SubItems.Item(0), DevComponents.DotNetBar.ButtonItem)
-                    RemoveHandler temp.Click, AddressOf bSynchronize_Click
+                    oldButton = CType(SyncContainer.SubItems.Item(0), DevComponents.DotNetBar.ButtonItem)
+                    RemoveHandler oldButton.Click, AddressOf bSynchronize_Click
                     SyncContainer.SubItems.RemoveAt(0)
                 End While
 
@@ -90,10 +90,10 @@ Partial Public Class mdiNORDEDOR : Inherits DevComponents.DotNetBar.Office2007Ri
     ''' </summary>
     ''' <remarks></remarks>
     Sub ResetSyncButtons()
-        Dim temp As DevComponents.DotNetBar.ButtonItem
+        Dim oldButton As DevComponents.DotNetBar.ButtonItem
         While SyncContainer.SubItems.Count > 0
-            temp = CType(SyncContainer.SubItems.Item(0), DevComponents.DotNetBar.ButtonItem)
-            RemoveHandler temp.Click, AddressOf bSynchronize_Click
+            oldButton = CType(SyncContainer.SubItems.Item(0), DevComponents.DotNetBar.ButtonItem)
+            RemoveHandler oldButton.Click, AddressOf bSynchronize_Click
             SyncContainer.SubItems.RemoveAt(0)
         End While
 
@@ -355,17 +355,17 @@ Partial Public Class mdiNORDEDOR : Inherits DevComponents.DotNetBar.Office2007Ri
         End If
 
         Dim objList As List(Of GraphicsObject) = p.GetItems
-        For Each p2 As GraphicsObject In objList
+        For Each obj As GraphicsObject In objList
             ' Images and captured web panels are fetched from the session on every call, whether
             ' or not the page was already versioned.
-            If p2.MyType = ElviLio.NordeDorType.Image Then
-                CType(p2, ElviLio.Graphics.Image).SessionFetchImage(ServerCon.SessionX)
-            ElseIf p2.MyType = ElviLio.NordeDorType.web Then
-                If CType(p2, WebPanel).IsCapture = True Then
-                    CType(p2, WebPanel).CapturedImage.SessionFetchImage(ServerCon.SessionX, p2)
+            If obj.MyType = ElviLio.NordeDorType.Image Then
+                CType(obj, ElviLio.Graphics.Image).SessionFetchImage(ServerCon.SessionX)
+            ElseIf obj.MyType = ElviLio.NordeDorType.web Then
+                If CType(obj, WebPanel).IsCapture = True Then
+                    CType(obj, WebPanel).CapturedImage.SessionFetchImage(ServerCon.SessionX, obj)
                 End If
-            ElseIf p2.MyType = ElviLio.NordeDorType.rText AndAlso String.IsNullOrEmpty(CType(p2, RichText).Version) Then
-                Dim rich_text As RichText = CType(p2, RichText)
+            ElseIf obj.MyType = ElviLio.NordeDorType.rText AndAlso String.IsNullOrEmpty(CType(obj, RichText).Version) Then
+                Dim rich_text As RichText = CType(obj, RichText)
                 If String.IsNullOrEmpty(rich_text.Version) Then
                     ' The scale maps pWidth onto 1024. For example, pWidth 512 gives 2.0.
                     rich_text.RTF = RichText.stripTabs(rich_text.RTF, rich_text.Width, rich_text.Height, True,
@@ -373,17 +373,17 @@ Partial Public Class mdiNORDEDOR : Inherits DevComponents.DotNetBar.Office2007Ri
 
                     rich_text.Version = Application.ProductVersion
                 End If
-            ElseIf p2.MyType = ElviLio.NordeDorType.rtEdit Then
-                Dim rich_text As EditObj
-                rich_text = CType(p2, EditObj)
-                For Each ed As EditDet In rich_text.EditList
+            ElseIf obj.MyType = ElviLio.NordeDorType.rtEdit Then
+                Dim editObject As EditObj
+                editObject = CType(obj, EditObj)
+                For Each ed As EditDet In editObject.EditList
                     If String.IsNullOrEmpty(ed.Version) Then
                         ' Removable edit objects use the full 1024 x 768 page. Others use their
                         ' own box size, ptEnd minus ptStart.
-                        If rich_text.isRemovable Then
+                        If editObject.isRemovable Then
                             ed.Rtf = RichText.stripTabs(ed.Rtf, 1024, 768, False, 1)
                         Else
-                            ed.Rtf = RichText.stripTabs(ed.Rtf, rich_text.ptEnd.X - rich_text.ptStart.X, rich_text.ptEnd.Y - rich_text.ptStart.Y, True, 1024 / rich_text.pWidth)
+                            ed.Rtf = RichText.stripTabs(ed.Rtf, editObject.ptEnd.X - editObject.ptStart.X, editObject.ptEnd.Y - editObject.ptStart.Y, True, 1024 / editObject.pWidth)
                         End If
 
                         ' Each edit entry carries its own version, so entries already converted
@@ -524,8 +524,8 @@ Partial Public Class mdiNORDEDOR : Inherits DevComponents.DotNetBar.Office2007Ri
                     MessageBox.Show(Me, My.Resources.welleto.CannotOpenRecent, My.Resources.Resources.NordeDor)
                 End If
             ElseIf Not ProcessForServerNotebook(lc) Then
-                Dim docx = NotebookManager.OpenLocalNotebook(fileName)
-                If docx Is Nothing Then
+                Dim doc = NotebookManager.OpenLocalNotebook(fileName)
+                If doc Is Nothing Then
                     Log.WriteError("Could not open notebook: " & fileName)
                     SignOn()
                 End If

@@ -61,14 +61,12 @@ Partial Public Class mdiNORDEDOR
 
             '8983 make sure to redraw update progress indicators
             If TypeOf Me.ActiveMdiChild Is frmMonitor2 Then
-                Dim mon2 As frmMonitor2 = CType(Me.ActiveMdiChild, frmMonitor2)
-                mon2.ManualResize()
+                CType(Me.ActiveMdiChild, frmMonitor2).ManualResize()
             End If
 
             ' if the new document is in main window mode, grab focus for the inboxes
             If TypeOf Me.ActiveMdiChild Is frmDocument Then
-                Dim doc As frmDocument = CType(Me.ActiveMdiChild, frmDocument)
-                doc.Inboxes.Focus()
+                CType(Me.ActiveMdiChild, frmDocument).Inboxes.Focus()
             End If
         Catch ex As Exception
             NordeDor.Common.Log.WriteException(ex)
@@ -366,11 +364,11 @@ Partial Public Class mdiNORDEDOR
                                 Else
                                     If serverCon.SessionDoc.Moderator Then 'if no session or mod probably want to start new notebook
                                         If boolPreparedNotes Then
-                                            Dim wParam As System.Windows.Forms.DialogResult
-                                            wParam = MessageBox.Show(My.Resources.mwoodsmall.AlreadyUsingPreparedNotesWarning, My.Resources.Resources.Warning, MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation)
+                                            Dim response As System.Windows.Forms.DialogResult
+                                            response = MessageBox.Show(My.Resources.mwoodsmall.AlreadyUsingPreparedNotesWarning, My.Resources.Resources.Warning, MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation)
                                             ' Cancel keeps the prepared notes already in use and
                                             ' discards this import.
-                                            If wParam = System.Windows.Forms.DialogResult.Cancel Then
+                                            If response = System.Windows.Forms.DialogResult.Cancel Then
                                                 CleanUpPPtInLoader()
                                                 Exit Sub
                                             End If

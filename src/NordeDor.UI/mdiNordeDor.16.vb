@@ -53,23 +53,23 @@ Partial Public Class mdiNORDEDOR
                 Try
                     ' This is a shallow copy of the incoming list. The graphics objects are shared
                     ' with info.DataList, but the list stored in the notebook is separate.
-                    Dim temp As List(Of GraphicsObject) = New List(Of GraphicsObject)(info.DataList)
+                    Dim incomingObjects As List(Of GraphicsObject) = New List(Of GraphicsObject)(info.DataList)
 
-                    Dim p As Page = New Page(temp)
+                    Dim p As Page = New Page(incomingObjects)
                     ' Private ink is filtered only for participants, and only while the session
                     ' filter is on. Moderators always receive everything.
                     If (Not sessDoc.Moderator And ServerCon.SessionX.bFilterPI) Then
                         RemoveUnwantedObjectsFromPage(p, ServerCon.Preferences.AllowPrivateInkImport)
                     End If
                     ProcessPageFromSession(p)
-                    sessDoc.Inboxes.dScroll.addObject(temp, info.PanelNumber)
+                    sessDoc.Inboxes.dScroll.addObject(incomingObjects, info.PanelNumber)
 
                     ' Objects for a page that is not on screen are only stored. They are drawn
                     ' when that page is next shown.
                     If info.PanelNumber = sessDoc.Inboxes.dScroll.activePage Then
-                        sessDoc.Inboxes.DrawObject(temp)
+                        sessDoc.Inboxes.DrawObject(incomingObjects)
                         If (isProjectorMode) Then
-                            frmProjectorMode.Instance.Inboxes.DrawObject(temp)
+                            frmProjectorMode.Instance.Inboxes.DrawObject(incomingObjects)
                         End If
                     End If
                 Catch ex As Exception
@@ -549,11 +549,11 @@ Partial Public Class mdiNORDEDOR
 
                             Else
                                 Try
-                                    Dim pc2 As ParticipantControl = CType(p, ParticipantControl)
+                                    Dim PC As ParticipantControl = CType(p, ParticipantControl)
 
                                     ' Moderators only update the status window's view of who holds
                                     ' control.
-                                    StatusWindow.processControlList(pc2.GetUCList)
+                                    StatusWindow.processControlList(PC.GetUCList)
                                 Catch ex As Exception
                                     Log.WriteException(ex)
                                 End Try
@@ -623,32 +623,32 @@ Partial Public Class mdiNORDEDOR
                             If Not sessDoc.Moderator Then
 
 
-                                Dim AS2 As AutoSync = CType(p, AutoSync)
+                                Dim syncCmd As AutoSync = CType(p, AutoSync)
                                 ' Lock takes precedence over ASync when both are set.
-                                If AS2.Lock Then
+                                If syncCmd.Lock Then
                                     MySynchState = SynchState.synchLocked
-                                ElseIf AS2.ASync Then
+                                ElseIf syncCmd.ASync Then
                                     MySynchState = SynchState.synchOn
                                 Else
                                     MySynchState = SynchState.synchOff
                                 End If
                                 'We only care about setting the Find window's Synch state here
                                 If frmFind3.Instance IsNot Nothing Then
-                                    If AS2.Lock Then
+                                    If syncCmd.Lock Then
                                         frmFind3.Instance.Synch = SynchState.synchLocked
-                                    ElseIf AS2.ASync Then
+                                    ElseIf syncCmd.ASync Then
                                         frmFind3.Instance.Synch = SynchState.synchOn
                                     Else
                                         frmFind3.Instance.Synch = SynchState.synchOff
                                     End If
                                 End If
-                                SetSynchronization(AS2.ASync)
+                                SetSynchronization(syncCmd.ASync)
 
                             Else
                                 ' For moderators, the item only updates the follow-me buttons to
                                 ' show whether sync is locked.
-                                Dim bDatCommand As AutoSync = CType(p, AutoSync)
-                                If bDatCommand.Lock Then
+                                Dim syncCmd As AutoSync = CType(p, AutoSync)
+                                If syncCmd.Lock Then
                                     btnFollowMe.Checked = True
                                     bFollowMeLock.Checked = True
                                     btnFollowMe.Image = My.Resources.Resources.followmelock32
@@ -795,8 +795,7 @@ Partial Public Class mdiNORDEDOR
 
                     Case NordeDorType.DefaultNotebookName
                         Try
-                            Dim tmpDNB As DefaultNotebookName = CType(p, DefaultNotebookName)
-                            SetNotebookName(tmpDNB)
+                            SetNotebookName(CType(p, DefaultNotebookName))
                         Catch ex As Exception
                             Log.WriteException(ex)
                             Log.WriteRaw("Error thrown in DefaultNotebookName handling." & Environment.NewLine)
@@ -862,9 +861,9 @@ Partial Public Class mdiNORDEDOR
                             If Not ServerCon.SessionDoc.Moderator Then
                                 If frmSubmitMCAnswer.instance Is Nothing Then
 
-                                    Dim sub2 As New frmSubmitMCAnswer
-                                    sub2.Owner = Me
-                                    sub2.Show()
+                                    Dim submitForm As New frmSubmitMCAnswer
+                                    submitForm.Owner = Me
+                                    submitForm.Show()
                                 Else
                                     frmSubmitMCAnswer.instance.Activate()
                                 End If
@@ -1187,7 +1186,7 @@ Partial Public Class mdiNORDEDOR
                         Try
 
 
-                            Dim GroupD1 As GroupMode = CType(p, GroupMode)
+                            Dim groupCmd As GroupMode = CType(p, GroupMode)
 
                             If ServerCon.SessionDoc.Moderator Then
 
@@ -1200,7 +1199,7 @@ Partial Public Class mdiNORDEDOR
                                 End If
 
                                 ServerCon.GroupCommandAtJoin = Nothing
-                                ServerCon.groupList = frmGroupControl.nodesToUsers(GroupD1.GroupListAL)
+                                ServerCon.groupList = frmGroupControl.nodesToUsers(groupCmd.GroupListAL)
                                 Dim inGroup As Boolean = False
                                 ' The moderator is in group mode if any group has at least one
                                 ' user. The loops stop at the first user found.
@@ -1220,22 +1219,22 @@ Partial Public Class mdiNORDEDOR
                                 ' A participant looks for the group holding its own node ID. The
                                 ' group's index also selects the matching entries in UserIDs and
                                 ' FullNames, but only if those lists are long enough.
-                                For Each gr As GroupList In GroupD1.GroupListAL
+                                For Each gr As GroupList In groupCmd.GroupListAL
                                     For Each user As String In gr.userList
                                         If user = ServerCon.User.gNodeID.ToString() Then
-                                            Dim grNum As Integer = GroupD1.GroupListAL.IndexOf(gr)
+                                            Dim grNum As Integer = groupCmd.GroupListAL.IndexOf(gr)
                                             Dim grListIDs As List(Of String) = Nothing
                                             Dim grListNames As List(Of String) = Nothing
-                                            If GroupD1.UserIDs IsNot Nothing AndAlso GroupD1.UserIDs.Count > grNum Then
-                                                grListIDs = GroupD1.UserIDs(grNum).userList
+                                            If groupCmd.UserIDs IsNot Nothing AndAlso groupCmd.UserIDs.Count > grNum Then
+                                                grListIDs = groupCmd.UserIDs(grNum).userList
                                             End If
-                                            If GroupD1.FullNames IsNot Nothing AndAlso GroupD1.FullNames.Count > grNum Then
-                                                grListNames = GroupD1.FullNames(grNum).userList
+                                            If groupCmd.FullNames IsNot Nothing AndAlso groupCmd.FullNames.Count > grNum Then
+                                                grListNames = groupCmd.FullNames(grNum).userList
                                             End If
 
 
                                             ' Group numbers shown to the user are 1-based.
-                                            setGroupInfo(grNum + 1, grListIDs, grListNames, GroupD1.ParticipantsCanViewList)
+                                            setGroupInfo(grNum + 1, grListIDs, grListNames, groupCmd.ParticipantsCanViewList)
                                             If TypeOf Instance.ActiveMdiChild Is frmDocument Then
                                                 CType(Instance.ActiveMdiChild, frmDocument).handleGroupBar()
                                             End If
@@ -1246,12 +1245,12 @@ Partial Public Class mdiNORDEDOR
                                             ' Count - 1 leaves this participant out. In a
                                             ' four-member group at index 2, the message reads
                                             ' group 3 with 3 others.
-                                            Dim msg As String = String.Format(My.Resources.Resources.InWorkGroup, GroupD1.GroupListAL.IndexOf(gr) + 1, gr.userList.Count - 1)
+                                            Dim msg As String = String.Format(My.Resources.Resources.InWorkGroup, groupCmd.GroupListAL.IndexOf(gr) + 1, gr.userList.Count - 1)
                                             ' The notification is shown only for live items, so a
                                             ' late joiner is not alerted for an old assignment.
                                             If (info.MyMID >= ServerCon.SessionX.MIDAtJoin) Then
 
-                                                If GroupD1.ParticipantsCanViewList Then
+                                                If groupCmd.ParticipantsCanViewList Then
                                                     msg += My.Resources.welleto.ViewGroup
                                                     btnGroupNum.RecalcSize()
                                                     barStatus.RecalcLayout()
@@ -1381,9 +1380,9 @@ Partial Public Class mdiNORDEDOR
 
                                 ' A navigation at audio position 0 marks the page that was showing
                                 ' when audio began.
-                                Dim tempPN1 As New PageNav(Guid.NewGuid, sessDoc.Inboxes.dScroll.Book.GetPages(sessDoc.m_lastPage).UniqueID, 1)
-                                tempPN1.syncAudioPosition = 0
-                                sessDoc.Inboxes.dScroll.addObject(tempPN1, sessDoc.m_lastPage)
+                                Dim startNav As New PageNav(Guid.NewGuid, sessDoc.Inboxes.dScroll.Book.GetPages(sessDoc.m_lastPage).UniqueID, 1)
+                                startNav.syncAudioPosition = 0
+                                sessDoc.Inboxes.dScroll.addObject(startNav, sessDoc.m_lastPage)
                                 ' Exit Select skips the stop handling below, but the catch-up
                                 ' block still runs.
                                 Exit Select
@@ -1395,14 +1394,14 @@ Partial Public Class mdiNORDEDOR
                             End If
 
 
-                            Dim tempPN2 As New PageNav(Guid.NewGuid, sessDoc.Inboxes.dScroll.Book.GetPages(sessDoc.m_lastPage).UniqueID, 1)
+                            Dim stopNav As New PageNav(Guid.NewGuid, sessDoc.Inboxes.dScroll.Book.GetPages(sessDoc.m_lastPage).UniqueID, 1)
                             ' intoSessionString is parsed as a TimeSpan. For example, "00:02:30"
                             ' gives position 150.
-                            tempPN2.syncAudioPosition = TimeSpan.Parse(CType(p, StartAudio).intoSessionString).TotalSeconds
+                            stopNav.syncAudioPosition = TimeSpan.Parse(CType(p, StartAudio).intoSessionString).TotalSeconds
                             ' Moderator time is used for navigations until catch-up, where the
                             ' flag is reset.
                             sessDoc.Inboxes.dScroll.useTheModeratorTime = True
-                            sessDoc.Inboxes.dScroll.addObject(tempPN2, sessDoc.m_lastPage)
+                            sessDoc.Inboxes.dScroll.addObject(stopNav, sessDoc.m_lastPage)
 
                             sessDoc.Inboxes.StopSyncingObjects()
 
@@ -1547,7 +1546,7 @@ Partial Public Class mdiNORDEDOR
                         If ServerCon.ShowTimerAtJoin IsNot Nothing Then
                             If ServerCon.ShowTimerAtJoin.TimerEnabled Then
                                 Dim result As String = String.Empty
-                                Dim error1 As Integer = ServerCon.SessionX.SessionGetDuration(result)
+                                Dim durationError As Integer = ServerCon.SessionX.SessionGetDuration(result)
                                 ' Both durations are in h:m:s form and are subtracted part by
                                 ' part. TimeSpan folds negative parts together: 00:12:10 minus
                                 ' 00:10:50 gives 2 minutes and -40 seconds, which is 80 seconds.
@@ -1558,27 +1557,27 @@ Partial Public Class mdiNORDEDOR
 
                                 Dim sessionDuration As String = ServerCon.ShowTimerAtJoin.SessionDuration
                                 Dim sessionDurationSplit() As String = sessionDuration.Split(":"c)
-                                Dim hour2 As Integer = System.Convert.ToInt32(sessionDurationSplit(0))
-                                Dim min2 As Integer = System.Convert.ToInt32(sessionDurationSplit(1))
-                                Dim sec2 As Integer = System.Convert.ToInt32(sessionDurationSplit(2))
+                                Dim startHour As Integer = System.Convert.ToInt32(sessionDurationSplit(0))
+                                Dim startMin As Integer = System.Convert.ToInt32(sessionDurationSplit(1))
+                                Dim startSec As Integer = System.Convert.ToInt32(sessionDurationSplit(2))
 
 
-                                hour = hour - hour2
-                                min = min - min2
-                                sec = sec - sec2
+                                hour = hour - startHour
+                                min = min - startMin
+                                sec = sec - startSec
 
                                 ' The running timer is restored whenever the elapsed time is not
                                 ' negative in hours.
                                 If hour >= 0 Then
-                                    Dim time1 As TimeSpan = New TimeSpan(hour, min, sec)
-                                    Dim time2 As TimeSpan = New TimeSpan(0, ServerCon.ShowTimerAtJoin.Minutes, ServerCon.ShowTimerAtJoin.Seconds)
-                                    Dim time3 As TimeSpan = time2.Subtract(time1)
+                                    Dim elapsed As TimeSpan = New TimeSpan(hour, min, sec)
+                                    Dim timerLength As TimeSpan = New TimeSpan(0, ServerCon.ShowTimerAtJoin.Minutes, ServerCon.ShowTimerAtJoin.Seconds)
+                                    Dim remaining As TimeSpan = timerLength.Subtract(elapsed)
                                     ' The remaining time is the timer length minus the elapsed
                                     ' time. For example, 5:00 minus 2:30 leaves 2:30. A timer that
                                     ' has already run out is not shown.
-                                    If time3.Ticks > 0 Then
-                                        ServerCon.ShowTimerAtJoin.Minutes = time3.Minutes
-                                        ServerCon.ShowTimerAtJoin.Seconds = time3.Seconds
+                                    If remaining.Ticks > 0 Then
+                                        ServerCon.ShowTimerAtJoin.Minutes = remaining.Minutes
+                                        ServerCon.ShowTimerAtJoin.Seconds = remaining.Seconds
                                         ProcessClassData_ShowTimer(info, ServerCon.ShowTimerAtJoin)
                                     End If
                                 End If

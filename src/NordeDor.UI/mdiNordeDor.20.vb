@@ -20,7 +20,7 @@ Partial Public Class mdiNORDEDOR
 
         '' Full screen is different for the white board and applications
         Dim inDoc As Boolean = TypeOf (Me.ActiveMdiChild) Is frmDocument
-        Dim inDis As Boolean = TypeOf (Me.ActiveMdiChild) Is frmMonitor2
+        Dim inMonitor As Boolean = TypeOf (Me.ActiveMdiChild) Is frmMonitor2
         Dim doc As frmDocument = Nothing
         If inDoc Then
             doc = DirectCast(Me.ActiveMdiChild, frmDocument)
@@ -39,9 +39,9 @@ Partial Public Class mdiNORDEDOR
 
             ' Visibility is read before collapsing and written back afterwards, so collapsing
             ' leaves the panel shown or hidden as it was.
-            Dim __toShowEC As Boolean = Me.ExpandableNordeDorControls1.Visible
+            Dim controlsVisible As Boolean = Me.ExpandableNordeDorControls1.Visible
             Me.ExpandableNordeDorControls1.Expanded = False
-            Me.ExpandableNordeDorControls1.Visible = __toShowEC
+            Me.ExpandableNordeDorControls1.Visible = controlsVisible
             Me.splitterControls.Visible = False
             ' we hide this just in case 
 
@@ -133,7 +133,7 @@ Partial Public Class mdiNORDEDOR
 
             Me.RibbonControl1.Expanded = True
 
-            If inDoc OrElse inDis Then
+            If inDoc OrElse inMonitor Then
 
                 Me.SuspendLayout()
 
@@ -176,7 +176,7 @@ Partial Public Class mdiNORDEDOR
         Common.Log.WriteFormatted("Full Screen", Me.bIsFullScreen.ToString())
         ' The controls button is usable only in windowed mode, and only while a document or
         ' monitor window is active.
-        Me.btnViewControls.Enabled = Not bIsFullScreen AndAlso (inDoc Or inDis)
+        Me.btnViewControls.Enabled = Not bIsFullScreen AndAlso (inDoc Or inMonitor)
 
 
     End Sub
@@ -219,7 +219,7 @@ Partial Public Class mdiNORDEDOR
             If result = Windows.Forms.DialogResult.OK Then
                 Dim theCursor As Cursor = System.Windows.Forms.Cursor.Current
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-                Dim bCheck As Boolean = True
+                Dim imagePasted As Boolean = True
                 Dim saveLocation As String = String.Empty
                 Try
                     bitmap = New Drawing.Bitmap(Me.OpenDlg.FileName)
@@ -232,7 +232,7 @@ Partial Public Class mdiNORDEDOR
 
                 Catch ex As Exception
                     Common.Log.WriteException(ex)
-                    bCheck = False
+                    imagePasted = False
                     MessageBox.Show(Me, My.Resources.welleto.ImageUnsupported, My.Resources.Resources.NordeDor)
                 Finally
                     If bitmap IsNot Nothing Then bitmap.Dispose() : bitmap = Nothing
@@ -240,7 +240,7 @@ Partial Public Class mdiNORDEDOR
 
                 ' After a load or paste failure the user has already been told, so nothing is
                 ' inserted.
-                If bCheck Then
+                If imagePasted Then
                     ' scale the image if necessary 
                     Dim scaleFactor As Single
 
@@ -537,9 +537,7 @@ Partial Public Class mdiNORDEDOR
 
         Dim frmDoc As frmDocument = Me.ActiveMdiChild
 
-        Dim grouping = frmDoc.GroupingOn()
-
-        If grouping Then
+        If frmDoc.GroupingOn() Then
             StopGrouping()
         Else
             StartGrouping()
@@ -629,9 +627,9 @@ Partial Public Class mdiNORDEDOR
         Static showColorWarning As Boolean = True
         Try
 
-            Dim highlighterColor As BaseBox.BoxType
+            Dim inboxOwner As BaseBox.BoxType
 
-            highlighterColor = WPFInbox.ActiveInboxOwner
+            inboxOwner = WPFInbox.ActiveInboxOwner
 
             Dim frmDoc As frmDocument = Me.ActiveMdiChild
 
@@ -766,15 +764,15 @@ Partial Public Class mdiNORDEDOR
                 Dim frmColorPicker As New frmColorPicker(frmDoc.Inboxes.localTool.drawingColor, frmDoc.Inboxes.localTool.PixelThickness)
                 frmColorPicker.Owner = Me
                 AddHandler frmColorPicker.DrawingThickChanged, AddressOf Me.thicknessChanged
-                Dim highlighterColor As BaseBox.BoxType
+                Dim inboxOwner As BaseBox.BoxType
                 ' The owner is read before the modal picker opens, so it reflects the inbox that
                 ' was active when the picker was requested.
-                highlighterColor = WPFInbox.ActiveInboxOwner
+                inboxOwner = WPFInbox.ActiveInboxOwner
 
                 frmColorPicker.ShowDialog()
                 ' After the picker closes, undocked private notes are reactivated and the margin
                 ' is focused again.
-                If highlighterColor = BaseBox.BoxType.PrivateNotes AndAlso ExpandableNordeDorControls1 IsNot Nothing AndAlso ExpandableNordeDorControls1.PrivateNotesIsUndocked Then
+                If inboxOwner = BaseBox.BoxType.PrivateNotes AndAlso ExpandableNordeDorControls1 IsNot Nothing AndAlso ExpandableNordeDorControls1.PrivateNotesIsUndocked Then
                     ExpandableNordeDorControls1.ActivateControl(NordeDor.Common.NordeDorControlType.PrivateNotes)
                     If StudentMargin IsNot Nothing AndAlso Not StudentMargin.IsFocused Then
                         StudentMargin.Focus()

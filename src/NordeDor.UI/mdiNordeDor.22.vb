@@ -56,9 +56,9 @@ Partial Public Class mdiNORDEDOR
                 ' Only one participant control window exists; asking again brings the existing one
                 ' forward.
                 If frmParticapantControl.instance Is Nothing Then
-                    Dim frmPartControl1 As New NordeDor.UI.frmParticapantControl()
-                    frmPartControl1.Owner = Me  'make child of parent
-                    frmPartControl1.Show()
+                    Dim partControlForm As New NordeDor.UI.frmParticapantControl()
+                    partControlForm.Owner = Me  'make child of parent
+                    partControlForm.Show()
                 Else
                     frmParticapantControl.instance.Activate()
                 End If
@@ -89,9 +89,9 @@ Partial Public Class mdiNORDEDOR
         ' rather than duplicated.
         If ServerCon.SessionDoc.Moderator Then
             If NordeDor.UI.frmDMBasicInit.Instance Is Nothing Then
-                Dim frmDMBasicInit1 As New NordeDor.UI.frmDMBasicInit()
-                frmDMBasicInit1.Owner = Me  'make child of parent
-                frmDMBasicInit1.Show()
+                Dim demoInitForm As New NordeDor.UI.frmDMBasicInit()
+                demoInitForm.Owner = Me  'make child of parent
+                demoInitForm.Show()
             Else
                 NordeDor.UI.frmDMBasicInit.Instance.Show()
             End If
@@ -213,9 +213,9 @@ Partial Public Class mdiNORDEDOR
     ''' <remarks></remarks>
     Public Sub Synchronize()
 
-        Dim ca As frmDocument = ServerCon.SessionDoc
+        Dim sessDoc As frmDocument = ServerCon.SessionDoc
 
-        If ca IsNot Nothing Then
+        If sessDoc IsNot Nothing Then
             Try
 
                 Dim lastSynch As Integer = ServerCon.SessionX.BoardConfig.ReturnOffsetZero
@@ -227,7 +227,7 @@ Partial Public Class mdiNORDEDOR
 
                 ' Open tools are committed and closed only when the inbox is not mid-interaction,
                 ' so an interaction in progress is not cut off.
-                If Not ca.Inboxes.Interacting Then
+                If Not sessDoc.Inboxes.Interacting Then
                     Me.CommitInboxChangesAndCloseOldTools()
                 End If
                 Me.Synchronize(lastSynch)
@@ -298,7 +298,7 @@ Partial Public Class mdiNORDEDOR
                 End If
 
                 ' Only participants synch automatically here, and never while a replay is active.
-                If ServerCon.SessionX.bAutoSync AndAlso ServerCon.SessionDoc.Moderator = False AndAlso CType(ServerCon.SessionDoc.Inboxes, BaseBox).localTool.activeReplay = False Then
+                If ServerCon.SessionX.bAutoSync AndAlso ServerCon.SessionDoc.Moderator = False AndAlso ServerCon.SessionDoc.Inboxes.localTool.activeReplay = False Then
                     '  an automatic synch should be done, within the constraints of if the current doc is the one that the moderator opened and if
                     '  there isn't a replay being reviewed (Don't move along your canvas when you are observing a replay with your audio)
 

@@ -190,10 +190,10 @@ Partial Public Class mdiNORDEDOR
             ' CanStartAudio requires SessInteractionsAllowed, which is set only with a
             ' document open during a session. Because of AndAlso, SessionDoc is read only in
             ' that case.
-            bStartAudio.Enabled = CanStartAudio AndAlso Not DirectCast(ServerCon.SessionDoc.Inboxes, BaseBox).dScroll.currentlySyncingObjects
+            bStartAudio.Enabled = CanStartAudio AndAlso Not ServerCon.SessionDoc.Inboxes.dScroll.currentlySyncingObjects
             ' Mute is offered only while objects are syncing, and only in a 32-bit process
             ' (IntPtr.Size = 4).
-            bMuteAudio.Enabled = CanStartAudio AndAlso DirectCast(ServerCon.SessionDoc.Inboxes, BaseBox).dScroll.currentlySyncingObjects AndAlso System.IntPtr.Size = 4
+            bMuteAudio.Enabled = CanStartAudio AndAlso ServerCon.SessionDoc.Inboxes.dScroll.currentlySyncingObjects AndAlso System.IntPtr.Size = 4
 
             ' Attendance actions are available while the monitor window exists or while
             ' moderating a session. The four save and print buttons mirror the menu.

@@ -50,7 +50,7 @@ Partial Public Class mdiNORDEDOR
 
         'Put this in check sign on and make it use that.
         Dim usertype As CUserType = CUserType.QuickUser  ' Message: Must Sign-On
-        Dim s As String = pFileName
+        Dim docName As String = pFileName
 
 
         If ServerCon.SignedOn Then
@@ -59,11 +59,11 @@ Partial Public Class mdiNORDEDOR
         ' A notebook without a class (empty ClassID) is titled by its trimmed file name. Class
         ' notebooks keep the name passed in.
         If pClassID.Equals(Guid.Empty) Then
-            s = NoteBook.TrimFileName(pFileName)
+            docName = NoteBook.TrimFileName(pFileName)
         End If
 
         ' Create a new frmDocument
-        Dim childForm As New frmDocument(s, pClassID, pclassname, usertype, pnb)
+        Dim childForm As New frmDocument(docName, pClassID, pclassname, usertype, pnb)
         'Set File Path
         If pClassID.Equals(Guid.Empty) Then
             ' PowerPoint files (.ppt or .pptx, in any case) never become the document's FilePath,
@@ -268,45 +268,45 @@ Partial Public Class mdiNORDEDOR
 
 #Region "Versioncontrols"
     Friend Sub VersionControl(ByRef Doc As frmDocument)
-        Dim swb As List(Of frmDocument) = ReturnAllSameDocs(Doc)
+        Dim sameDocs As List(Of frmDocument) = ReturnAllSameDocs(Doc)
         ' The prompt appears only when another open copy exists. Answering No leaves every copy as
         ' it was.
-        If swb.Count >= 1 Then
+        If sameDocs.Count >= 1 Then
             Dim response As System.Windows.Forms.DialogResult = MessageBox.Show(Me, String.Format(My.Resources.mwoodsmall.ReloadMultipleInstances, Doc.Text), My.Resources.Resources.Warning, MessageBoxButtons.YesNo)
             If response = System.Windows.Forms.DialogResult.Yes Then
-                For Each doc2 As frmDocument In swb
+                For Each sameDoc As frmDocument In sameDocs
                     ' Each duplicate's book is replaced by a copy of Doc's book, so its own pages
                     ' are discarded.
-                    doc2.Inboxes.dScroll.Book = CType(Doc.Inboxes.dScroll.Book.Copy, NoteBook)
-                    Dim FS As FilmStrip50 = doc2.MyFilmStrip
+                    sameDoc.Inboxes.dScroll.Book = CType(Doc.Inboxes.dScroll.Book.Copy, NoteBook)
+                    Dim FS As FilmStrip50 = sameDoc.MyFilmStrip
                     FS.ClearViewer()
                     ' Pages are numbered from 1.
-                    For kk As Integer = 1 To doc2.Inboxes.dScroll.Book.GetPages.Count
+                    For pageNumber As Integer = 1 To sameDoc.Inboxes.dScroll.Book.GetPages.Count
                         ' Only the first 50 pages get a real thumbnail, are marked dirty and are
                         ' queued for rendering. Later pages get a refresh placeholder. With 120
                         ' pages, pages 1 to 50 are queued and 51 to 120 show the placeholder.
-                        If kk <= 50 Then
+                        If pageNumber <= 50 Then
                             FS.SupressRedraw = True
-                            FS.addImage(doc2.Inboxes.dScroll.Book.GetPages(kk).UniqueID, "", kk)
-                            If kk = 1 Then
+                            FS.addImage(sameDoc.Inboxes.dScroll.Book.GetPages(pageNumber).UniqueID, "", pageNumber)
+                            If pageNumber = 1 Then
                                 FS.SetCurrentPanel(1)
                             End If
                             FS.SupressRedraw = False
-                            doc2.Inboxes.dScroll.Book.GetPages(kk).IsDirty = True
+                            sameDoc.Inboxes.dScroll.Book.GetPages(pageNumber).IsDirty = True
 
-                            Instance.imageCache.AddPageToQueue(doc2.Inboxes.dScroll.Book.GetPages(kk), kk, FS.ID, doc2.Tag, Not doc2.Inboxes.dScroll.InSession)
+                            Instance.imageCache.AddPageToQueue(sameDoc.Inboxes.dScroll.Book.GetPages(pageNumber), pageNumber, FS.ID, sameDoc.Tag, Not sameDoc.Inboxes.dScroll.InSession)
                         Else
                             FS.SupressRedraw = True
-                            FS.addImage(doc2.Inboxes.dScroll.Book.GetPages(kk).UniqueID, "Resources.Refresh", kk)
+                            FS.addImage(sameDoc.Inboxes.dScroll.Book.GetPages(pageNumber).UniqueID, "Resources.Refresh", pageNumber)
                             FS.SupressRedraw = False
                         End If
                     Next
                     FS = Nothing
                     ' If the jump to Doc's active page fails, the view is refreshed in place
                     ' instead.
-                    If doc2.Inboxes.dScroll.JumpToPanel(Doc.Inboxes.dScroll.activePage) = False Then doc2.Inboxes.dScroll.refresh()
+                    If sameDoc.Inboxes.dScroll.JumpToPanel(Doc.Inboxes.dScroll.activePage) = False Then sameDoc.Inboxes.dScroll.refresh()
                     ' Page text has the form "active/total", for example "3/12".
-                    doc2.strPage = (doc2.Inboxes.dScroll.activePage.ToString & "/" & doc2.Inboxes.dScroll.Book.GetPages.Count.ToString)
+                    sameDoc.strPage = (sameDoc.Inboxes.dScroll.activePage.ToString & "/" & sameDoc.Inboxes.dScroll.Book.GetPages.Count.ToString)
                 Next
             End If
         End If
@@ -515,10 +515,10 @@ Partial Public Class mdiNORDEDOR
         If ServerCon.InSession Then
             Dim d As frmDocument = ServerCon.SessionDoc
             Try
-                Dim o As Integer = ServerCon.SessionX.BoardConfig.ReturnOffsetZero
+                Dim offsetZero As Integer = ServerCon.SessionX.BoardConfig.ReturnOffsetZero
                 ' -1 marks a failed offset lookup. The exception is only logged here, and the
                 ' button loop below still runs.
-                If o = -1 Then
+                If offsetZero = -1 Then
                     Throw New Exception(Errors.getMessage(900090000))
                 End If
                 If d.Moderator Then

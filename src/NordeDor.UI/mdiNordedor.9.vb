@@ -370,7 +370,7 @@ Partial Class mdiNORDEDOR
                     Dim buttonList As New List(Of BaseItem)
                     For Each monButton As BaseItem In monBar.SubItems
                         If TypeOf monButton Is ItemContainer Then
-                            buttonList.Add(DirectCast(monButton, ItemContainer))
+                            buttonList.Add(monButton)
                         End If
                     Next
                     monBar.SubItems.RemoveRange(buttonList.ToArray)
