@@ -82,7 +82,7 @@ Public Class frmAttendanceSimple2
                                                                       presentSet)
             If ret = 0 Then
                 lblStatus.Visible = True
-            ElseIf (ret = 800000018) Then
+            ElseIf (ret = Errors.WARN_ATTENDANCE_SIMPLE_EXISTS) Then
                 Dim dr As DialogResult = MessageBox.Show(My.Resources.eldemex.AttendanceExistsDoYouWishToOverwrite, My.Resources.Resources.Warning, MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation)
                 If (dr = Windows.Forms.DialogResult.Yes) Then
                     ' Button2 makes No the default on the final confirmation.
@@ -1176,14 +1176,14 @@ Public Class frmAttendanceSimple2
         Dim attD As AttendanceDetail
         For i As Integer = 0 To Me.lvStudents.Items.Count - 1
             attD = CType(Me.lvStudents.Items(i).Tag, AttendanceDetail)
-            Dim num As Integer = attD.Value
+            Dim detailValue As Integer = attD.Value
             Dim present As CheckBox = Me.lvStudents.GetEmbeddedControl(0, i)
             If (Not present.Checked) Then
                 ' Checking the box runs chkPresent_CheckedChanged, which updates that row's
                 ' detail, present flag and the count.
                 present.Checked = True
                 attD = CType(Me.lvStudents.Items(i).Tag, AttendanceDetail)
-                num = attD.Value
+                detailValue = attD.Value
             End If
         Next
 

@@ -78,7 +78,7 @@ Public Class frmAudio
         Dim value As Integer
         Dim errCode As Integer
         Dim errMsg As String
-        Dim msg2 As String
+        Dim saveErrorMsg As String
         Select Case o.EventType
             Case AudioEventCode.UploadFileProgress
                 msg = CType(o.data, String)
@@ -141,7 +141,7 @@ Public Class frmAudio
                 errCode = CType(o.data, Int32)
                 ' Checked before IsCommunicationError, so this code always gets the generic
                 ' caption.
-                If errCode = 900001009 Then
+                If errCode = Errors.ERR_NORDEDOR_AUDIOFILE_DOES_NOT_EXIST Then
                     MessageBox.Show(NordeDor.Common.Errors.getMessage(errCode), My.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                 ElseIf NordeDor.Common.Errors.IsCommunicationError(errCode) Then
@@ -158,7 +158,7 @@ Public Class frmAudio
                 Dim transferCode() As String = msg.Split(myStringSeparators)
                 Dim code As Integer = Convert.ToInt32(transferCode(0))
                 errMsg = transferCode(1)
-                msg2 = String.Format("{0}: {1}", My.Resources.ErrorMsg, code.ToString)
+                saveErrorMsg = String.Format("{0}: {1}", My.Resources.ErrorMsg, code.ToString)
                 Log.WriteError(code, errMsg)
         End Select
 

@@ -77,7 +77,7 @@ Public Class frmAudioTest
         End If
         Dim retVal As Integer = audioManager.SupportsRecording()
         ' Nonzero means recording is unsupported; the dialog closes before any device is listed.
-        If retVal <> 0 Then
+        If retVal <> ErrorTypes.Success Then
             MessageBox.Show(Me, NordeDor.Common.Errors.getMessage(retVal), My.Resources.NordeDor, MessageBoxButtons.OK)
             Close()
             Exit Sub

@@ -131,7 +131,7 @@ Public Class frmAudioTransfer
                 Dim err As String = ""
                 ' Checked before IsCommunicationError, so this code always ends as a failure and
                 ' never as a reconnect.
-                If retCode = 900001009 Then
+                If retCode = Common.Errors.ERR_NORDEDOR_AUDIOFILE_DOES_NOT_EXIST Then
                     MessageBox.Show(Common.Errors.getMessage(retCode), My.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     err = "Failed: " & retCode.ToString()
                 ElseIf Common.Errors.IsCommunicationError(retCode) Then
@@ -184,7 +184,7 @@ Public Class frmAudioTransfer
                 End If
                 ' retCode tells the caller the user cancelled; it stays 0 unless a failure or
                 ' cancel sets it.
-                retCode = 900000325
+                retCode = Common.Errors.ERR_AUDIO_ACTION_CANCELED
                 Me.DialogResult = System.Windows.Forms.DialogResult.Abort
                 Me.Close()
             Else

@@ -185,18 +185,18 @@ Public Class frmBasicPartPanelManagement
             Dim RemoveQueue As New List(Of AManagement)
 
             ' Locate all the object in the queue that match
-            For Each sub1 As AManagement In PushedQueue
+            For Each pushedItem As AManagement In PushedQueue
                 ' Submissions without a SubmissionID (Guid.Empty) are never removed by this
                 ' command.
-                If Not sub1.SubmissionID.Equals(Guid.Empty) AndAlso cmd.IDs.Contains(sub1.SubmissionID) Then
-                    RemoveQueue.Add(sub1)
+                If Not pushedItem.SubmissionID.Equals(Guid.Empty) AndAlso cmd.IDs.Contains(pushedItem.SubmissionID) Then
+                    RemoveQueue.Add(pushedItem)
                 End If
             Next
 
             ' Iterator through all the matachs and remove them from the queue
-            For Each sub2 As AManagement In RemoveQueue
-                mdiNORDEDOR.Instance.StatusWindow.RemovePanelSender(sub2.User)
-                PushedQueue.Remove(sub2)
+            For Each matchedItem As AManagement In RemoveQueue
+                mdiNORDEDOR.Instance.StatusWindow.RemovePanelSender(matchedItem.User)
+                PushedQueue.Remove(matchedItem)
                 countNewPushed -= 1
             Next
 
@@ -438,9 +438,9 @@ Public Class frmBasicPartPanelManagement
                 ' students.
                 If myOptions.dtStudents.Rows.Count = 0 Then myOptions.dtStudents = Nothing
             End If
-        ElseIf iResults = 900000102 Then
+        ElseIf iResults = Errors.ERR_NO_NODE Then
             ' This result forces the client offline and closes the window.
-            mdiNORDEDOR.Instance.ForcedOffline(900000102)
+            mdiNORDEDOR.Instance.ForcedOffline(Errors.ERR_NO_NODE)
             btnDone.PerformClick()
         Else
             MessageBox.Show(Me, Errors.getMessage(iResults), My.Resources.ErrorMsg)
@@ -976,7 +976,7 @@ Public Class frmBasicPartPanelManagement
                             ' incremented below.
                             thePage.IgnoreImageCaching = True
                         End If
-                        theDoc.transmitObj(thePage, 0)
+                        theDoc.transmitObj(thePage, TransmitInfo.AddPage)
                         theDoc.Inboxes.dScroll.AddPage(thePage)
                         ' Add the pages to the cache if there is equal to or less 
                         totalPanelsInPushedQueue = totalPanelsInPushedQueue + 1
@@ -1123,12 +1123,12 @@ Public Class frmBasicPartPanelManagement
                 ' Removal waits until every checked item has been appended. Removing earlier would
                 ' shift PushedQueue and make the indices stored in later rows point at the wrong
                 ' submission.
-                For Each b1 As AManagement In toRemove
-                    PushedQueue.Remove(b1)
+                For Each appendedItem As AManagement In toRemove
+                    PushedQueue.Remove(appendedItem)
 
-                    If b1.AnswerType = AnsType.SUBMITPANEL Then
-                        If Not b1.SubmissionID.Equals(Guid.Empty) Then 'Pushed items
-                            toRemoveGuids.Add(b1.SubmissionID)
+                    If appendedItem.AnswerType = AnsType.SUBMITPANEL Then
+                        If Not appendedItem.SubmissionID.Equals(Guid.Empty) Then 'Pushed items
+                            toRemoveGuids.Add(appendedItem.SubmissionID)
                         End If
                     End If
                 Next
@@ -1453,9 +1453,9 @@ Public Class frmBasicPartPanelManagement
             ' Also held back while drawstatus is False, so Select All draws only once.
             If lvSubmissions.SelectedIndices.Count > 0 And drawstatus = True Then
                 Dim indx As String = lvSubmissions.SelectedItems(0).SubItems(3).Text
-                Dim sub1 As AManagement = PushedQueue(CType(indx, Integer))
-                firstPanel = sub1.RequestedPages(0)
-                Dim lastPanel As Integer = sub1.RequestedPages(sub1.RequestedPages.Count - 1)
+                Dim selectedSubmission As AManagement = PushedQueue(CType(indx, Integer))
+                firstPanel = selectedSubmission.RequestedPages(0)
+                Dim lastPanel As Integer = selectedSubmission.RequestedPages(selectedSubmission.RequestedPages.Count - 1)
                 Dim difference As Integer = lastPanel - firstPanel + 1
 
                 ' Value is reset to 1 before Maximum changes, so it never lies outside the new

@@ -25,10 +25,10 @@ Public Class frmChangePassword
                 MessageBox.Show(Me, My.Resources.meltenex.PasswordUpdateSuccess, My.Resources.Resources.NordeDor)
                 Me.DialogResult = System.Windows.Forms.DialogResult.OK
 
-            ElseIf (nErr = 900000103) Then
+            ElseIf (nErr = Common.Errors.ERR_NO_DUSER) Then
 
                 MessageBox.Show(Me, My.Resources.meltenex.NoDUSERRecordZfieldBlank, My.Resources.Resources.NordeDor)
-            ElseIf (nErr = 900000104) Then
+            ElseIf (nErr = Common.Errors.ERR_INVALID_OLD_ZFIELD) Then
                 MessageBox.Show(Me, My.Resources.meltenex.PasswordIncorrect, My.Resources.Resources.NordeDor)
                 txtOldPassword.Focus()
                 txtOldPassword.SelectAll()

@@ -69,7 +69,7 @@ Friend Class frmClock
     End Sub
 
     Private Sub frmClock_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.Location = New System.Drawing.Point(DirectCast(NordeDor.UI.mdiNORDEDOR.Instance, Form).Location.X + 10, DirectCast(NordeDor.UI.mdiNORDEDOR.Instance, Form).Location.Y + 10)
+        Me.Location = New System.Drawing.Point(NordeDor.UI.mdiNORDEDOR.Instance.Location.X + 10, NordeDor.UI.mdiNORDEDOR.Instance.Location.Y + 10)
 
         m_Instance = Me
 

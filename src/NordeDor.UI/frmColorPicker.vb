@@ -31,13 +31,13 @@ Public Class frmColorPicker
         numThick.Text = mThickness
         TrackBar1.Value = mThickness
 
-        Dim dThing As New Panel
-        With dThing
+        Dim autoSwatch As New Panel
+        With autoSwatch
             .Size = New Size(16, 16)
             .BackColor = Color.Black
             .Location = New Point(4, 4)
         End With
-        lblAuto.Controls.Add(dThing)
+        lblAuto.Controls.Add(autoSwatch)
     End Sub
 
     Public Shared ReadOnly Property Instance() As frmColorPicker

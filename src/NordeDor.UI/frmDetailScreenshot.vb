@@ -64,7 +64,7 @@ Public Class frmDetailScreenshot
                     ' In a session the new page is sent to others before jumping to it and
                     ' pasting.
                     If f.Inboxes.dScroll.InSession Then
-                        f.transmitObj(doc, 0)
+                        f.transmitObj(doc, TransmitInfo.AddPage)
                     End If
                     f.Inboxes.dScroll.JumpToPanel(f.Inboxes.dScroll.PageCount)
                     f.Inboxes.pasteDemoShot(bm)

@@ -22,7 +22,7 @@ Public Class frmDiskCache
     End Sub
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Me.DialogResult = Windows.Forms.DialogResult.OK
-        diskCacheSize = CInt(tbDiskCacheSize.Value)
+        diskCacheSize = tbDiskCacheSize.Value
         Me.Close()
     End Sub
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click

@@ -177,7 +177,7 @@ Partial Public Class frmDocument
 
 
     Private Sub Inboxes_LostNode()
-        mdiNORDEDOR.Instance.ForcedOffline(900000102)
+        mdiNORDEDOR.Instance.ForcedOffline(Errors.ERR_NO_NODE)
     End Sub
 
     Private Sub Inboxes_RichTextBox_GotFocus()

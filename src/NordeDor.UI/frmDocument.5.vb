@@ -41,7 +41,7 @@ Public Sub CommitInboxChanges()
             ' The margin belongs to the main window, so it is committed only when this
             ' document is the active child. Otherwise another document's margin would be
             ' written into this book.
-            If CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild Is Me Then
+            If mdiNORDEDOR.Instance.ActiveMdiChild Is Me Then
                 mdiNORDEDOR.Instance.StudentMargin.Commit()
                 ' Runs after the margin commit so the active page stores the margin's latest
                 ' content.
@@ -126,7 +126,7 @@ End Sub
 ''' </summary>
 Public Sub ExecuteCommand(ByVal command As String)
     Try
-        Dim mainForm As mdiNORDEDOR = DirectCast(mdiNORDEDOR.Instance, mdiNORDEDOR)
+        Dim mainForm As mdiNORDEDOR = mdiNORDEDOR.Instance
         Dim rtb As NordeDorRichTextBox = Nothing
         Dim currentPoll As ElviLio.Graphics.NordeDorEmbeddedPoll = Nothing
 
@@ -326,7 +326,7 @@ Public Sub ExecuteCommand(ByVal command As String)
                 Inboxes.dScroll.refresh()
                 ' The projector is redrawn only for the session document in projector mode.
                 If Me Is ServerCon.SessionDoc Then
-                    If CType(mdiNORDEDOR.Instance, mdiNORDEDOR).isProjectorMode Then
+                    If mdiNORDEDOR.Instance.isProjectorMode Then
                         frmProjectorMode.Instance.redraw()
                     End If
                 End If
@@ -467,12 +467,12 @@ Public Sub DoRealWorkObj(ByVal obj As NordeDorObject, ByVal pNum As Integer)
 
     ' Bit 4 is always set alongside PageNumber. Bit 2 is added below only when a group ID is
     ' filled in, so group 7 gives a mask of 6.
-    sdinfo.dwMask = 4
+    sdinfo.dwMask = SessionDataInfo.USE_PNUMBER
     sdinfo.PageNumber = pNum
 
     Try
         If Inboxes.GroupNumber <> 0 AndAlso obj.MyType <> NordeDorType.SM_LEFT_DOC Then
-            sdinfo.dwMask = sdinfo.dwMask Or 2
+            sdinfo.dwMask = sdinfo.dwMask Or SessionDataInfo.USE_GROUPTYPE
             sdinfo.ToGroupID = Inboxes.GroupNumber
         End If
 

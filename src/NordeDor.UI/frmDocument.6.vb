@@ -56,13 +56,13 @@ Partial Public Class frmDocument
       Dim args As New SessionDataArgs
       ' Flag 4 always goes with PageNumber. Flag 2 is added only when ToGroupID is set, giving a
       ' mask of 6 for grouped ink.
-      args.dwMask = 4
+      args.dwMask = SessionDataInfo.USE_PNUMBER
       args.PageNumber = pNum
       Try
 
          ' Group number 0 means no group, so no group target is attached.
          If Inboxes.GroupNumber <> 0 Then
-            args.dwMask = args.dwMask Or 2
+            args.dwMask = args.dwMask Or SessionDataInfo.USE_GROUPTYPE
             args.ToGroupID = Inboxes.GroupNumber
          End If
 
@@ -110,7 +110,7 @@ Partial Public Class frmDocument
 
                      Dim sdi As New SessionDataInfo(ServerCon.User.strUserID, cmd)
 
-                     sdi.nToUserType = CInt(UserType.Teacher)
+                     sdi.nToUserType = UserType.Teacher
                      ServerCon.SessionX.Transmit(sdi)
                   End If
                Else
@@ -119,14 +119,14 @@ Partial Public Class frmDocument
                   ' through to the shared-control check below.
                   If cmd.MyType = NordeDorType.MANIPULATIVE And (Not Inboxes.GroupNumber = 0 Or ClassUserType = CUserType.Teacher Or ObjectUserType = ObjectUserType.Teacher) Then
 
-                     Dim cmdAgrs As New SessionDataInfo.SessionDataArgs
+                     Dim cmdArgs As New SessionDataInfo.SessionDataArgs
                      Try
                         If Inboxes.GroupNumber <> 0 Then
-                           cmdAgrs.dwMask = cmdAgrs.dwMask Or 2
-                           cmdAgrs.ToGroupID = Inboxes.GroupNumber
+                           cmdArgs.dwMask = cmdArgs.dwMask Or SessionDataInfo.USE_GROUPTYPE
+                           cmdArgs.ToGroupID = Inboxes.GroupNumber
                         End If
 
-                        ServerCon.SessionX.Transmit(New SessionDataInfo(ServerCon.User.strUserID, cmd, cmdAgrs))
+                        ServerCon.SessionX.Transmit(New SessionDataInfo(ServerCon.User.strUserID, cmd, cmdArgs))
                      Catch ex As Exception
                         Log.WriteException(ex)
                      End Try
@@ -136,13 +136,13 @@ Partial Public Class frmDocument
                      ' object) or (in a group and (no limit or active page within the inclusive
                      ' range)).
                      If cmd.MyType = NordeDorType.SHAREDCNTRL AndAlso (CType(cmd, SharedControl).GroupType = GroupType.ClassGroup And ObjectUserType = ObjectUserType.Teacher Or Not Inboxes.GroupNumber = 0 And (Not toLimit Or (Inboxes.ActivePage >= lowerGroupLimit And Inboxes.ActivePage <= upperGroupLimit))) Then
-                        Dim cmdAgrs As New SessionDataInfo.SessionDataArgs
+                        Dim cmdArgs As New SessionDataInfo.SessionDataArgs
                         If Inboxes.GroupNumber <> 0 Then
-                           cmdAgrs.dwMask = cmdAgrs.dwMask Or 2
-                           cmdAgrs.ToGroupID = Inboxes.GroupNumber
+                           cmdArgs.dwMask = cmdArgs.dwMask Or SessionDataInfo.USE_GROUPTYPE
+                           cmdArgs.ToGroupID = Inboxes.GroupNumber
                         End If
 
-                        ServerCon.SessionX.Transmit(New SessionDataInfo(ServerCon.User.strUserID, cmd, cmdAgrs))
+                        ServerCon.SessionX.Transmit(New SessionDataInfo(ServerCon.User.strUserID, cmd, cmdArgs))
                      End If
 
                   End If

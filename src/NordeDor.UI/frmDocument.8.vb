@@ -21,10 +21,10 @@ Partial Public Class frmDocument
 
         Using imageClient As System.Drawing.Graphics = Me.CreateGraphics()
 
-            Dim x As Integer
-            Dim y As Integer
-            Dim x1 As Integer
-            Dim y1 As Integer
+            Dim visibleLeft As Integer
+            Dim visibleHeight As Integer
+            Dim visibleWidth As Integer
+            Dim visibleTop As Integer
 
             ' Nothing is updated while the visible client area has no width or height.
             If imageClient.VisibleClipBounds.Width > 0 Then
@@ -33,19 +33,18 @@ Partial Public Class frmDocument
                     ' Zoom is a percentage, and dividing by Zoom / 100 turns client pixels into
                     ' canvas units. A panel at X = -200 with a zoom of 200 gives a left edge of
                     ' 100.
-                    x = -pnlInboxContainer.Location.X / (Inboxes.Zoom / 100)
-                    y1 = -pnlInboxContainer.Location.Y / (Inboxes.Zoom / 100)
+                    visibleLeft = -pnlInboxContainer.Location.X / (Inboxes.Zoom / 100)
+                    visibleTop = -pnlInboxContainer.Location.Y / (Inboxes.Zoom / 100)
                     ' The width excludes the vertical scrollbar so the canvas is not counted under
                     ' it.
-                    x1 = imageClient.VisibleClipBounds.Width - d_VerticalScroll.Width
-                    y = imageClient.VisibleClipBounds.Height
+                    visibleWidth = imageClient.VisibleClipBounds.Width - d_VerticalScroll.Width
+                    visibleHeight = imageClient.VisibleClipBounds.Height
 
-                    x1 = x1 / (Inboxes.Zoom / 100)
-                    y = y / (Inboxes.Zoom / 100)
+                    visibleWidth = visibleWidth / (Inboxes.Zoom / 100)
+                    visibleHeight = visibleHeight / (Inboxes.Zoom / 100)
 
-                    ' The arguments are left, top, width, height. Here that is x, y1, x1, y,
-                    ' despite the names.
-                    Inboxes.setCanvasVisibleArea(x, y1, x1, y)
+                    ' The arguments are left, top, width, height.
+                    Inboxes.setCanvasVisibleArea(visibleLeft, visibleTop, visibleWidth, visibleHeight)
 
                 End If
             End If
@@ -91,7 +90,7 @@ Partial Public Class frmDocument
         If ServerCon.InSession Then          ' if we're in session then replicate the intent to append the new page to the end of the notebook
             If Me Is ServerCon.SessionDoc Then
                 If Moderator Then
-                    Me.transmitObj(NewPage, 0)
+                    Me.transmitObj(NewPage, TransmitInfo.AddPage)
                 End If
             End If
         End If
@@ -342,8 +341,8 @@ Partial Public Class frmDocument
                                 ' save this image in the image cache
                                 Try
                                     mdiNORDEDOR.Instance.imageCache.AddPageToQueue(Me.Inboxes.dScroll.Book.GetPages(Me.Inboxes.dScroll.activePage), Me.Inboxes.dScroll.activePage, MyFilmStrip.ID, Me.Tag, False)
-                                Catch ex10 As Exception
-                                    Log.WriteException(ex10)
+                                Catch ex As Exception
+                                    Log.WriteException(ex)
                                 End Try
 
                             End If
@@ -379,8 +378,8 @@ Partial Public Class frmDocument
                                         previewFileLocation = PrintBox.GetImageLocationString(Me.Inboxes.dScroll.Book.GetPages(PagePosition).UniqueID, Me.Tag)
 
                                         ShowPreviewBox(previewFileLocation)
-                                    Catch excp13 As Exception
-                                        Log.WriteException(excp13)
+                                    Catch ex As Exception
+                                        Log.WriteException(ex)
                                         Me.previewBox.Image = Nothing
                                         Me.previewBox.Visible = False
                                         Me.lblNoPreview.Visible = True
@@ -472,24 +471,24 @@ Partial Public Class frmDocument
     ' displays the preview box without the stale snapshot displayed for a small span of time
     Private Sub ShowPreviewBox(locString As String)
         Dim previewPage As System.Drawing.Bitmap = Nothing
-        Dim errCode As Boolean = True
+        Dim keepTrying As Boolean = True
         Dim errCount As Integer = 0
 
         ' An IOException is retried once after 100 ms. The second failure ends the loop with
         ' errCount = 2 and shows the refresh image instead. Other exceptions go to the caller.
-        While errCode
+        While keepTrying
             Try
                 previewPage = mdiNORDEDOR.Instance.imageCache.generateThumbnail(locString)
-                errCode = False
-            Catch ex13 As IOException
+                keepTrying = False
+            Catch ex As IOException
                 ' if the zipped thumbnail is inaccessible for any reason then fail with the error
-                errCode = True
+                keepTrying = True
 
                 errCount = errCount + 1
                 If errCount < 2 Then
                     Thread.Sleep(100)
                 Else
-                    errCode = False
+                    keepTrying = False
                 End If
 
             End Try
@@ -558,7 +557,7 @@ Partial Public Class frmDocument
         Dim canvasObj As Bitmap
 
         Dim errCount As Integer
-        Dim errCode As Boolean
+        Dim keepTrying As Boolean
 
         ' if the page is refreshed then
         If Me.Inboxes.dScroll.Book.GetPages(testPage).IsDirty = False Then
@@ -568,22 +567,22 @@ Partial Public Class frmDocument
 
                 canvasObj = Nothing
 
-                errCode = True
+                keepTrying = True
                 errCount = 0
 
-                While errCode
+                While keepTrying
                     Try
                         canvasObj = mdiNORDEDOR.Instance.imageCache.generateThumbnail(PrintBox.GetImageLocationString(Me.Inboxes.dScroll.Book.GetPages(testPage).UniqueID, Me.Tag))
-                        errCode = False
-                    Catch ex14 As IOException
+                        keepTrying = False
+                    Catch ex As IOException
                         ' if the zipped thumbnail is inaccessible for any reason then fail with the error
-                        errCode = True
+                        keepTrying = True
 
                         errCount = errCount + 1
                         If errCount < 2 Then
                             Thread.Sleep(100)
                         Else
-                            errCode = False
+                            keepTrying = False
                         End If
 
                     End Try
@@ -615,8 +614,8 @@ Partial Public Class frmDocument
                 ' running, so the next tick tries again.
                 Me.previewTimer.Stop()
 
-            Catch excp14 As Exception
-                Log.WriteException(excp14)
+            Catch ex As Exception
+                Log.WriteException(ex)
                 If Not mdiNORDEDOR.Instance.imageCache Is Nothing Then
                     ' After a failure the page is queued again. The last argument is the inverse
                     ' of the session state.
@@ -692,8 +691,8 @@ Partial Public Class frmDocument
                 ' and any other code shows its error message.
                 If frmVisionMon.RetCode = 0 Then
                     frmVisionMon.ShowDialog()
-                ElseIf frmVisionMon.RetCode = 900000102 Then
-                    mdiNORDEDOR.Instance.ForcedOffline(900000102)
+                ElseIf frmVisionMon.RetCode = Errors.ERR_NO_NODE Then
+                    mdiNORDEDOR.Instance.ForcedOffline(Errors.ERR_NO_NODE)
                 Else
                     MessageBox.Show(Me, Errors.getMessage(frmVisionMon.RetCode), My.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
@@ -705,8 +704,8 @@ Partial Public Class frmDocument
                 frmSession = New frmSessionAdvanced2(nb, title, My.Resources.StartSession, False)
                 If frmSession.RetCode = 0 Then
                     frmSession.ShowDialog()
-                ElseIf frmSession.RetCode = 900000102 Then
-                    mdiNORDEDOR.Instance.ForcedOffline(900000102)
+                ElseIf frmSession.RetCode = Errors.ERR_NO_NODE Then
+                    mdiNORDEDOR.Instance.ForcedOffline(Errors.ERR_NO_NODE)
                 Else
                     MessageBox.Show(Me, Errors.getMessage(frmSession.RetCode), My.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If

@@ -112,8 +112,8 @@ Partial Public Class frmDocument
         If CancelFromExistingAudio() Then Return 'If audio recording is canceled as requested, then just return
         If Clipboard.GetDataObject.GetDataPresent("NordeDorPage") Then
             ' Pasting is allowed outside a session. In a session it is allowed only when
-            ' ObjectUserType is nonzero.
-            If (Inboxes.dScroll.InSession AndAlso ObjectUserType <> 0) OrElse Not Inboxes.dScroll.InSession Then
+            ' ObjectUserType is not Student.
+            If (Inboxes.dScroll.InSession AndAlso ObjectUserType <> ObjectUserType.Student) OrElse Not Inboxes.dScroll.InSession Then
                 Inboxes.PasteAtPanel(e.filmCell.PageNum)
                 mdiNORDEDOR.Instance.StudentMargin.dScroll.Margin = Inboxes.dScroll.Book.GetPages(Inboxes.dScroll.activePage).margin
                 ' The cell takes the pasted page's UniqueID so later cut and delete calls, which
@@ -210,9 +210,9 @@ Partial Public Class frmDocument
                             End If
                         End If
                     End If
-                Catch trex As Exception
+                Catch ex As Exception
                     Log.WriteFormatted("frmDocument", "Error while handling dual chat in newchatmessage.")
-                    Log.WriteException(trex)
+                    Log.WriteException(ex)
                     ' If the check itself fails, the warning is marked as seen so it is not
                     ' attempted again.
                     mdiNORDEDOR.bSeenChatWarning = True
@@ -326,9 +326,9 @@ Partial Public Class frmDocument
                             End If
                         End If
                     End If
-                Catch trex As Exception
+                Catch ex As Exception
                     Log.WriteFormatted("frmDocument", "Error while handling dual chat in chattypechange.")
-                    Log.WriteException(trex)
+                    Log.WriteException(ex)
                     mdiNORDEDOR.bSeenChatWarning = True
                 End Try
 
@@ -394,8 +394,8 @@ Partial Public Class frmDocument
                     Next
                     ChatControl.ProcessParticipantList(listDUser, listGroup, listName)
                 End If
-            ElseIf ret = 900000102 Then
-                mdiNORDEDOR.Instance.ForcedOffline(900000102)
+            ElseIf ret = Errors.ERR_NO_NODE Then
+                mdiNORDEDOR.Instance.ForcedOffline(Errors.ERR_NO_NODE)
             ElseIf Not Errors.IsCommunicationError(ret) Then
                 MessageBox.Show(Me, Errors.getMessage(ret, 1200), My.Resources.ErrorMsg)
             End If
@@ -410,15 +410,15 @@ Partial Public Class frmDocument
 
     Sub handleGroupBar()
         Try
-            ' pred is true when there is no page limit. Otherwise ActivePage must lie in the
+            ' pageInRange is true when there is no page limit. Otherwise ActivePage must lie in the
             ' inclusive range. With limits 3 to 5, page 5 passes and page 6 fails.
-            Dim pred = Not toLimit Or ((Inboxes.ActivePage >= lowerGroupLimit) And (Inboxes.ActivePage <= upperGroupLimit))
-            Dim csCondition1 As Boolean = (Inboxes.dScroll.InSession And
+            Dim pageInRange = Not toLimit Or ((Inboxes.ActivePage >= lowerGroupLimit) And (Inboxes.ActivePage <= upperGroupLimit))
+            Dim inGroupOnPage As Boolean = (Inboxes.dScroll.InSession And
                                                                        ServerCon.InSession And
                                                                        (Not Inboxes.GroupNumber = 0) And
-                                                                       pred)
+                                                                       pageInRange)
 
-            Dim csCondition2 As Boolean = (Inboxes.dScroll.InSession And
+            Dim moderatorWithGroups As Boolean = (Inboxes.dScroll.InSession And
                                                                        ServerCon.InSession And
                                                                        Moderator And
                                                                        ServerCon.groupList.Count > 0)
@@ -429,17 +429,17 @@ Partial Public Class frmDocument
                 .bGPCircle.Enabled = (Inboxes.dScroll.InSession And
                                                                 ServerCon.InSession) And
                                                                 (Moderator Or
-                                                                csCondition1)
+                                                                inGroupOnPage)
                 If Not .bGPCircle.Enabled Then
-                    If Inboxes.localTool.currentTool = 18 Then
+                    If Inboxes.localTool.currentTool = toolType.GPCircleTool Then
                         .SetCurrentTool(toolType.SelectionTool)
                     End If
                 End If
 
-                ' pred is checked again here because csCondition2 does not include it, so the page
-                ' range also applies to moderators.
-                If pred AndAlso (csCondition1 Or
-                  csCondition2) Then
+                ' pageInRange is checked again here because moderatorWithGroups does not include it, so
+                ' the page range also applies to moderators.
+                If pageInRange AndAlso (inGroupOnPage Or
+                  moderatorWithGroups) Then
                     If Moderator Then ' set the group number 
                         .GroupNum.Text = My.Resources.InWorkGroups
                         .bWorkgroup.Checked = True

@@ -133,7 +133,7 @@ Public Class frmFileTransfer
             fileDialog.ShowDialog()
             Dim MsgEx_Files As String = String.Empty
             Dim MsgEx_MaxSize As String = String.Empty
-            Dim MsgEx_FileIsband As String = String.Empty
+            Dim MsgEx_FileIneligible As String = String.Empty
             ' If the dialog is cancelled, FileNames is empty and nothing is added.
             For Each strFileName As String In fileDialog.FileNames
                 If Not String.IsNullOrEmpty(strFileName) Then
@@ -206,15 +206,15 @@ Public Class frmFileTransfer
                                 MsgEx_MaxSize = fiFileInfo.Name
                             End If
                         ElseIf fiFileInfo.Length <= 0 Then
-                            If Not String.IsNullOrEmpty(MsgEx_FileIsband) Then
-                                If MsgEx_FileIsband.Length < 150 Then
-                                    MsgEx_FileIsband = MsgEx_FileIsband & ", " & fiFileInfo.Name
-                                    If MsgEx_FileIsband.Length >= 150 Then
-                                        MsgEx_FileIsband = MsgEx_FileIsband & "..."
+                            If Not String.IsNullOrEmpty(MsgEx_FileIneligible) Then
+                                If MsgEx_FileIneligible.Length < 150 Then
+                                    MsgEx_FileIneligible = MsgEx_FileIneligible & ", " & fiFileInfo.Name
+                                    If MsgEx_FileIneligible.Length >= 150 Then
+                                        MsgEx_FileIneligible = MsgEx_FileIneligible & "..."
                                     End If
                                 End If
                             Else
-                                MsgEx_FileIsband = fiFileInfo.Name
+                                MsgEx_FileIneligible = fiFileInfo.Name
                             End If
                         End If
                     End If
@@ -231,9 +231,9 @@ Public Class frmFileTransfer
                 MsgEx = MsgEx & My.Resources.velravex.ErrorMaxFileSizeExceeded & Environment.NewLine
                 MsgEx = MsgEx & MsgEx_MaxSize & Environment.NewLine
             End If
-            If Not String.IsNullOrEmpty(MsgEx_FileIsband) Then
+            If Not String.IsNullOrEmpty(MsgEx_FileIneligible) Then
                 MsgEx = MsgEx & My.Resources.velravex.ErrorFileIneligible & Environment.NewLine
-                MsgEx = MsgEx & MsgEx_FileIsband & Environment.NewLine
+                MsgEx = MsgEx & MsgEx_FileIneligible & Environment.NewLine
             End If
 
             If Not String.IsNullOrEmpty(MsgEx) Then
@@ -491,7 +491,7 @@ Public Class frmFileTransfer
         Catch ex As Exception
             ' This fixed code marks an exception during sending, as opposed to an error code
             ' returned by MCRSendFileGroup.
-            errorcode = 900006118
+            errorcode = Errors.ERR_MCR_DO_FILETRANSFER_EX
             Log.WriteException(ex, errorcode)
             ShowTransferError(errorcode)
         End Try

@@ -376,13 +376,13 @@ Partial Public Class frmFind3
     Private Function searchAndHighlightRuns(ByVal textboxGuid As Guid, ByVal searchText As String, ByVal p As Page, ByVal pageNo As Integer, ByVal highlightInbox As WPFInbox, ByVal p_lastHighlighted As lastHighlightedEnum, ByVal rtb As NordeDorRichTextBox) As List(Of Run)
         'Get the runs for this rtb
         Dim runList As New List(Of Run)
-        Dim p2 As TextPointer = rtb.Document.ContentStart
-        While p2.CompareTo(rtb.Document.ContentEnd) < 0
-            Dim context As TextPointerContext = p2.GetPointerContext(LogicalDirection.Backward)
-            If context = TextPointerContext.ElementStart AndAlso TypeOf p2.Parent Is Run Then
-                runList.Add(CType(p2.Parent, Run))
+        Dim textPosition As TextPointer = rtb.Document.ContentStart
+        While textPosition.CompareTo(rtb.Document.ContentEnd) < 0
+            Dim context As TextPointerContext = textPosition.GetPointerContext(LogicalDirection.Backward)
+            If context = TextPointerContext.ElementStart AndAlso TypeOf textPosition.Parent Is Run Then
+                runList.Add(CType(textPosition.Parent, Run))
             End If
-            p2 = p2.GetNextContextPosition(LogicalDirection.Forward)
+            textPosition = textPosition.GetNextContextPosition(LogicalDirection.Forward)
         End While
 
         While iCurrentRun < runList.Count
@@ -877,8 +877,7 @@ Partial Public Class frmFind3
                         tmpHandle = DirectCast(tempHandle, IntPtr)
                     End If
 
-                    Dim hwnd2 As IntPtr = tmpHandle
-                    Dim f As Form = Control.FromHandle(hwnd2)
+                    Dim f As Form = Control.FromHandle(tmpHandle)
 
                     Dim tempDocument As frmDocument = CType(f, frmDocument)
                     Dim tempNotebook As NoteBook = tempDocument.Inboxes.dScroll.Book

@@ -145,7 +145,7 @@ Public Class frmInsertPoll
     Private Sub frmInsertPoll_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Above 96 DPI the form is resized so the buttons sit 20 px under the poll creator with 20
         ' px below them; e.g. Bottom 300 and group height 50 give client height 390 and group Top 320.
-        If CDbl(NordeDor.ElviLio.InkSpaceConversion.DPI) > 96 Then
+        If NordeDor.ElviLio.InkSpaceConversion.DPI > 96 Then
             ' This will make the button on the bottom not cut off the end of the websectino
             Dim topstart As Integer = PollCreator1.Bottom + 20
 

@@ -125,10 +125,10 @@ Partial Public Class frmMonitor2
                             ChatControl.UpdateChatType(New ChatTypeUpdate(ChatTypeUpdate.CType.NONE, False))
                             mdiNORDEDOR.Instance.ExpandableNordeDorControls1.ChatTitleText = ResourcesLocale.MonitorChatOff
                             ChatControl.SupressStatusChangeEvent = False
-                            Dim nick As Integer = ChatControl.ChatMessages.Count
+                            Dim messageCount As Integer = ChatControl.ChatMessages.Count
                             ' Start index is Count - Count = 0, so every message is removed; with
                             ' 5 messages this is RemoveRange(0, 5).
-                            ChatControl.ChatMessages.RemoveRange(ChatControl.ChatMessages.Count - nick, nick)
+                            ChatControl.ChatMessages.RemoveRange(ChatControl.ChatMessages.Count - messageCount, messageCount)
 
                             ' NewChatMessage checks this flag to drop the next outgoing message
                             ' without prompting a second time.

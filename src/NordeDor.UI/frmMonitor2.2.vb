@@ -135,7 +135,7 @@ Partial Public Class frmMonitor2
             iRet = _MCR2.SendMessage(inputmsg)
         Catch ex As Exception
             Log.WriteException(ex)
-            iRet = 900006147
+            iRet = Errors.ERR_MCR_RC_SENDPACKET_EX
         End Try
         Return iRet
     End Function
@@ -150,7 +150,7 @@ Partial Public Class frmMonitor2
             ' same instance. The send runs on a thread-pool thread, not the UI thread.
             thdel.BeginInvoke(pack, AddressOf SendRCPackCB, thdel)
         Catch ex As Exception
-            dRet = 900006148
+            dRet = Errors.ERR_MCR_RC_SENDPACKET_ASYNC_EX
             Log.WriteException(ex, dRet)
         End Try
         Return dRet
@@ -168,7 +168,7 @@ Partial Public Class frmMonitor2
                 Log.WriteError(iRet, "Error occurred during sending of RemoteControl input data")
             End If
         Catch ex As Exception
-            iRet = 900006149
+            iRet = Errors.ERR_MCR_RC_SENDPACKET_ASYNC_CB_EX
             Log.WriteException(ex, iRet)
         End Try
     End Sub

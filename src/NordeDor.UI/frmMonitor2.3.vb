@@ -77,7 +77,7 @@ Partial Public Class frmMonitor2
                     Select Case nRet
                         Case 0 ' success 
                             ' success
-                        Case 900000139 '"MCR is not currently running." ... something odd if happens
+                        Case Errors.ERR_DM_MCR_DOESNT_EXIST '"MCR is not currently running." ... something odd if happens
                             ' success
                         Case Else
                             ' Any other result is only reported. RV stays False and closing
@@ -225,7 +225,7 @@ Partial Public Class frmMonitor2
             Log.WriteException(ex)
             ' This code is passed to the event handler, which shows the message and resets the
             ' MCR while it is active.
-            RV = 900006057
+            RV = Errors.ERR_MCR_UPDATE_WKS_EX
         End Try
 
         Return RV
@@ -253,7 +253,7 @@ Partial Public Class frmMonitor2
 
         Catch ex As Exception
             Log.WriteException(ex)
-            RV = 900006618
+            RV = Errors.ERR_MCR_UPDATE_EXPECTEDWKS_EX
         End Try
 
         Return RV
@@ -326,7 +326,7 @@ Partial Public Class frmMonitor2
     Private Sub processReturnedDetail(ByVal msg As MCRMessageData)
 
         Try
-            Dim pdtL As ProcessDetailThumb = New ProcessDetailThumb(AddressOf _MCR_detailsReturned)
+            Dim detailHandler As ProcessDetailThumb = New ProcessDetailThumb(AddressOf _MCR_detailsReturned)
             Dim img As MonitorEventImage = msg.oData
             Dim args(1) As Object
 
@@ -338,7 +338,7 @@ Partial Public Class frmMonitor2
             If img.ImageData.Length > 0 Then
                 args(0) = msg.gFromWho
                 args(1) = img.getImage()
-                Me.Invoke(pdtL, args)
+                Me.Invoke(detailHandler, args)
             End If
 
         Catch ex As Exception
@@ -462,9 +462,9 @@ Partial Public Class frmMonitor2
         If Not b_ExternallyStopped Then
             Dim args() As Object = Nothing
 
-            Dim doit As New VoidMethodDelegate(AddressOf Me.Close)
+            Dim closeDelegate As New VoidMethodDelegate(AddressOf Me.Close)
 
-            Me.Invoke(doit, args)
+            Me.Invoke(closeDelegate, args)
         End If
     End Sub
 

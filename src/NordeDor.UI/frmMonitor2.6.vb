@@ -108,7 +108,7 @@ Partial Public Class frmMonitor2
             Dim WksDialog As frmMonitorTakenWksDialog
             WksDialog = New frmMonitorTakenWksDialog(_MCR2, myDataset)
             ' show this because the Taken Dialog overwrites the parent does not show 
-            Dim foobar As DialogResult = WksDialog.ShowDialog(mdiNORDEDOR.Instance)
+            Dim result As DialogResult = WksDialog.ShowDialog(mdiNORDEDOR.Instance)
             WksDialog.Dispose()
 
             If bTimerStopped Then
@@ -149,7 +149,7 @@ Partial Public Class frmMonitor2
             viewer.remove(gGuid)
         Catch ex As Exception
             Log.WriteException(ex)
-            Return 900006066
+            Return Errors.ERR_MCR_IMGVIEWER_EX
         End Try
         Return 0
     End Function
@@ -173,7 +173,7 @@ Partial Public Class frmMonitor2
             End If
         Catch ex As Exception
             Log.WriteException(ex)
-            Return 900006064
+            Return Errors.ERR_MCR_GET_SELECTION_EX
         End Try
     End Function
 
@@ -186,7 +186,7 @@ Partial Public Class frmMonitor2
             End If
         Catch ex As Exception
             Log.WriteException(ex)
-            Return 900006064
+            Return Errors.ERR_MCR_GET_SELECTION_EX
         End Try
     End Function
 
@@ -213,7 +213,7 @@ Partial Public Class frmMonitor2
             arr.Sort()
         Catch ex As Exception
             Log.WriteException(ex)
-            retCode = 900006063
+            retCode = Errors.ERR_MCR_SET_SELECTION_EX
         End Try
     End Sub
 
@@ -246,8 +246,7 @@ Partial Public Class frmMonitor2
     End Function
 
     Private Function evaluateGetUsersDetail(ByVal arrwho As ArrayList) As ArrayList
-        Dim status As ArrayList = getUsersDetail(arrwho)
-        Return status
+        Return getUsersDetail(arrwho)
     End Function
 
     Private Function ToggleAttention() As Integer
@@ -294,7 +293,7 @@ Partial Public Class frmMonitor2
 
         Catch ex As Exception
             Log.WriteException(ex)
-            ret = 900006059
+            ret = Errors.ERR_MCR_DO_ATTENTION_EX
         End Try
         Return ret
     End Function
@@ -392,12 +391,12 @@ Partial Public Class frmMonitor2
                     selectedPolicy.BlockModernApps = False
                     retCode = ExecuteAppBlockingPlan(selectedPolicy)
                 Else
-                    Dim appPlan1 As ProgramBlockPolicy = GetAppBlockPlan(AppPlan)
+                    Dim chosenPlan As ProgramBlockPolicy = GetAppBlockPlan(AppPlan)
                     If Not ServerCon.Preferences Is Nothing Then
-                        appPlan1.AdvanceGameDetection = ServerCon.Preferences.MultiMediaApplicationBlockingEnabled
-                        appPlan1.BlockModernApps = ServerCon.Preferences.ModernApplicationBlockingEnabled
+                        chosenPlan.AdvanceGameDetection = ServerCon.Preferences.MultiMediaApplicationBlockingEnabled
+                        chosenPlan.BlockModernApps = ServerCon.Preferences.ModernApplicationBlockingEnabled
                     End If
-                    retCode = ExecuteAppBlockingPlan(appPlan1)
+                    retCode = ExecuteAppBlockingPlan(chosenPlan)
                 End If
             End If
         Catch ex As Exception
@@ -516,7 +515,7 @@ Partial Public Class frmMonitor2
             If Not retCode = 0 Then Return retCode
         Catch ex As Exception
             Log.WriteException(ex)
-            Return 900006060
+            Return Errors.ERR_MCR_DO_APPBLOCK_EX
         End Try
     End Function
 
@@ -535,7 +534,7 @@ Partial Public Class frmMonitor2
             If Not retCode = 0 Then Return retCode
         Catch ex As Exception
             Log.WriteException(ex)
-            Return 900006114
+            Return Errors.ERR_MCR_DO_URLWHITELIST_EX
         End Try
     End Function
 
@@ -564,7 +563,7 @@ Partial Public Class frmMonitor2
 
             rc = doFileTransfer(mdiNORDEDOR.Instance, False, New ArrayList)
         Catch ex As Exception
-            rc = 900006118
+            rc = Errors.ERR_MCR_DO_FILETRANSFER_EX
             Log.WriteException(ex, rc)
         End Try
         Return rc
@@ -615,7 +614,7 @@ Partial Public Class frmMonitor2
             forceUpdate()
             FeatureManager.ReceiveFiles = True
         Catch ex As Exception
-            rc = 900006118
+            rc = Errors.ERR_MCR_DO_FILETRANSFER_EX
             Log.WriteException(ex, rc)
         End Try
         Return rc

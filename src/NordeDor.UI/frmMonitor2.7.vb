@@ -67,7 +67,7 @@ Partial Public Class frmMonitor2
         Catch ex As Exception
             ' The only nonzero result this method produces. It is logged with the exception and
             ' returned to the caller.
-            iRet = 900006118
+            iRet = Errors.ERR_MCR_DO_FILETRANSFER_EX
             Log.WriteException(ex, iRet)
 
 
@@ -232,19 +232,19 @@ Partial Public Class frmMonitor2
 
             For Each currApp As ApplicationInfo In inAppPkg.Apps
                 Try
-                    Dim tmpPrg1 As New ProgramListing
+                    Dim appListing As New ProgramListing
                     ' This listing is added before the iexplore check, so it stays in the list
                     ' even if that check throws.
-                    tmpPrg1.progInternalName = currApp.InternalName
-                    tmpPrg1.progTitle = currApp.FileName
-                    arrTargettedPrograms.Add(tmpPrg1)
+                    appListing.progInternalName = currApp.InternalName
+                    appListing.progTitle = currApp.FileName
+                    arrTargettedPrograms.Add(appListing)
 
                     ' Opening iexplore also targets ieuser.exe.
                     If currApp.InternalName.Equals("iexplore", StringComparison.InvariantCultureIgnoreCase) Then
-                        Dim tmpPrg2 As New ProgramListing
-                        tmpPrg2.progInternalName = "ieuser.exe"
-                        tmpPrg2.progTitle = "ieuser.exe"
-                        arrTargettedPrograms.Add(tmpPrg2)
+                        Dim ieUserListing As New ProgramListing
+                        ieUserListing.progInternalName = "ieuser.exe"
+                        ieUserListing.progTitle = "ieuser.exe"
+                        arrTargettedPrograms.Add(ieUserListing)
                     End If
                 Catch ex As Exception
                     Log.WriteException(ex)

@@ -75,11 +75,11 @@ Partial Public Class frmMonitor2
 
                         nRet = errNONE
                     Else
-                        nRet = 900006192
+                        nRet = Errors.ERR_MCR_OPENURL_INVALID
                     End If
 
                 Catch ex As Exception
-                    nRet = 900006192
+                    nRet = Errors.ERR_MCR_OPENURL_INVALID
 
                     Log.WriteError(nRet, String.Format("doOpenURLForm: Invalid URL specified. URL: {0}", myForm.Result))
                     Log.WriteException(ex)
@@ -438,7 +438,7 @@ Partial Public Class frmMonitor2
             End If
 
         Else
-            nRet = 900000115
+            nRet = Errors.ERR_HIGHER_AUTHORITY_REQUIRED
         End If
 
         Return nRet
@@ -458,7 +458,7 @@ Partial Public Class frmMonitor2
         Catch ex As Exception
             Log.WriteException(ex)
             ' Any exception here, or in the overload, is reported as 900006185.
-            nRet = 900006185
+            nRet = Errors.ERR_MCR_SHUTDOWN_SEND_EX
         End Try
 
         Return nRet
@@ -486,7 +486,7 @@ Partial Public Class frmMonitor2
         Catch ex As Exception
             Log.WriteException(ex)
             ' This code replaces whatever ExecuteShutDownWks had returned before the exception.
-            nRet = 900006185
+            nRet = Errors.ERR_MCR_SHUTDOWN_SEND_EX
         End Try
 
         Return nRet
@@ -538,7 +538,7 @@ Partial Public Class frmMonitor2
 
         Catch ex As Exception
             Log.WriteException(ex)
-            nRet = 900006058
+            nRet = Errors.ERR_MCR_DO_REFRESH_EX
         End Try
 
         Return nRet
@@ -574,7 +574,7 @@ Partial Public Class frmMonitor2
 
         Catch ex As Exception
             Log.WriteException(ex)
-            nRet = 900006058
+            nRet = Errors.ERR_MCR_DO_REFRESH_EX
         End Try
 
         Return nRet

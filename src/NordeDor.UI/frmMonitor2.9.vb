@@ -410,26 +410,26 @@ Partial Public Class frmMonitor2
     End Sub
 
     Private Sub ProcessAsyncCommand()
-        Dim call1 As AsyncCallObj = AsyncQueue.Dequeue
-        If call1 Is Nothing Then
+        Dim asyncCall As AsyncCallObj = AsyncQueue.Dequeue
+        If asyncCall Is Nothing Then
             Return
         End If
 
         ' Only 5633 and 5632 produce a reply. Any other code is logged, and no AsyncReturn is
         ' raised for it.
-        Select Case call1.Tran
+        Select Case asyncCall.Tran
             Case 5633
                 Dim ds As New DataSet
-                call1.RetCode = _MCR2.GetPollAnswers(ds)
-                call1.obj_1 = ds
-                RaiseEvent AsyncReturn(call1)
+                asyncCall.RetCode = _MCR2.GetPollAnswers(ds)
+                asyncCall.obj_1 = ds
+                RaiseEvent AsyncReturn(asyncCall)
             Case 5632
                 Dim ds As New DataSet
-                call1.RetCode = _MCR2.GetPollAnswers50(ds)
-                call1.obj_1 = ds
-                RaiseEvent AsyncReturn(call1)
+                asyncCall.RetCode = _MCR2.GetPollAnswers50(ds)
+                asyncCall.obj_1 = ds
+                RaiseEvent AsyncReturn(asyncCall)
             Case Else
-                Log.WriteError(call1.Tran, "Invalid Async Transaction")
+                Log.WriteError(asyncCall.Tran, "Invalid Async Transaction")
         End Select
     End Sub
 
@@ -441,16 +441,16 @@ Partial Public Class frmMonitor2
     Public Function GetPollAnswers50() As Integer
         Dim retCode As Integer = 0
 
-        If ServerCon.User.nDUserTypeID = 0 Then
-            retCode = 900000115
+        If ServerCon.User.nDUserTypeID = UserType.Student Then
+            retCode = Errors.ERR_HIGHER_AUTHORITY_REQUIRED
             Return retCode
         End If
 
-        Dim call1 As New AsyncCallObj
-        call1.Node = ServerCon.User.gNodeID
-        call1.Guid_1 = _MCR2.MCRID
-        call1.Tran = 5632
-        AsyncQueue.Enqueue(call1)
+        Dim asyncCall As New AsyncCallObj
+        asyncCall.Node = ServerCon.User.gNodeID
+        asyncCall.Guid_1 = _MCR2.MCRID
+        asyncCall.Tran = 5632
+        AsyncQueue.Enqueue(asyncCall)
 
         Return retCode
     End Function
@@ -458,16 +458,16 @@ Partial Public Class frmMonitor2
     Public Function GetPollAnswers() As Integer
         Dim retCode As Integer = 0
 
-        If ServerCon.User.nDUserTypeID = 0 Then
-            retCode = 900000115
+        If ServerCon.User.nDUserTypeID = UserType.Student Then
+            retCode = Errors.ERR_HIGHER_AUTHORITY_REQUIRED
             Return retCode
         End If
 
-        Dim call1 As New AsyncCallObj
-        call1.Node = ServerCon.User.gNodeID
-        call1.Guid_1 = _MCR2.MCRID
-        call1.Tran = 5633
-        AsyncQueue.Enqueue(call1)
+        Dim asyncCall As New AsyncCallObj
+        asyncCall.Node = ServerCon.User.gNodeID
+        asyncCall.Guid_1 = _MCR2.MCRID
+        asyncCall.Tran = 5633
+        AsyncQueue.Enqueue(asyncCall)
 
         Return retCode
     End Function
@@ -504,7 +504,7 @@ Partial Public Class frmMonitor2
         Dim retval As Boolean = False
 
         If retCode <> 0 AndAlso _MCR2 IsNot Nothing Then
-            If retCode = 900006083 Then
+            If retCode = Errors.ERR_MCR_DLAB_ONLY_TAKEN Then
                 Dim strMsg As String = My.Resources.rallevel.LabTakeControl
                 If Not ServerCon.Preferences.StatusUseNames Then
                     strMsg = String.Format(strMsg, sLabOwner)
@@ -514,7 +514,7 @@ Partial Public Class frmMonitor2
                     strMsg = String.Format(strMsg, IIf(String.IsNullOrEmpty(sLabOwnerFN), sLabOwner, sLabOwnerFN))
                 End If
                 r = MessageBox.Show(mdiNORDEDOR.Instance, strMsg, My.Resources.rallevel.NordeDorMonitor, System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Exclamation)
-            ElseIf retCode = 900006084 Then
+            ElseIf retCode = Errors.ERR_MCR_DCLASS_ONLY_TAKEN Then
                 Dim strMsg As String = My.Resources.rallevel.ClassTakeControl
                 If Not ServerCon.Preferences.StatusUseNames Then
                     strMsg = String.Format(strMsg, sClassOwner)
@@ -522,7 +522,7 @@ Partial Public Class frmMonitor2
                     strMsg = String.Format(strMsg, IIf(String.IsNullOrEmpty(sClassOwnerFN), sClassOwner, sClassOwnerFN))
                 End If
                 r = MessageBox.Show(mdiNORDEDOR.Instance, strMsg, My.Resources.rallevel.NordeDorMonitor, System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Exclamation)
-            ElseIf retCode = 900006085 Then
+            ElseIf retCode = Errors.ERR_MCR_BOTH_TAKEN_DIFF_USERS Then
                 Dim strMsg As String = My.Resources.rallevel.Lab_ClassTakeControlDiff
                 If Not ServerCon.Preferences.StatusUseNames Then
                     strMsg = String.Format(strMsg, sLabOwner, sClassOwner)
@@ -530,7 +530,7 @@ Partial Public Class frmMonitor2
                     strMsg = String.Format(strMsg, IIf(String.IsNullOrEmpty(sLabOwnerFN), sLabOwner, sLabOwnerFN), IIf(String.IsNullOrEmpty(sClassOwnerFN), sClassOwner, sClassOwnerFN))
                 End If
                 r = MessageBox.Show(mdiNORDEDOR.Instance, strMsg, My.Resources.rallevel.NordeDorMonitor, System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Exclamation)
-            ElseIf retCode = 900006086 Then
+            ElseIf retCode = Errors.ERR_MCR_BOTH_TAKEN_SAME_USER Then
                 Dim strMsg As String = My.Resources.rallevel.Lab_ClassTakeControlSame
                 If Not ServerCon.Preferences.StatusUseNames Then
                     strMsg = String.Format(strMsg, sLabOwner)
@@ -559,7 +559,7 @@ Partial Public Class frmMonitor2
         End If
 
         Select Case retCode
-            Case 900006083, 900006084, 900006085, 900006086
+            Case Errors.ERR_MCR_DLAB_ONLY_TAKEN, Errors.ERR_MCR_DCLASS_ONLY_TAKEN, Errors.ERR_MCR_BOTH_TAKEN_DIFF_USERS, Errors.ERR_MCR_BOTH_TAKEN_SAME_USER
                 Return True
             Case Else
                 Return False

@@ -349,22 +349,22 @@ Partial Public Class frmMonitor2
 
         Try
             Dim attwkslist As ArrayList = New ArrayList()
-            Dim lockFags As Integer
+            Dim lockFlags As Integer
             attwkslist.Add(whoid)
             Dim wksList As List(Of NordeDorMonitorWksStatus.WksStatus) = GetWksDetail(attwkslist)
             Dim attWks As NordeDorMonitorWksStatus.WksStatus = Nothing
             If Not wksList Is Nothing AndAlso wksList.Count = 1 Then
                 attWks = wksList.Item(0)
                 ' The dialog opens with 0 when already locked, else the last flag. If the lookup
-                ' fails, lockFags stays 0.
+                ' fails, lockFlags stays 0.
                 If attWks.Attention Then
-                    lockFags = 0
+                    lockFlags = 0
                 Else
-                    lockFags = Me.LastAttentionFlag
+                    lockFlags = Me.LastAttentionFlag
                 End If
             End If
 
-            Dim form As New frmSetAttention(ServerCon.Preferences.AttentionMessage, lockFags)
+            Dim form As New frmSetAttention(ServerCon.Preferences.AttentionMessage, lockFlags)
             Dim resp As DialogResult = form.ShowDialog(owner)
             If resp = DialogResult.OK Then
                 'save the attention message to the preferences file
@@ -395,7 +395,7 @@ Partial Public Class frmMonitor2
 
         Catch ex As Exception
             Log.WriteException(ex)
-            retCode = 900006059
+            retCode = Errors.ERR_MCR_DO_ATTENTION_EX
         End Try
 
 

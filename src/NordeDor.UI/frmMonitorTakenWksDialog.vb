@@ -37,7 +37,7 @@ Public Class frmMonitorTakenWksDialog
 
     Private Sub frmMonitorTakenWksDialog_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If m_mcr Is Nothing Then
-            retCode = 900006009
+            retCode = Errors.ERR_MCR_NOTACTIVE
             ' Setting DialogResult during Load closes the dialog, but the rest of Load still runs.
             Me.DialogResult = Windows.Forms.DialogResult.OK
         End If
@@ -130,7 +130,7 @@ Public Class frmMonitorTakenWksDialog
                 End If
             Catch ex As Exception
                 Log.WriteException(ex)
-                Me.retCode = 900006052
+                Me.retCode = Errors.ERR_MCR_TAKEN_WKS_PROCESSING
                 Me.DialogResult = Windows.Forms.DialogResult.Abort
             End Try
         Finally

@@ -478,7 +478,7 @@ Private Sub signOn(ByVal bOverride As Boolean)
                 frmM.Show()
                 frmM.Focus()
             End If
-        Case 800000010
+        Case Errors.WARN_ALREADY_SIGNED_IN
             Dim owner As Form = Me.Owner
             Me.Owner = Nothing
             Dim res As DialogResult
@@ -497,13 +497,13 @@ Private Sub signOn(ByVal bOverride As Boolean)
 
         ' The server's other failures reset SignedOn where shown, and focus the field the code
         ' points to: 800000002 to the user name, and 800000003 and 900007003 to the password.
-        Case 800000001
+        Case Errors.WARN_INVALID_INSTID_OR_SHORTNAME
             Dim owner As Form = Me.Owner
             Me.Owner = Nothing
             MessageBox.Show(Me, Errors.getMessage(nRetCode, 1000), My.Resources.Resources.ErrorMsg)
             Me.Owner = owner
             ServerCon.SignedOn = False
-        Case 800000002
+        Case Errors.WARN_NO_DUSER_RECORD
             Dim owner As Form = Me.Owner
             Me.Owner = Nothing
             MessageBox.Show(Me, Errors.getMessage(nRetCode), My.Resources.Resources.ErrorMsg)
@@ -511,7 +511,7 @@ Private Sub signOn(ByVal bOverride As Boolean)
             WpfSignOn1.SelectTxtUserName()
             WpfSignOn1.SetTxtUserNameFocus()
             ServerCon.SignedOn = False
-        Case 800000003
+        Case Errors.WARN_INVALID_PASSWORD
             Dim owner As Form = Me.Owner
             Me.Owner = Nothing
             MessageBox.Show(Me, Errors.getMessage(nRetCode), My.Resources.Resources.ErrorMsg)
@@ -519,12 +519,12 @@ Private Sub signOn(ByVal bOverride As Boolean)
             WpfSignOn1.SelectTxtPassword()
             WpfSignOn1.SetTxtPasswordFocus()
             ServerCon.SignedOn = False
-        Case 900010060
+        Case Errors.ERR_V5_TO_V4_ERROR
             Dim owner As Form = Me.Owner
             Me.Owner = Nothing
             MessageBox.Show(Me, Errors.getMessage(nRetCode), My.Resources.Resources.ErrorMsg)
             Me.Owner = owner
-        Case 900007003
+        Case Errors.ERR_AUTH_INVALID_PASSWORD
             Dim owner As Form = Me.Owner
             Me.Owner = Nothing
             MessageBox.Show(Me, Errors.getMessage(nRetCode), My.Resources.Resources.ErrorMsg)
@@ -532,7 +532,7 @@ Private Sub signOn(ByVal bOverride As Boolean)
             WpfSignOn1.SelectTxtPassword()
             WpfSignOn1.SetTxtPasswordFocus()
             ServerCon.SignedOn = False
-        Case 900000004
+        Case Errors.ERR_DATACOM
             Dim owner As Form = Me.Owner
             Me.Owner = Nothing
             ' With no server configured, a local message replaces the server error text.
@@ -1158,7 +1158,7 @@ End Sub
 Private Sub HandlePostErrors(ByVal retCode As Int32, ByVal retMsg As String)
     Try
         If (retCode <> 0) Then
-            If (retCode = 900000102) Then
+            If (retCode = Errors.ERR_NO_NODE) Then
                 pnlSignOn.Visible = True
                 WebBrowser1.Url = Nothing
                 pnlWeb.Visible = False
@@ -1200,7 +1200,7 @@ Private Sub ResourceErrorHandling()
                     ' Going through HandlePostErrors with this code reuses the forced-offline
                     ' path, so the sign-on panel comes back exactly as if the server had
                     ' returned it.
-                    HandlePostErrors(900000102, "")
+                    HandlePostErrors(Errors.ERR_NO_NODE, "")
                 Else
                     RefreshMyNordeDor()
                 End If
@@ -1363,7 +1363,7 @@ Private Function SaveFileLocal(ByVal DBfilename As String, ByVal LocalFileName A
             End If
             ' 800000008 only warns and marks the notebook as incompatible. Any other non-zero
             ' code also ends the session.
-            If (nBook.RetCode = 800000008) Then
+            If (nBook.RetCode = Errors.WARN_NOTEBOOK_INCOMPATIBLE) Then
                 'Operation cancelled in saving notebook do to version imcompatibility
                 MessageBox.Show(Me, Errors.getMessage(nBook.RetCode), My.Resources.rallevel.Warning, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 mdiNORDEDOR.Instance.sbpSave.Text = My.Resources.rallevel.IncompatibleNotebook
@@ -1458,7 +1458,7 @@ Private Sub CopyClass(ByVal classid As Guid)
         If retcode <> 0 Then
 
             ' 900000191 ends the copy without a message box and without HandlePostErrors.
-            If retcode = 900000191 Then
+            If retcode = Errors.ERR_ANGEL_INVALID_CLASS_COPY Then
                 Return
             End If
 
@@ -1647,7 +1647,7 @@ Private Function JoinSession(ByVal gnodeid As System.Guid, ByVal dclassid As Sys
         retcode = SessionHandlers.JoinSession(classid1, className, type, sessionown, blocked, media)
     Catch ex As Exception
         NordeDor.Common.Log.WriteException(ex)
-        MessageBox.Show(CType(mdiNORDEDOR.Instance, mdiNORDEDOR).ActiveMdiChild, My.Resources.rallevel.JoinSessionError & ex.Message, My.Resources.Resources.JoinSession)
+        MessageBox.Show(mdiNORDEDOR.Instance.ActiveMdiChild, My.Resources.rallevel.JoinSessionError & ex.Message, My.Resources.Resources.JoinSession)
         Return False
     End Try
     Return retcode
@@ -1898,7 +1898,7 @@ Private Sub lnkNewUser_LinkClicked() Handles wso.NewUserClick
             frm = Nothing
 
             Visible = True
-        ElseIf (retcode = 900000011) Then
+        ElseIf (retcode = Errors.ERR_UNKNOWN_TRANSACTION) Then
             Dim owner As Form = Me.Owner
             Me.Owner = Nothing
             MessageBox.Show(Me, My.Resources.rallevel.Server50Error, My.Resources.Resources.ErrorMsg)
@@ -1910,7 +1910,7 @@ Private Sub lnkNewUser_LinkClicked() Handles wso.NewUserClick
             Me.Owner = owner
             ' The new-user link is disabled only for 800000011. Every other failure code
             ' enables it again.
-            WpfSignOn1.SetNewUserEnabled((retcode <> 800000011))
+            WpfSignOn1.SetNewUserEnabled((retcode <> Errors.WARN_OE_DUSER_DISABLED))
         End If
     Catch ex As Exception
         NordeDor.Common.Log.WriteException(ex)

@@ -234,7 +234,7 @@ Partial Public Class frmNordeDorOptions
 		QatCustomizePanel1.LoadItems(mdiNORDEDOR.Instance.RibbonControl1)
 		QatCustomizePanel1.comboCategories.Items.Remove(My.Resources.Duplicates)
 		QatCustomizePanel1.comboCategories.Items.Remove(My.Resources.Home)
-		bModeratorUser = ServerCon.SignedOn AndAlso ServerCon.User.nDUserTypeID <> 0
+		bModeratorUser = ServerCon.SignedOn AndAlso ServerCon.User.nDUserTypeID <> UserType.Student
 		' AndAlso keeps ServerCon.Srv from being read when not signed on.
 		bVisionAvailable = ServerCon.SignedOn AndAlso ServerCon.Srv.bVision
 		' The Monitor category needs sign-on, the Monitor flag and a nonzero nDUserTypeID.

@@ -46,12 +46,12 @@ Partial Public Class frmNordeDorOptions
     Private Sub ViewUserIDs()
         mdiNORDEDOR.ViewUserIDOnPanel = mnuViewUserIDs.Checked
 
-        For Each i As Form In DirectCast(mdiNORDEDOR.Instance, Form).MdiChildren
+        For Each i As Form In mdiNORDEDOR.Instance.MdiChildren
             If TypeOf (i) Is frmDocument Then
                 ' User-ID display is changed only for documents not in a session. Documents in
                 ' a session keep their current setting.
-                If Not DirectCast(DirectCast(i, frmDocument).Inboxes, BaseBox).dScroll.InSession Then
-                    DirectCast(DirectCast(i, frmDocument).Inboxes, BaseBox).ShowUserIDs = mnuViewUserIDs.Checked
+                If Not DirectCast(i, frmDocument).Inboxes.dScroll.InSession Then
+                    DirectCast(i, frmDocument).Inboxes.ShowUserIDs = mnuViewUserIDs.Checked
                 End If
 
             End If
@@ -578,7 +578,7 @@ Partial Public Class frmNordeDorOptions
         ' A user whose type ID is 2 gets the full override dialog. Everyone else can only
         ' switch logging on when it is off and LoggingDefault is 0, or undo an override they
         ' set themselves.
-        If (ServerCon.SignedOn) AndAlso (ServerCon.User.nDUserTypeID = 2) Then
+        If (ServerCon.SignedOn) AndAlso (ServerCon.User.nDUserTypeID = DUserType.Admin) Then
             Dim f As New frmLoggingOverride()
             f.ShowDialog()
             f.Dispose()

@@ -160,14 +160,14 @@ Public Class frmOfflineWorkGroups
     Private Sub GroupCreator1_NeedUserInfo(ByRef NewUserDataSet As System.Data.DataSet, ByRef ErrorCode As Integer) Handles GroupCreator1.NeedUserInfo
         If Not Me.cbClass.SelectedItem Is Nothing Then
             If ServerCon.SignedOn = True Then
-                Dim gClassID As Guid = CType(CType(Me.cbClass.SelectedItem, ListItem)._Value, Guid)
+                Dim gClassID As Guid = CType(Me.cbClass.SelectedItem, ListItem)._Value
                 ErrorCode = ServerCon.Srv.GetAttendanceDataSimple(ServerCon.User.gNodeID, gClassID, Guid.Empty, NewUserDataSet)
                 If ErrorCode <> 0 Then
                     Log.WriteError(ErrorCode, "Error in OfflineWorkGroups, could not get class user data")
                 End If
             Else
                 Log.WriteError("Not signed on in offlineworkgroups, closing form")
-                ErrorCode = 900000102
+                ErrorCode = Errors.ERR_NO_NODE
                 NewUserDataSet = New DataSet
                 Me.Close()
             End If
@@ -190,7 +190,7 @@ Public Class frmOfflineWorkGroups
                 If Not Me.cbClass.SelectedItem Is Nothing Then
                     If TypeOf Me.cbClass.SelectedItem Is ListItem AndAlso Not CType(Me.cbClass.SelectedItem, ListItem)._Value = Guid.Empty Then
                         Try
-                            Dim gClassID As Guid = CType(CType(Me.cbClass.SelectedItem, ListItem)._Value, Guid)
+                            Dim gClassID As Guid = CType(Me.cbClass.SelectedItem, ListItem)._Value
                             Dim ds As New DataSet
                             Dim dt As DataTable = Nothing
                             'Get work groups using nodeids
@@ -261,7 +261,7 @@ Public Class frmOfflineWorkGroups
             ' When any condition fails, including no class being selected, the same
             ' two-or-more-students message is shown.
             If Not Me.cbClass.SelectedItem Is Nothing AndAlso TypeOf Me.cbClass.SelectedItem Is ListItem AndAlso Not CType(Me.cbClass.SelectedItem, ListItem)._Value = Guid.Empty AndAlso Me.GroupCreator1.validateGroups() Then
-                Dim gClassID As Guid = CType(CType(Me.cbClass.SelectedItem, ListItem)._Value, Guid)
+                Dim gClassID As Guid = CType(Me.cbClass.SelectedItem, ListItem)._Value
                 'Get list of groups with names
                 Dim Groups As List(Of List(Of String)) = Me.GroupCreator1.getGroupListFromTree()
                 Dim StoredGroups As New StoredGroups()

@@ -36,7 +36,7 @@ Public Class frmPanelSubmission
             For i = startIndex To endIndex
                 ' The changes below are made to the object returned by Copy(), not to the page
                 ' fetched from the book.
-                p = CType(CType(d.Inboxes, ElviLio.Controls.BaseBox).dScroll.Book.GetPages(i).Copy(), ElviLio.Controls.Page)
+                p = CType(d.Inboxes.dScroll.Book.GetPages(i).Copy(), ElviLio.Controls.Page)
                 p.RemoveAudioReferences()
                 ' A new UniqueID keeps the submitted page from sharing the ID of the notebook page
                 ' it came from.
@@ -240,7 +240,7 @@ Public Class frmPanelSubmission
         Get
             ' Group sending requires the session document to be the active child, the range to
             ' pass PanelRangeIsGroup, and at least one group member.
-            If CType(mdiNORDEDOR.Instance.ActiveMdiChild, Form) IsNot SessionDoc OrElse Not frmGroupControl.PanelRangeIsGroup(CInt(nudStartIndex.Value), CInt(nudEndIndex.Value)) OrElse
+            If mdiNORDEDOR.Instance.ActiveMdiChild IsNot SessionDoc OrElse Not frmGroupControl.PanelRangeIsGroup(CInt(nudStartIndex.Value), CInt(nudEndIndex.Value)) OrElse
                 Not (SessionX IsNot Nothing AndAlso SessionX.GroupMembers IsNot Nothing AndAlso SessionX.GroupMembers.Count > 0) Then Return False
             Return True
         End Get
@@ -248,12 +248,12 @@ Public Class frmPanelSubmission
 
     Private Sub WorkGroupsChanged()
         ' The group box also stays disabled while the anonymous box is checked.
-        chkGroup.Enabled = CanSendAsGroup AndAlso Not CType(chkAnon.Checked, Boolean)
+        chkGroup.Enabled = CanSendAsGroup AndAlso Not chkAnon.Checked
     End Sub
 
     Private Sub chkAnon_CheckedChanged(sender As Object, e As EventArgs) Handles chkAnon.CheckedChanged
         Try
-            If CType(chkAnon.Checked, Boolean) Then
+            If chkAnon.Checked Then
                 chkGroup.Enabled = False
             Else
                 chkGroup.Enabled = CanSendAsGroup

@@ -166,10 +166,10 @@ Public Class frmParticapantControl
                     dtParticipants = Nothing
                 End If
             End If
-        ElseIf tResult = 900000102 Then
+        ElseIf tResult = Errors.ERR_NO_NODE Then
             ' This result code takes the client offline and closes the form without showing an
             ' error box.
-            mdiNORDEDOR.Instance.ForcedOffline(900000102)
+            mdiNORDEDOR.Instance.ForcedOffline(Errors.ERR_NO_NODE)
             Me.Close()
             Exit Sub
         Else

@@ -363,8 +363,7 @@ Public Class frmPlanDetailDialog
     Private Function GetListOfAppsFromCloud(term As String) As List(Of AppBundleViewModel)
         Dim apiClient As New CloudApiClient
         Dim responseJson = apiClient.GetApplicationsFromCloud(txtCloudSearch.Text, ServerCon.Settings.Server, ServerCon.Settings.ShortName)
-        Dim apiResponse = Deserialize(responseJson)
-        Return apiResponse
+        Return Deserialize(responseJson)
     End Function
 
     'deserialize Cloud objects

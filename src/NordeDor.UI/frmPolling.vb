@@ -209,10 +209,10 @@ Public Class frmPolling
         tResult = ServerCon.SessionX.MCClear()
         If (tResult = 0) Then
             RefreshAnswers()
-        ElseIf (tResult = 900000102) Then
+        ElseIf (tResult = Errors.ERR_NO_NODE) Then
             ' This result code takes the client offline and closes the window without an error
             ' box.
-            mdiNORDEDOR.Instance.ForcedOffline(900000102)
+            mdiNORDEDOR.Instance.ForcedOffline(Errors.ERR_NO_NODE)
             Me.Close()
             Exit Sub
         Else

@@ -40,8 +40,7 @@ Public Class frmPollingMonitor
             ' The "m" format uses MonthDayPattern, so it gives a short month name and the day. A
             ' new DateTimeFormatInfo is culture-independent, so month names do not follow the
             ' user's locale.
-            Dim today As String = Now.ToString("m", dfi)
-            Return today
+            Return Now.ToString("m", dfi)
         End Get
     End Property
 

@@ -192,8 +192,8 @@ Partial Public Class frmPrint
         ' The width is reduced by the user name's width plus 10, so the header text never runs
         ' into the name drawn at the right edge.
         Dim headerRectF As New RectangleF(e.MarginBounds.Left, e.PageBounds.Top + 18, e.MarginBounds.Width - e.Graphics.MeasureString(txtUsername.Text, uNameFont).Width - 10, uNameFont.Height)
-        Dim StringFormat2 As New StringFormat(StringFormatFlags.NoClip)
-        e.Graphics.DrawString(headerText, uNameFont, Brushes.Black, headerRectF, StringFormat2)
+        Dim noClipFormat As New StringFormat(StringFormatFlags.NoClip)
+        e.Graphics.DrawString(headerText, uNameFont, Brushes.Black, headerRectF, noClipFormat)
         e.Graphics.DrawString(txtUsername.Text, uNameFont, Brushes.Black, e.MarginBounds.Width + e.MarginBounds.X - e.Graphics.MeasureString(txtUsername.Text, uNameFont).Width, e.PageBounds.Top + 18)
         ' Right-aligned and placed 35 units above the bottom edge of the page. The 35 matches the
         ' height subtracted for chat and for the page count.
@@ -282,7 +282,7 @@ Partial Public Class frmPrint
             bmp.Dispose()
             bmp = Nothing
 
-            g.DrawImage(DirectCast(clone, Image), x, y, itemSize.Width, itemSize.Height)
+            g.DrawImage(clone, x, y, itemSize.Width, itemSize.Height)
             ' Labels are drawn 15 units above the item, so verticalSpacing must leave at least
             ' that much room above each row.
             g.DrawString("Panel " & itp.pageNumber, identifierFont, Brushes.Black, x, y - 15)
@@ -297,7 +297,7 @@ Partial Public Class frmPrint
             Dim thisPage As New Page(thisMargin.iList, thisMargin.TextModeContentsPart, thisMargin.TextModeContentsMod, thisMargin.TextModeContentsPartXaml, thisMargin.TextModeContentsModXaml, thisMargin.Background)
             Dim filename As String = box.createImageFromPage(thisPage, itp.pageNumber, Guid.Empty, Guid.Empty, True)
             Dim bmp As Bitmap = Bitmap.FromFile(filename)
-            g.DrawImage(DirectCast(bmp, Image), x, y, itemSize.Width, itemSize.Height)
+            g.DrawImage(bmp, x, y, itemSize.Width, itemSize.Height)
             g.DrawString("Private Freehand " & itp.pageNumber, identifierFont, Brushes.Black, x, y - 15)
             ItemsToPrintIndex += 1
             bmp.Dispose()
@@ -314,9 +314,9 @@ Partial Public Class frmPrint
                 ItemsToPrintIndex += 1
             End If
         Else
-            Dim rectText2 As RectangleF = New RectangleF(x, y, itemSize.Width, itemSize.Height)
-            Dim StringFormat2 As New StringFormat(StringFormatFlags.NoClip)
-            g.DrawString(CType(itp.theItem, String), footNoteFont, Brushes.Black, rectText2, StringFormat2)
+            Dim textRect As RectangleF = New RectangleF(x, y, itemSize.Width, itemSize.Height)
+            Dim noClipFormat As New StringFormat(StringFormatFlags.NoClip)
+            g.DrawString(CType(itp.theItem, String), footNoteFont, Brushes.Black, textRect, noClipFormat)
             g.DrawString("Private Keyboard " & itp.pageNumber, identifierFont, Brushes.Black, x, y - 15)
             ItemsToPrintIndex += 1
         End If

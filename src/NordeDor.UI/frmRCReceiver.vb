@@ -984,10 +984,10 @@ Public Class frmRCReceiver
                     End If
                 End If
             Else
-                NordeDor.Common.Log.WriteError(900006196, "Monitor View Screen - Unable to determine the current View Screen Workstation for the Open Application feature.")
+                NordeDor.Common.Log.WriteError(NordeDor.Common.Errors.ERR_MCR_RC_OPEN_APP, "Monitor View Screen - Unable to determine the current View Screen Workstation for the Open Application feature.")
             End If
         Catch ex As Exception
-            NordeDor.Common.Log.WriteError(900006196, "An exception occurred while initiating Open Application for the View Screen Workstation.")
+            NordeDor.Common.Log.WriteError(NordeDor.Common.Errors.ERR_MCR_RC_OPEN_APP, "An exception occurred while initiating Open Application for the View Screen Workstation.")
             NordeDor.Common.Log.WriteException(ex)
         End Try
     End Sub
@@ -1000,10 +1000,10 @@ Public Class frmRCReceiver
                 workstations.Add(id)
                 frmMonitor2.Instance.doCloseApplicationForm(Me, True, workstations)
             Else
-                NordeDor.Common.Log.WriteError(900006197, "Monitor View Screen - Unable to determine the current View Screen Workstation for the Close Application feature.")
+                NordeDor.Common.Log.WriteError(NordeDor.Common.Errors.ERR_MCR_RC_CLOSE_APP, "Monitor View Screen - Unable to determine the current View Screen Workstation for the Close Application feature.")
             End If
         Catch ex As Exception
-            NordeDor.Common.Log.WriteError(900006197, "An exception occurred while initiating Close Application for the View Screen Workstation.")
+            NordeDor.Common.Log.WriteError(NordeDor.Common.Errors.ERR_MCR_RC_CLOSE_APP, "An exception occurred while initiating Close Application for the View Screen Workstation.")
             NordeDor.Common.Log.WriteException(ex)
         End Try
     End Sub
@@ -1016,10 +1016,10 @@ Public Class frmRCReceiver
                 workstations.Add(id)
                 frmMonitor2.Instance.doCloseApplication(Nothing, True, True, workstations)
             Else
-                NordeDor.Common.Log.WriteError(900006198, "Monitor View Screen - Unable to determine the current View Screen Workstation for the Close Open Application feature.")
+                NordeDor.Common.Log.WriteError(NordeDor.Common.Errors.ERR_MCR_RC_CLOSEALL_APPS, "Monitor View Screen - Unable to determine the current View Screen Workstation for the Close Open Application feature.")
             End If
         Catch ex As Exception
-            NordeDor.Common.Log.WriteError(900006198, "An exception ocurred while initiating Close Open Applications for the View Screen Workstation.")
+            NordeDor.Common.Log.WriteError(NordeDor.Common.Errors.ERR_MCR_RC_CLOSEALL_APPS, "An exception ocurred while initiating Close Open Applications for the View Screen Workstation.")
             NordeDor.Common.Log.WriteException(ex)
         End Try
     End Sub
@@ -1042,7 +1042,7 @@ Public Class frmRCReceiver
                     btnOpenApplicationsOneClick.Expanded = True
                 End If
             Else
-                NordeDor.Common.Log.WriteError(900006196, "Monitor View Screen - Unable to determine the current View Screen Workstation for the Open Application OneClick feature.")
+                NordeDor.Common.Log.WriteError(NordeDor.Common.Errors.ERR_MCR_RC_OPEN_APP, "Monitor View Screen - Unable to determine the current View Screen Workstation for the Open Application OneClick feature.")
             End If
         Catch ex As Exception
             Common.Log.WriteException(ex)
@@ -1114,10 +1114,10 @@ Public Class frmRCReceiver
                 workstations.Add(id)
                 frmMonitor2.Instance.doFileTransfer(Me, True, workstations)
             Else
-                NordeDor.Common.Log.WriteError(900006193, "Monitor View Screen - Unable to determine the current View Screen Workstation for the Send Files feature.")
+                NordeDor.Common.Log.WriteError(NordeDor.Common.Errors.ERR_MCR_RC_FILE_TRANSFER, "Monitor View Screen - Unable to determine the current View Screen Workstation for the Send Files feature.")
             End If
         Catch ex As Exception
-            NordeDor.Common.Log.WriteError(900006193, "An exception occurred while initiating File Transfer for the View Screen Workstation.")
+            NordeDor.Common.Log.WriteError(NordeDor.Common.Errors.ERR_MCR_RC_FILE_TRANSFER, "An exception occurred while initiating File Transfer for the View Screen Workstation.")
             NordeDor.Common.Log.WriteException(ex)
         End Try
     End Sub
@@ -1130,10 +1130,10 @@ Public Class frmRCReceiver
                 workstations.Add(id)
                 frmMonitor2.Instance.doShutDownWksForm(True, workstations)
             Else
-                NordeDor.Common.Log.WriteError(900006194, "Monitor View Screen - Unable to determine the current View Screen Workstation for the Shutdown Wks feature.")
+                NordeDor.Common.Log.WriteError(NordeDor.Common.Errors.ERR_MCR_RC_SHUTDOWN_WKS, "Monitor View Screen - Unable to determine the current View Screen Workstation for the Shutdown Wks feature.")
             End If
         Catch ex As Exception
-            NordeDor.Common.Log.WriteError(900006194, "An exception occurred while initiating Shutdown Wks for the View Screen Workstation.")
+            NordeDor.Common.Log.WriteError(NordeDor.Common.Errors.ERR_MCR_RC_SHUTDOWN_WKS, "An exception occurred while initiating Shutdown Wks for the View Screen Workstation.")
             NordeDor.Common.Log.WriteException(ex)
         End Try
     End Sub
@@ -1178,10 +1178,10 @@ Public Class frmRCReceiver
                 workstations.Add(id)
                 frmMonitor2.Instance.doOpenURLForm(True, workstations)
             Else
-                NordeDor.Common.Log.WriteError(900006195, "Monitor View Screen - Unable to determine the current View Screen Workstation for the Open URL feature.")
+                NordeDor.Common.Log.WriteError(NordeDor.Common.Errors.ERR_MCR_RC_OPEN_URL, "Monitor View Screen - Unable to determine the current View Screen Workstation for the Open URL feature.")
             End If
         Catch ex As Exception
-            NordeDor.Common.Log.WriteError(900006195, "An exception occurred while initiating Open URL for the View Screen Workstation.")
+            NordeDor.Common.Log.WriteError(NordeDor.Common.Errors.ERR_MCR_RC_OPEN_URL, "An exception occurred while initiating Open URL for the View Screen Workstation.")
             NordeDor.Common.Log.WriteException(ex)
         End Try
     End Sub

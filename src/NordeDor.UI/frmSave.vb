@@ -636,12 +636,12 @@ Public Class frmSave
       Catch ex As Exception
          Log.WriteException(ex)
          ' Any exception is reported as the generic code 900000000 with an error box.
-         errCode = 900000000
+         errCode = Errors.ERR_UNKNOWN
       End Try
       ' Error 900000102 takes the application offline. In both error cases the button stays
       ' disabled.
-      If errCode = 900000102 Then
-         mdiNORDEDOR.Instance.ForcedOffline(900000102)
+      If errCode = Errors.ERR_NO_NODE Then
+         mdiNORDEDOR.Instance.ForcedOffline(Errors.ERR_NO_NODE)
          btnSave.Enabled = False
       ElseIf errCode <> 0 Then
          MessageBox.Show(Me, Errors.getMessage(errCode), My.Resources.Resources.ErrorMsg)
@@ -754,15 +754,15 @@ Public Class frmSave
                If _nb Is Nothing Then Exit Sub ' must have canceled out
                ' 800000008 is a warning and keeps the dialog open. 900001008 and 900000199 show an
                ' error and keep it open. Any other non-zero code also signs the session off.
-               If _nb.RetCode = 800000008 Then
+               If _nb.RetCode = Errors.WARN_NOTEBOOK_INCOMPATIBLE Then
                   MessageBox.Show(Me, Errors.getMessage(_nb.RetCode), My.Resources.Resources.Warning, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                   Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
                   Exit Sub
-               ElseIf _nb.RetCode = 900001008 Then
+               ElseIf _nb.RetCode = Errors.ERR_NORDEDOR_LOAD_OUT_OF_MEMORY Then
                   MessageBox.Show(Me, Errors.getMessage(_nb.RetCode), My.Resources.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
                   Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
                   Exit Sub
-               ElseIf _nb.RetCode = 900000199 Then
+               ElseIf _nb.RetCode = Errors.ERR_NO_NOTEBOOK51 Then
                   MessageBox.Show(Me, String.Format(My.Resources.welleto.UnableToOpenSelectedNB, Errors.getMessage(_nb.RetCode)), My.Resources.Resources.NordeDor, MessageBoxButtons.OK)
                   Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
                   Exit Sub
@@ -937,8 +937,8 @@ Public Class frmSave
                   Me.DialogResult() = DialogResult.Cancel
                End If
             End If
-         ElseIf ret = 900000102 Then
-            mdiNORDEDOR.Instance.ForcedOffline(900000102)
+         ElseIf ret = Errors.ERR_NO_NODE Then
+            mdiNORDEDOR.Instance.ForcedOffline(Errors.ERR_NO_NODE)
             btnCancel.PerformClick()
          Else
             MessageBox.Show(Me, Errors.getMessage(ret), My.Resources.Resources.ErrorMsg)
@@ -1004,10 +1004,10 @@ Public Class frmSave
       Dim NB As New NoteBook(True, False, FileName, Application.ProductVersion, ClassID, False)
       If NB Is Nothing Then
          Return NB
-      ElseIf NB.RetCode = 800000008 Then
+      ElseIf NB.RetCode = Errors.WARN_NOTEBOOK_INCOMPATIBLE Then
          MessageBox.Show(Me, Errors.getMessage(NB.RetCode), My.Resources.Resources.Warning)
          Return Nothing
-      ElseIf NB.RetCode = 900001008 Then
+      ElseIf NB.RetCode = Errors.ERR_NORDEDOR_LOAD_OUT_OF_MEMORY Then
          MessageBox.Show(Me, Errors.getMessage(NB.RetCode), My.Resources.Resources.ErrorMsg, MessageBoxButtons.OK, MessageBoxIcon.Error)
          Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
          Return Nothing

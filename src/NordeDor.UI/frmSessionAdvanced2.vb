@@ -235,7 +235,7 @@ Public Class frmSessionAdvanced2
 
             ' Shown only if the user may use media with a non-zero media type and the caller says
             ' media is not already in use.
-            cbUseMedia.Visible = (ServerCon.User.bAllowMedia AndAlso ServerCon.User.nMediaType <> 0 AndAlso Not bUsingMedia)
+            cbUseMedia.Visible = (ServerCon.User.bAllowMedia AndAlso ServerCon.User.nMediaType <> CMediaUserType.MEDIAUSER_NONE AndAlso Not bUsingMedia)
             If cbUseMedia.Visible Then
                 cbUseMedia.Checked = ServerCon.Preferences.UseMediaInSession
             End If

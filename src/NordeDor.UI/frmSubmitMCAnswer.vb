@@ -51,11 +51,11 @@ Friend Class frmSubmitMCAnswer
         Dim result As Integer = SessionX.MCVote(theAnswer)
 		if result=0
             Log.WriteFormatted("Vision Polling", "Sending " & theAnswer)
-        ElseIf result = 800001000
+        ElseIf result = Errors.WARN_MC_ALREADY_VOTED
         MessageBox.Show(Me, Errors.getMessage(result))
         Log.WriteFormatted("Vision Polling", "User already voted on poll")
-        ElseIf result = 900000102 Then
-            mdiNORDEDOR.Instance.ForcedOffline(900000102)
+        ElseIf result = Errors.ERR_NO_NODE Then
+            mdiNORDEDOR.Instance.ForcedOffline(Errors.ERR_NO_NODE)
             Log.WriteFormatted("Vision Polling", "User forced offline...")
             btnCancel.PerformClick()
         Else

@@ -194,7 +194,7 @@ Public Class frmVisionMonitorStart2
     Private Sub frmVisionMonitorStart2_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         If ServerCon.SignedOn Then
             Me.Owner = mdiNORDEDOR.Instance
-            Me.nudBoardO.Value = CInt(mdiNORDEDOR.Instance.Loader.BoardIndex)
+            Me.nudBoardO.Value = mdiNORDEDOR.Instance.Loader.BoardIndex
             Me.nudSyncOff.Value = mdiNORDEDOR.Instance.Loader.SynchOffset
             cbQuietExit.Checked = mdiNORDEDOR.Instance.Loader.KillQuietlyOnSessEnd
             cbTerminateOnSessEnd.Checked = mdiNORDEDOR.Instance.Loader.TerminateSessionOnClose
