@@ -289,16 +289,16 @@ namespace NordeDor.ElviLio.Controls
 
         public bool ShowPreviousPanel()
         {
-            bool showedNextPanel = false;
+            bool showedPreviousPanel = false;
 
             if (w_currPanel == WizardStep.SelectCustom)
             {
                 showPanel(WizardStep.SelectAnswers);
                 cbxMultChoice.Focus();
-                showedNextPanel = true;
+                showedPreviousPanel = true;
             }
 
-            return showedNextPanel;
+            return showedPreviousPanel;
         }
 
 

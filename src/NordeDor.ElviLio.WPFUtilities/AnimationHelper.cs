@@ -66,9 +66,9 @@ namespace NordeDor.ElviLio.WPFUtilities
 	                next = null;
 	            }
             }
-            catch (Exception existence)
+            catch (Exception ex)
             {
-                Log.WriteException(existence);
+                Log.WriteException(ex);
                 next = null;
             }
             finally

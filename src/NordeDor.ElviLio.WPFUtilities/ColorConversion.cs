@@ -33,49 +33,48 @@ namespace NordeDor.ElviLio.WPFUtilities
         public static global::System.Drawing.Color ConvertFromMediaColor(this global::System.Windows.Media.Color colorIn)
         {
             global::System.Drawing.Color realColor;
-            global::System.Windows.Media.Color colorcheck = colorIn;
 
             // Equals compares the channel values, so a colour equal to Colors.Black maps to
             // "Black" no matter how it was made.
-            if (colorcheck.Equals(Colors.Black))
+            if (colorIn.Equals(Colors.Black))
                 realColor = global::System.Drawing.Color.FromName("Black");
-            else if (colorcheck.Equals(Colors.Navy))
+            else if (colorIn.Equals(Colors.Navy))
                 realColor = global::System.Drawing.Color.FromName("Navy");
-            else if (colorcheck.Equals(Colors.Green))
+            else if (colorIn.Equals(Colors.Green))
                 realColor = global::System.Drawing.Color.FromName("Green");
-            else if (colorcheck.Equals(Colors.SeaGreen))
+            else if (colorIn.Equals(Colors.SeaGreen))
                 realColor = global::System.Drawing.Color.FromName("SeaGreen");
-            else if (colorcheck.Equals(Colors.Maroon))
+            else if (colorIn.Equals(Colors.Maroon))
                 realColor = global::System.Drawing.Color.FromName("Maroon");
-            else if (colorcheck.Equals(Colors.Gray))
+            else if (colorIn.Equals(Colors.Gray))
                 realColor = global::System.Drawing.Color.FromName("Gray");
-            else if (colorcheck.Equals(Colors.Blue))
+            else if (colorIn.Equals(Colors.Blue))
                 realColor = global::System.Drawing.Color.FromName("Blue");
-            else if (colorcheck.Equals(Colors.Lime))
+            else if (colorIn.Equals(Colors.Lime))
                 realColor = global::System.Drawing.Color.FromName("Lime");
-            else if (colorcheck.Equals(Colors.SaddleBrown))
+            else if (colorIn.Equals(Colors.SaddleBrown))
                 realColor = global::System.Drawing.Color.FromName("SaddleBrown");
-            else if (colorcheck.Equals(Colors.Red))
+            else if (colorIn.Equals(Colors.Red))
                 realColor = global::System.Drawing.Color.FromName("Red");
-            else if (colorcheck.Equals(Colors.Silver))
+            else if (colorIn.Equals(Colors.Silver))
                 realColor = global::System.Drawing.Color.FromName("Silver");
-            else if (colorcheck.Equals(Colors.Teal))
+            else if (colorIn.Equals(Colors.Teal))
                 realColor = global::System.Drawing.Color.FromName("Teal");
-            else if (colorcheck.Equals(Colors.Olive))
+            else if (colorIn.Equals(Colors.Olive))
                 realColor = global::System.Drawing.Color.FromName("Olive");
-            else if (colorcheck.Equals(Colors.Orange))
+            else if (colorIn.Equals(Colors.Orange))
                 realColor = global::System.Drawing.Color.FromName("Orange");
-            else if (colorcheck.Equals(Colors.Fuchsia))
+            else if (colorIn.Equals(Colors.Fuchsia))
                 realColor = global::System.Drawing.Color.FromName("Fuchsia");
-            else if (colorcheck.Equals(Colors.White))
+            else if (colorIn.Equals(Colors.White))
                 realColor = global::System.Drawing.Color.FromName("White");
-            else if (colorcheck.Equals(Colors.Aqua))
+            else if (colorIn.Equals(Colors.Aqua))
                 realColor = global::System.Drawing.Color.FromName("Aqua");
-            else if (colorcheck.Equals(Colors.Yellow))
+            else if (colorIn.Equals(Colors.Yellow))
                 realColor = global::System.Drawing.Color.FromName("Yellow");
-            else if (colorcheck.Equals(Colors.Gold))
+            else if (colorIn.Equals(Colors.Gold))
                 realColor = global::System.Drawing.Color.FromName("Gold");
-            else if (colorcheck.Equals(Colors.Purple))
+            else if (colorIn.Equals(Colors.Purple))
                 realColor = global::System.Drawing.Color.FromName("Purple");
             else
             realColor = global::System.Drawing.Color.FromArgb(colorIn.A, colorIn.R, colorIn.G, colorIn.B);

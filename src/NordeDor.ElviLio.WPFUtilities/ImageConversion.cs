@@ -18,11 +18,10 @@ namespace NordeDor.ElviLio.WPFUtilities
 
             using (MemoryStream ms = new MemoryStream())
             {
-                BitmapEncoder TestEncoder = new PngBitmapEncoder();
+                BitmapEncoder encoder = new PngBitmapEncoder();
 
-                BitmapFrame myBitmapFrame = BitmapFrame.Create(b);
-                TestEncoder.Frames.Add(myBitmapFrame);
-                TestEncoder.Save(ms);
+                encoder.Frames.Add(BitmapFrame.Create(b));
+                encoder.Save(ms);
                 ms.Flush();
 
                 // GDI+ keeps reading a Bitmap's stream after construction, so the Bitmap gets a

@@ -238,7 +238,7 @@ namespace NordeDor.ElviLio.WPFUtilities
             RTFListFont font = new RTFListFont();
             // Holds the last \li indent seen; it is only used after the loop to infer a level for
             // \pnlvlblt bullets.
-            int val = 0;            // used in li parsing
+            int lastIndent = 0;            // used in li parsing
             foreach (string format in formats)
             {
                 if (format == "\\pnlvlbody")
@@ -257,7 +257,7 @@ namespace NordeDor.ElviLio.WPFUtilities
                     // TryParse and are ignored.
                     if (int.TryParse(format.Substring(3), out int num))
                     {
-                        val = num;
+                        lastIndent = num;
                     }
                 }
                 else if (format.StartsWith("\\pnstart"))
@@ -396,7 +396,7 @@ namespace NordeDor.ElviLio.WPFUtilities
                 {
                     // Each level is 720 further in, starting at 500: 500, 1220, 1940, 2660 give
                     // levels 0 to 3; any other indent falls back to level 0.
-                    switch (val)          // 500, 1220, 1940 and 2660 are probably additions of character locations so we can use this inferred indexing to determine offset position
+                    switch (lastIndent)          // 500, 1220, 1940 and 2660 are probably additions of character locations so we can use this inferred indexing to determine offset position
                     {
                         case 500:
                             font.ListLevel = 0;

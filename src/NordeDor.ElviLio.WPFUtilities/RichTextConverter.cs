@@ -902,8 +902,7 @@ namespace NordeDor.ElviLio.WPFUtilities
                 paragraphs.AddRange(item.Blocks.OfType<Paragraph>());
             foreach (var p in paragraphs)
             {
-                var ls = getLineSpacingMultiplier(p, true);
-                SetLineSpacing(ls, p);
+                SetLineSpacing(getLineSpacingMultiplier(p, true), p);
             }
         }
 

@@ -143,7 +143,7 @@ Public Class frmSendDiagnosticInfo
         Dim nCurrFile As Integer
         Dim nChunkSize As Integer
         Dim nBytesRead As Integer
-        Dim bTotalBytesRead As Integer
+        Dim nTotalBytesRead As Integer
         Dim nTotalBytesToRead As Integer
         Dim baByteChunk As Byte()
         Dim arrFiles As List(Of String)
@@ -182,7 +182,7 @@ Public Class frmSendDiagnosticInfo
             ' The 500 MB cap is 524,288,000 bytes, counted on the raw log sizes before
             ' compression.
             nTotalBytesToRead = 1024 * 1024 * 500
-            bTotalBytesRead = 0
+            nTotalBytesRead = 0
             nChunkSize = 1024 * 100
             nBytesRead = 0
             ReDim baByteChunk(nChunkSize)
@@ -202,8 +202,8 @@ Public Class frmSendDiagnosticInfo
             sbBody.AppendLine("Additional Notes:")
             sbBody.AppendLine(notes)
 
-            Dim e As UpdateStatusDel = New UpdateStatusDel(AddressOf UpdateStatus)
-            Me.Invoke(e, 0, 0, "Generating Environment Report ")
+            Dim statusUpdate As UpdateStatusDel = New UpdateStatusDel(AddressOf UpdateStatus)
+            Me.Invoke(statusUpdate, 0, 0, "Generating Environment Report ")
             sbBody.AppendLine(ElviLio.Utilities.GenerateEnvironmentReport)
 
             Dim compression As New NordeDorCompression
@@ -212,19 +212,19 @@ Public Class frmSendDiagnosticInfo
                 nCurrFile = nCurrFile + 1
                 Dim nCurrChunk As Integer = 0
 
-                bTotalBytesRead = bTotalBytesRead + CInt(New FileInfo(file).Length)
+                nTotalBytesRead = nTotalBytesRead + CInt(New FileInfo(file).Length)
 
                 ' The file that pushes the total over the cap is not sent, but files before it
                 ' already were. nError makes the run end as "Error".
-                If bTotalBytesRead > nTotalBytesToRead Then
-                    nError = 900007806
+                If nTotalBytesRead > nTotalBytesToRead Then
+                    nError = Errors.ERR_LOGCLIENT_SEND_LIMIT_REACHED
                     MessageBox.Show(Errors.getMessage(nError), "NordeDor", MessageBoxButtons.OK)
                     Log.WriteError(Errors.getMessage(nError))
                     Exit For
                 End If
 
-                e = New UpdateStatusDel(AddressOf UpdateStatus)
-                Me.Invoke(e, 0, 0, "Compressing File " & nCurrFile.ToString & " of " & arrFiles.Count.ToString)
+                statusUpdate = New UpdateStatusDel(AddressOf UpdateStatus)
+                Me.Invoke(statusUpdate, 0, 0, "Compressing File " & nCurrFile.ToString & " of " & arrFiles.Count.ToString)
 
                 ' An empty name means compression failed. That file is skipped and the loop goes
                 ' on to the next one.
@@ -235,11 +235,11 @@ Public Class frmSendDiagnosticInfo
                     info = New FileInfo(compFileName)
                     ' Chunk count, used as the progress bar maximum. For example, 250,000 bytes /
                     ' 102,400 = 2.44, so 3 chunks.
-                    nFilesToSend = Math.Ceiling(info.Length / (1024 * 100))
+                    nFilesToSend = Math.Ceiling(info.Length / nChunkSize)
 
                     If Not bClose Then
-                        e = New UpdateStatusDel(AddressOf UpdateStatus)
-                        Me.Invoke(e, nCurrChunk, nFilesToSend, "Transmitting File " & nCurrFile.ToString & " of " & arrFiles.Count.ToString)
+                        statusUpdate = New UpdateStatusDel(AddressOf UpdateStatus)
+                        Me.Invoke(statusUpdate, nCurrChunk, nFilesToSend, "Transmitting File " & nCurrFile.ToString & " of " & arrFiles.Count.ToString)
                     End If
 
                     sFileName = info.Name
@@ -300,57 +300,57 @@ Public Class frmSendDiagnosticInfo
                                     Catch webEx As Net.WebException
                                         Select Case webEx.Status
                                             Case Net.WebExceptionStatus.ConnectFailure
-                                                nError = 900001100
+                                                nError = Errors.ERR_WEB_CONNECTION_FAILURE
                                             Case Net.WebExceptionStatus.ConnectionClosed
-                                                nError = 900001101
+                                                nError = Errors.ERR_WEB_CONNECTION_CLOSED
                                             Case Net.WebExceptionStatus.KeepAliveFailure
-                                                nError = 900001102
+                                                nError = Errors.ERR_WEB_KEEP_ALIVE_FAILURE
                                             Case Net.WebExceptionStatus.MessageLengthLimitExceeded
-                                                nError = 900001103
+                                                nError = Errors.ERR_WEB_MESSAGE_LENGTH_LIMIT_EXCEEDED
                                             Case Net.WebExceptionStatus.NameResolutionFailure
-                                                nError = 900001104
+                                                nError = Errors.ERR_WEB_NAME_RESOLUTION_FAILURE
                                             Case Net.WebExceptionStatus.Pending
-                                                nError = 900001105
+                                                nError = Errors.ERR_WEB_PENDING
                                             Case Net.WebExceptionStatus.ProtocolError
                                                 Select Case DirectCast(webEx.Response, Net.HttpWebResponse).StatusCode
                                                     Case Net.HttpStatusCode.BadGateway
-                                                        nError = 900001171
+                                                        nError = Errors.ERR_WEB_PROXY_BADGATEWAY
                                                     Case Net.HttpStatusCode.ProxyAuthenticationRequired
-                                                        nError = 900001170
+                                                        nError = Errors.ERR_WEB_PROXY_AUTHENTICATION
                                                     Case Else
-                                                        nError = 900001106
+                                                        nError = Errors.ERR_WEB_PROTOCOL_ERROR
                                                 End Select
 
                                             Case Net.WebExceptionStatus.ProxyNameResolutionFailure
-                                                nError = 900001107
+                                                nError = Errors.ERR_WEB_PROXY_NAME_RESOLUTION_FAILURE
                                             Case Net.WebExceptionStatus.ReceiveFailure
-                                                nError = 900001108
+                                                nError = Errors.ERR_WEB_RECEIVE_FAILURE
                                             Case Net.WebExceptionStatus.RequestCanceled
-                                                nError = 900001109
+                                                nError = Errors.ERR_WEB_REQUEST_CANCELED
                                             Case Net.WebExceptionStatus.SecureChannelFailure
-                                                nError = 900001110
+                                                nError = Errors.ERR_WEB_SECURE_CHANNEL_FAILURE
                                             Case Net.WebExceptionStatus.SendFailure
-                                                nError = 900001111
+                                                nError = Errors.ERR_WEB_SEND_FAILURE
                                             Case Net.WebExceptionStatus.ServerProtocolViolation
-                                                nError = 900001112
+                                                nError = Errors.ERR_WEB_SERVER_PROTOCOL_VIOLATION
                                             Case Net.WebExceptionStatus.Success
-                                                nError = 900001113
+                                                nError = Errors.ERR_WEB_SUCCESS
                                             Case Net.WebExceptionStatus.Timeout
-                                                nError = 900001114
+                                                nError = Errors.ERR_WEB_TIMEOUT
                                             Case Net.WebExceptionStatus.TrustFailure
-                                                nError = 900001115
+                                                nError = Errors.ERR_WEB_TRUST_FAILURE
                                             Case Net.WebExceptionStatus.UnknownError
-                                                nError = 900001116
+                                                nError = Errors.ERR_WEB_UNKNOWN_ERROR
                                             Case Else
-                                                nError = 900000000
+                                                nError = Errors.ERR_UNKNOWN
                                         End Select
-                                        Dim ee As ErrorSendDel = New ErrorSendDel(AddressOf Me.ErrorSend)
-                                        Me.Invoke(ee, nError, webEx.Message)
+                                        Dim errorReport As ErrorSendDel = New ErrorSendDel(AddressOf Me.ErrorSend)
+                                        Me.Invoke(errorReport, nError, webEx.Message)
                                         Exit Do
                                     Catch ex As Exception
-                                        nError = 900000000
-                                        Dim ee As ErrorSendDel = New ErrorSendDel(AddressOf Me.ErrorSend)
-                                        Me.Invoke(ee, nError, ex.Message)
+                                        nError = Errors.ERR_UNKNOWN
+                                        Dim errorReport As ErrorSendDel = New ErrorSendDel(AddressOf Me.ErrorSend)
+                                        Me.Invoke(errorReport, nError, ex.Message)
                                         Exit Do
                                     End Try
 
@@ -366,16 +366,16 @@ Public Class frmSendDiagnosticInfo
                                         Exit Do
                                     ElseIf nError <> 0 And Not bClose Then
                                         'oops, it didn't work, bail out
-                                        Dim ee As ErrorSendDel = New ErrorSendDel(AddressOf ErrorSend)
-                                        Me.Invoke(ee, nError, sErrMessage)
+                                        Dim errorReport As ErrorSendDel = New ErrorSendDel(AddressOf ErrorSend)
+                                        Me.Invoke(errorReport, nError, sErrMessage)
                                         Exit Do
                                     End If
 
                                     ' Progress moves only after the server accepts a chunk.
                                     nCurrChunk = nCurrChunk + 1
                                     If Not bClose Then
-                                        e = New UpdateStatusDel(AddressOf UpdateStatus)
-                                        Me.Invoke(e, nCurrChunk, nFilesToSend, "Transmitting File " & nCurrFile.ToString & " of " & arrFiles.Count.ToString)
+                                        statusUpdate = New UpdateStatusDel(AddressOf UpdateStatus)
+                                        Me.Invoke(statusUpdate, nCurrChunk, nFilesToSend, "Transmitting File " & nCurrFile.ToString & " of " & arrFiles.Count.ToString)
                                     End If
                                 End With
                             Loop
@@ -398,27 +398,27 @@ Public Class frmSendDiagnosticInfo
 
             ' Mark process as completed in UI
             If (Not bClose) Then
-                e = New UpdateStatusDel(AddressOf UpdateStatus)
+                statusUpdate = New UpdateStatusDel(AddressOf UpdateStatus)
                 If nError = 0 Then
-                    Me.Invoke(e, 1, 1, "Complete")
+                    Me.Invoke(statusUpdate, 1, 1, "Complete")
                 Else
-                    Me.Invoke(e, 0, 1, "Error")
+                    Me.Invoke(statusUpdate, 0, 1, "Error")
                 End If
 
             End If
         Catch ex As Exception
             ' Any other failure ends the run with the "Error" status.
             Log.WriteException(ex)
-            Dim ee As UpdateStatusDel = New UpdateStatusDel(AddressOf UpdateStatus)
-            Me.Invoke(ee, 0, 1, "Error")
+            Dim statusUpdate As UpdateStatusDel = New UpdateStatusDel(AddressOf UpdateStatus)
+            Me.Invoke(statusUpdate, 0, 1, "Error")
         End Try
     End Sub
 
     'Applies XML data from server and applies it to parameters.  (Used to pass errors returned from server)
     Private Function getRetValue(ByVal sXmlData As String, ByRef nErrCode As Integer, ByRef sErrMessage As String) As Integer
 
-        ' Reads the server reply. A missing retInfo root returns 900000017. A parse failure or a
-        ' non-numeric retCode returns 900007804.
+        ' Reads the server reply. A missing retInfo root returns ERR_NOREAD_DATA. A parse failure or a
+        ' non-numeric retCode returns ERR_LOGCLIENT_GETXMLINT_FAILED.
         Dim xmlIn As New System.Xml.XmlTextReader(New System.IO.StringReader(sXmlData))
         ' With no resolver, the reader does not fetch DTDs or entities named in the server reply.
         xmlIn.XmlResolver = Nothing
@@ -430,7 +430,7 @@ Public Class frmSendDiagnosticInfo
             ' nErrCode is left unchanged.
             xmlIn.Read()
             If (xmlIn.Name <> "retInfo") Then
-                nRetCode = 900000017
+                nRetCode = Errors.ERR_NOREAD_DATA
                 Return nRetCode
             End If
 
@@ -450,7 +450,7 @@ Public Class frmSendDiagnosticInfo
                 End Select
             End While
         Catch ex As Exception
-            nRetCode = 900007804
+            nRetCode = Errors.ERR_LOGCLIENT_GETXMLINT_FAILED
             ' The full exception text goes back as the message so the caller can show or log it.
             sErrMessage = ex.ToString
             Log.WriteException(ex)

@@ -1266,8 +1266,8 @@ namespace NordeDor.ElviLio.Controls
             Point ptStart = new Point(InkSpaceConversion.InkSpaceToDIP(o.ptStart.X), InkSpaceConversion.InkSpaceToDIP(o.ptStart.Y));
             Point size = new Point(InkSpaceConversion.InkSpaceToDIP(o.Width), InkSpaceConversion.InkSpaceToDIP(o.Height));
             NordeDorImage img = new NordeDorImage();
-            double tempHeightScale = ((double)DEFAULT_HEIGHT / (double)o.pHeight) * (double)o.DPI / (double)dpi.X;
-            double tempWidthScale = ((double)DEFAULT_WIDTH / (double)o.pWidth) * (double)o.DPI / (double)dpi.Y;
+            double tempHeightScale = ((double)DEFAULT_HEIGHT / (double)o.pHeight) * (double)o.DPI / dpi.X;
+            double tempWidthScale = ((double)DEFAULT_WIDTH / (double)o.pWidth) * (double)o.DPI / dpi.Y;
             img.Load(o.FilePath);
             img.UniqueID = o.UniqueID;
             img.UserType = (ObjectUserType)o.theUserType;
@@ -1284,8 +1284,8 @@ namespace NordeDor.ElviLio.Controls
                 img.Visibility = Visibility.Hidden;
             }
             addElementToList(img);
-            // User type 2 is placed on the background layer, under all other content.
-            if (o.theUserType == 2)
+            // A background image is placed on the background layer, under all other content.
+            if (o.theUserType == (int)ObjectUserType.Background)
             {
                 Canvas.SetZIndex(img, (int)ZOrder.Background);
                 return;
@@ -1672,8 +1672,8 @@ namespace NordeDor.ElviLio.Controls
                 Point ptStart = new Point(InkSpaceConversion.InkSpaceToDIP(tb.ptStart.X), InkSpaceConversion.InkSpaceToDIP(tb.ptStart.Y));
                 Point pEnd = new Point(InkSpaceConversion.InkSpaceToDIP(tb.Width), InkSpaceConversion.InkSpaceToDIP(tb.Height));
 
-                double tempHeightScale = ((double)DEFAULT_HEIGHT / (double)tb.pHeight) * (double)tb.DPI / (double)dpi.X;
-                double tempWidthScale = ((double)DEFAULT_WIDTH / (double)tb.pWidth) * (double)tb.DPI / (double)dpi.X;
+                double tempHeightScale = ((double)DEFAULT_HEIGHT / (double)tb.pHeight) * (double)tb.DPI / dpi.X;
+                double tempWidthScale = ((double)DEFAULT_WIDTH / (double)tb.pWidth) * (double)tb.DPI / dpi.X;
 
                 NordeDorRichTextBox rtb = TextBoxCache.GetTextBox();
                 rtb.SetValue(InkCanvas.LeftProperty, (double)ptStart.X * tempWidthScale);
@@ -1943,7 +1943,7 @@ namespace NordeDor.ElviLio.Controls
                 {
                     if ((fullScreenTextBoxMod != null))
                     {
-                        bool tempIDS = fullScreenTextBoxMod.ResizeIsOn;
+                        bool wasResizeOn = fullScreenTextBoxMod.ResizeIsOn;
                         fullScreenTextBoxMod.ResizeIsOn = false;
                         if (String.IsNullOrEmpty(d.Xaml))
                         {
@@ -1957,14 +1957,14 @@ namespace NordeDor.ElviLio.Controls
                         dScroll.CurrentPage.TextModeContentsMod = d.Rtf;
                         dScroll.CurrentPage.TextModeContentsModXaml = d.Xaml;
                         fullScreenTextBoxMod.HasBeenSaved = true;
-                        fullScreenTextBoxMod.ResizeIsOn = tempIDS;
+                        fullScreenTextBoxMod.ResizeIsOn = wasResizeOn;
                     }
                 }
                 else if (d.ObjectID_String.Equals(g_TextModePartID.ToString()))
                 {
                     if (fullScreenTextBoxPart != null)
                     {
-                        bool tempIDP = fullScreenTextBoxPart.ResizeIsOn;
+                        bool wasResizeOn = fullScreenTextBoxPart.ResizeIsOn;
                         fullScreenTextBoxPart.ResizeIsOn = false;
                         if (String.IsNullOrEmpty(d.Xaml))
                         {
@@ -1978,7 +1978,7 @@ namespace NordeDor.ElviLio.Controls
                         fullScreenTextBoxPart.HasBeenSaved = true;
                         dScroll.CurrentPage.TextModeContentsPart = d.Rtf;
                         dScroll.CurrentPage.TextModeContentsPartXaml = d.Xaml;
-                        fullScreenTextBoxPart.ResizeIsOn = tempIDP;
+                        fullScreenTextBoxPart.ResizeIsOn = wasResizeOn;
                     }
                 }
             }
@@ -2026,8 +2026,7 @@ namespace NordeDor.ElviLio.Controls
         /// </summary>
         protected System.Windows.Point GetScale(int pWidth, int pHeight, int pDpi)
         {
-            System.Windows.Point scale = new System.Windows.Point((double)DEFAULT_WIDTH / (double)pWidth * (double)pDpi / (double)this.dpi.Y, (double)DEFAULT_HEIGHT / (double)pHeight * (double)pDpi / (double)this.dpi.Y);
-            return scale;
+            return new System.Windows.Point((double)DEFAULT_WIDTH / (double)pWidth * (double)pDpi / this.dpi.Y, (double)DEFAULT_HEIGHT / (double)pHeight * (double)pDpi / this.dpi.Y);
         }
 
         /// <summary>
@@ -2035,20 +2034,17 @@ namespace NordeDor.ElviLio.Controls
         /// </summary>
         protected System.Windows.Point GetScaleNoDPI(int pWidth, int pHeight)
         {
-            System.Windows.Point scale = new System.Windows.Point((double)DEFAULT_WIDTH / (double)pWidth, (double)DEFAULT_HEIGHT / (double)pHeight);
-            return scale;
+            return new System.Windows.Point((double)DEFAULT_WIDTH / (double)pWidth, (double)DEFAULT_HEIGHT / (double)pHeight);
         }
 
         protected System.Windows.Point GetScale(GraphicsObject o)
         {
-            System.Windows.Point scale = new System.Windows.Point((double)DEFAULT_WIDTH / (double)o.pWidth * (double)o.DPI / (double)dpi.Y, (double)DEFAULT_HEIGHT / (double)o.pHeight * (double)o.DPI / (double)dpi.Y);
-            return scale;
+            return new System.Windows.Point((double)DEFAULT_WIDTH / (double)o.pWidth * (double)o.DPI / dpi.Y, (double)DEFAULT_HEIGHT / (double)o.pHeight * (double)o.DPI / dpi.Y);
         }
 
         protected System.Windows.Point GetScaleNoDPI(GraphicsObject o)
         {
-            System.Windows.Point scale = new System.Windows.Point((double)DEFAULT_WIDTH / (double)o.pWidth, (double)DEFAULT_HEIGHT / (double)o.pHeight);
-            return scale;
+            return new System.Windows.Point((double)DEFAULT_WIDTH / (double)o.pWidth, (double)DEFAULT_HEIGHT / (double)o.pHeight);
         }
 
         /// <summary>

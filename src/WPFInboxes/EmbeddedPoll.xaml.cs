@@ -236,9 +236,9 @@ namespace NordeDor.ElviLio.Controls
             if (value != i_TextFontSize)
             {
                i_TextFontSize = value;
-               double d = (double)i_TextFontSize;
-               txtQuestion.FontSize = d;
-               txtAnswers.FontSize = d;
+               double fontSize = (double)i_TextFontSize;
+               txtQuestion.FontSize = fontSize;
+               txtAnswers.FontSize = fontSize;
 
                // Cleared heights let the control grow or shrink with the new font size.
                if (!txtQuestion.Height.Equals(Double.NaN))
@@ -251,7 +251,7 @@ namespace NordeDor.ElviLio.Controls
                // The answers are indented by an amount derived from the font size, so the indent
                // scales with the text.
                Thickness m = txtAnswers.Margin;
-               m.Left = FlowDocumentHelper.ToWPFFont((double)d);
+               m.Left = FlowDocumentHelper.ToWPFFont(fontSize);
                txtAnswers.Margin = m;
             }
          }
@@ -628,8 +628,8 @@ namespace NordeDor.ElviLio.Controls
          Point position = new Point();
          if (e is StylusEventArgs)
          {
-            StylusEventArgs two = e as StylusEventArgs;
-            position = two.GetPosition(btn);
+            StylusEventArgs stylusArgs = e as StylusEventArgs;
+            position = stylusArgs.GetPosition(btn);
 
             Rect bounds = GetBounds(btn);
             // A disabled button never claims input, even when the point lies inside it.
@@ -637,8 +637,8 @@ namespace NordeDor.ElviLio.Controls
          }
          else if (e is MouseEventArgs)
          {
-            MouseEventArgs two = e as MouseEventArgs;
-            position = two.GetPosition(btn);
+            MouseEventArgs mouseArgs = e as MouseEventArgs;
+            position = mouseArgs.GetPosition(btn);
 
             return GetBounds(btn).Contains(position) && btn.IsEnabled;
          }

@@ -325,7 +325,7 @@ namespace NordeDor.ElviLio.Controls
                 System.Globalization.CultureInfo.GetCultureInfo("en-us"),
                 System.Windows.FlowDirection.LeftToRight,
                 new Typeface("Times New Roman"),
-                (double)21.33,
+                21.33,
                  brush
                 );
             formattedText.SetFontStyle(FontStyles.Normal);
@@ -346,7 +346,7 @@ namespace NordeDor.ElviLio.Controls
                 System.Globalization.CultureInfo.GetCultureInfo("en-us"),
                 System.Windows.FlowDirection.LeftToRight,
                 new Typeface("Times New Roman"),
-                (double)21.33,
+                21.33,
                  Brushes.Gray
                 );
             formattedText.SetFontStyle(FontStyles.Normal);
@@ -370,7 +370,7 @@ namespace NordeDor.ElviLio.Controls
                 System.Globalization.CultureInfo.GetCultureInfo("en-us"),
                 System.Windows.FlowDirection.LeftToRight,
                 new Typeface("Times New Roman"),
-                (double)21.33,
+                21.33,
                  Brushes.Gray
                 );
             formattedText.SetFontStyle(FontStyles.Normal);

@@ -592,28 +592,28 @@ namespace NordeDor.ElviLio.Controls
             //iterate to find scalar for each ink element
             for (int i = 0; i < _elementsBounds.Count; i++)
             {
-                Rect r1 = _elementsBounds[i];
+                Rect elementBounds = _elementsBounds[i];
                 UIElement element = _selectedElements[i];
                 // After the shift, each element's offset from r's top-left is scaled, so relative
                 // positions are kept. For example, an element 40 right of the old left edge, with
                 // dX = 0.5, lands 20 right of r.Left.
-                r1.Offset(X, Y);
+                elementBounds.Offset(X, Y);
                 //finding scaling factor from x, y to + x, +y
-                double rx = r1.Location.X - r.Left;
+                double rx = elementBounds.Location.X - r.Left;
                 rx = rx * dX;
                 rx = rx + r.Left;
-                double ry = r1.Location.Y - r.Top;
+                double ry = elementBounds.Location.Y - r.Top;
                 ry = ry * dY;
                 ry = ry + r.Top;
-                r1.Location = new Point(rx, ry);
-                r1.Width = r1.Width * dX;
-                r1.Height = r1.Height * dY;
+                elementBounds.Location = new Point(rx, ry);
+                elementBounds.Width = elementBounds.Width * dX;
+                elementBounds.Height = elementBounds.Height * dY;
                 // Position and size are written as InkCanvas attached Left/Top and as
                 // Width/Height, so the element is laid out again at the scaled rectangle.
-                element.SetValue(InkCanvas.LeftProperty, r1.Left);
-                element.SetValue(InkCanvas.TopProperty, r1.Top);
-                element.SetValue(FrameworkElement.WidthProperty, r1.Width);
-                element.SetValue(FrameworkElement.HeightProperty, r1.Height);
+                element.SetValue(InkCanvas.LeftProperty, elementBounds.Left);
+                element.SetValue(InkCanvas.TopProperty, elementBounds.Top);
+                element.SetValue(FrameworkElement.WidthProperty, elementBounds.Width);
+                element.SetValue(FrameworkElement.HeightProperty, elementBounds.Height);
             }
 
             //Scales strokes based on the scaling values

@@ -82,8 +82,8 @@ namespace NordeDor.ElviLio.Controls
             PrintBox box = this;
             dScroll = new clsScroll(ref box);
 
-            this.MyCanvas.Measure(new Size(1024, 768));
-            this.MyCanvas.Arrange(new Rect(new Point(), new Size(1024, 768)));
+            this.MyCanvas.Measure(new Size(DEFAULT_WIDTH, DEFAULT_HEIGHT));
+            this.MyCanvas.Arrange(new Rect(new Point(), new Size(DEFAULT_WIDTH, DEFAULT_HEIGHT)));
             this.MyCanvas.UpdateLayout();
 
         }
@@ -182,7 +182,7 @@ namespace NordeDor.ElviLio.Controls
                 double dZoom = Zoom / 100.0;
 
                 //Create bitmap that will be saved
-                RenderTargetBitmap bmp = new RenderTargetBitmap((int)(1024.0 * dZoom), (int)(768.0 * dZoom), dpi.X, dpi.Y, PixelFormats.Default);
+                RenderTargetBitmap bmp = new RenderTargetBitmap((int)(DEFAULT_WIDTH * dZoom), (int)(DEFAULT_HEIGHT * dZoom), dpi.X, dpi.Y, PixelFormats.Default);
 
                 #region Text Rectangle Stuff
 
@@ -199,8 +199,8 @@ namespace NordeDor.ElviLio.Controls
                     TextBmp = new RenderTargetBitmap(DEFAULT_WIDTH, DEFAULT_HEIGHT, 96d, 96d, PixelFormats.Default);
 
                     Canvas TempCanvas = new Canvas();
-                    TempCanvas.Width = 1024;
-                    TempCanvas.Height = 768;
+                    TempCanvas.Width = DEFAULT_WIDTH;
+                    TempCanvas.Height = DEFAULT_HEIGHT;
                     TempCanvas.Background = System.Windows.Media.Brushes.Transparent;
                     // The style resources are copied across because TempCanvas is not in this
                     // control's tree and would not otherwise pick up the paragraph, list and rich
@@ -213,10 +213,10 @@ namespace NordeDor.ElviLio.Controls
                     {
                         try
                         {
-                            var r = TextRects.ToList();
+                            var rects = TextRects.ToList();
                             TempCanvas.Children.Add(rtbRenderBox);
 
-                            foreach (var val in r)
+                            foreach (var val in rects)
                             {
                                 rtbRenderBox.SetValue(Canvas.LeftProperty, val.Value.Left);
                                 rtbRenderBox.SetValue(Canvas.TopProperty, val.Value.Top);
@@ -244,8 +244,8 @@ namespace NordeDor.ElviLio.Controls
                                 // The layout must run again after every move and content change,
                                 // or Render would capture the box at its previous position or
                                 // size.
-                                TempCanvas.Measure(new Size(1024, 768));
-                                TempCanvas.Arrange(new Rect(0, 0, 1024, 768));
+                                TempCanvas.Measure(new Size(DEFAULT_WIDTH, DEFAULT_HEIGHT));
+                                TempCanvas.Arrange(new Rect(0, 0, DEFAULT_WIDTH, DEFAULT_HEIGHT));
                                 TempCanvas.UpdateLayout();
                                 TextBmp.Render(TempCanvas);
                                 count++;
@@ -274,9 +274,9 @@ namespace NordeDor.ElviLio.Controls
 
                     MyCanvas.Children.Add(TextImg);
 
-                    // A ZIndex of 50 places the text layer above the canvas's other children when
+                    // The text box ZIndex places the text layer above the canvas's other children when
                     // MyCanvas is rendered.
-                    Canvas.SetZIndex(TextImg, 50);
+                    Canvas.SetZIndex(TextImg, (int)ZOrder.TextBox);
 
                     TempCanvas.Resources.Clear();
                     TempCanvas = null;
@@ -286,8 +286,8 @@ namespace NordeDor.ElviLio.Controls
 
                 //Draw the page
 
-                MyCanvas.Measure(new Size(1024, 768));
-                MyCanvas.Arrange(new Rect(new Point(), new Size(1024, 768)));
+                MyCanvas.Measure(new Size(DEFAULT_WIDTH, DEFAULT_HEIGHT));
+                MyCanvas.Arrange(new Rect(new Point(), new Size(DEFAULT_WIDTH, DEFAULT_HEIGHT)));
                 MyCanvas.UpdateLayout();
 
                 bmp.Render(MyCanvas);
@@ -591,11 +591,11 @@ namespace NordeDor.ElviLio.Controls
                         }
                         break;
                     }
-                    catch (System.IO.IOException io2)
+                    catch (System.IO.IOException ioException)
                     {
                         if (i >= 2)
                         {
-                            throw io2;
+                            throw ioException;
                         }
                     }
                 }
@@ -727,14 +727,13 @@ namespace NordeDor.ElviLio.Controls
         /// </summary>
         public override void DrawObject(GraphicsObject o)
         {
-            NordeDorType myType = o.MyType;
-            if (myType != NordeDorType.WebPanel)
+            if (o.MyType != NordeDorType.WebPanel)
             {
                 base.DrawObject(o);
                 return;
             }
-            WebPanel o2 = o as WebPanel;
-            DrawWebPanel(ref o2);
+            WebPanel webPanel = o as WebPanel;
+            DrawWebPanel(ref webPanel);
         }
 
         protected override EmbeddedPoll DrawEmbeddedPoll(ref NordeDorEmbeddedPoll o)
@@ -883,7 +882,7 @@ namespace NordeDor.ElviLio.Controls
                                     // A stroke tagged with a type other than Text ends the search
                                     // after the first match. Text strokes keep collecting every
                                     // stroke with the ID.
-                                    if (DoesPropertyExist(s, g_OTypeID) && (int)(getObjectTypeFromStroke(s)) != (int)NordeDorType.Text)
+                                    if (DoesPropertyExist(s, g_OTypeID) && getObjectTypeFromStroke(s) != (int)NordeDorType.Text)
                                     {
                                         break;
                                     }

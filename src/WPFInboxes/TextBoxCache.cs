@@ -205,8 +205,7 @@ namespace NordeDor.ElviLio.Controls
                 // Only a solid brush has one colour to report; any other brush reads back as blue.
                 if (Foreground is System.Windows.Media.SolidColorBrush)
                 {
-                    System.Windows.Media.SolidColorBrush brush = (System.Windows.Media.SolidColorBrush)Foreground;
-                    return brush.Color;
+                    return ((System.Windows.Media.SolidColorBrush)Foreground).Color;
                 }
                 else
                 {

@@ -21,37 +21,37 @@ namespace NordeDor.ElviLio.Controls
     {
         #region Event backing fields
 
-        private PanelLinkClickEventHandler cc;
-        private ModifiedEventHandler cg;
-        private ChangedToolEventHandler ch;
-        private NewCommandEventHandler ci;
-        private NewObjectEventHandler cj;
-        private NewObjectsEventHandler ck;
-        private RichTextBox_GotFocusEventHandler cl;
-        private RichTextFontChangedEventHandler cm;
-        private RichTextCursorLocationEventHandler cn;
-        private static PenInversionChangedHandler cp;
-        private cmRefreshClickedEventHandler cq;
-        private editLabelEventHandler cr;
-        private RequestInsertBackgroundEventHandler cs;
-        private AddPageToSessionEventHandler ct;
-        private static ActiveInboxOwnerChangedEventHandler cu;
-        private static BrowserFlagChangedEventHandler cv;
-        private SetEmbeddedPollBarVisibleEventHandler cx;
-        private static IgnorePressureChangedHandler cy;
-        private static RealTimeSmoothingChangedHandler cz;
-        private static CheckSpellingChangedHandler da;
-        private WebPanelVisibleChangedEventHandler db;
-        private LostNodeEventHandler dd;
-        private RequestDefaultPrivateNotesBackgroundPreferenceChangeEventHandler de;
-        private NextAnimationEnabledChangedEventHandler df;
-        private PreviewAnimationEnabledChangedEventHandler dg;
-        private SelectionContainsAnimatableChangedEventHandler dh;
-        private EditPollRequestedHandler di;
-        private NavigationKeyPressedEventHandler dj;
-        private InboxBackgroundChangedEventHandler dk;
-        private InboxDeletePanel dl;
-        private RequestExitPreviewAnimationHandler dm;
+        private PanelLinkClickEventHandler PanelLinkClickEvent;
+        private ModifiedEventHandler ModifiedEvent;
+        private ChangedToolEventHandler ToolChangedEvent;
+        private NewCommandEventHandler NewCommandEvent;
+        private NewObjectEventHandler NewObjectEvent;
+        private NewObjectsEventHandler NewObjectsEvent;
+        private RichTextBox_GotFocusEventHandler RichTextBox_GotFocusEvent;
+        private RichTextFontChangedEventHandler RichTextFontChangedEvent;
+        private RichTextCursorLocationEventHandler RichTextCursorLocationEvent;
+        private static PenInversionChangedHandler PenInversionChangedEvent;
+        private cmRefreshClickedEventHandler cmRefreshClickedEvent;
+        private editLabelEventHandler editLabelEvent;
+        private RequestInsertBackgroundEventHandler RequestInsertBackgroundEvent;
+        private AddPageToSessionEventHandler AddPageToSessionEvent;
+        private static ActiveInboxOwnerChangedEventHandler ActiveInboxOwnerChangedEvent;
+        private static BrowserFlagChangedEventHandler BrowserFlagChangedEvent;
+        private SetEmbeddedPollBarVisibleEventHandler SetEmbeddedPollBarVisibleEvent;
+        private static IgnorePressureChangedHandler IgnorePressureChangedEvent;
+        private static RealTimeSmoothingChangedHandler RealTimeSmoothingChangedEvent;
+        private static CheckSpellingChangedHandler CheckSpellingChangedEvent;
+        private WebPanelVisibleChangedEventHandler WebPanelVisibleChangedEvent;
+        private LostNodeEventHandler LostNodeEvent;
+        private RequestDefaultPrivateNotesBackgroundPreferenceChangeEventHandler RequestDefaultPrivateNotesBackgroundPreferenceChangeEvent;
+        private NextAnimationEnabledChangedEventHandler NextAnimationEnabledChangedEvent;
+        private PreviewAnimationEnabledChangedEventHandler PreviewAnimationEnabledChangedEvent;
+        private SelectionContainsAnimatableChangedEventHandler SelectionContainsAnimatableChangedEvent;
+        private EditPollRequestedHandler EditPollRequestedEvent;
+        private NavigationKeyPressedEventHandler NavigationKeyPressedEvent;
+        private InboxBackgroundChangedEventHandler InboxBackgroundChangedEvent;
+        private InboxDeletePanel RequestInboxDeletePanelEvent;
+        private RequestExitPreviewAnimationHandler RequestExitPreviewAnimationEvent;
 
         #endregion
 
@@ -60,26 +60,26 @@ namespace NordeDor.ElviLio.Controls
         /// <summary>
         /// A panel link was clicked; the argument is the panel to jump to.
         /// </summary>
-        public event PanelLinkClickEventHandler PanelLinkClick { add { cc += value; } remove { cc -= value; } }
-        public event ModifiedEventHandler Modified { add { cg += value; } remove { cg -= value; } }
-        public event ChangedToolEventHandler ToolChanged { add { ch += value; } remove { ch -= value; } }
-        public event NewCommandEventHandler NewCommand { add { ci += value; } remove { ci -= value; } }
-        public event NewObjectEventHandler NewObject { add { cj += value; } remove { cj -= value; } }
-        public event NewObjectsEventHandler NewObjects { add { ck += value; } remove { ck -= value; } }
-        public event RichTextBox_GotFocusEventHandler RichTextBox_GotFocus { add { cl += value; } remove { cl -= value; } }
-        public event RichTextFontChangedEventHandler RichTextFontChanged { add { cm += value; } remove { cm -= value; } }
-        public event RichTextCursorLocationEventHandler RichTextCursorLocation { add { cn += value; } remove { cn -= value; } }
+        public event PanelLinkClickEventHandler PanelLinkClick { add { PanelLinkClickEvent += value; } remove { PanelLinkClickEvent -= value; } }
+        public event ModifiedEventHandler Modified { add { ModifiedEvent += value; } remove { ModifiedEvent -= value; } }
+        public event ChangedToolEventHandler ToolChanged { add { ToolChangedEvent += value; } remove { ToolChangedEvent -= value; } }
+        public event NewCommandEventHandler NewCommand { add { NewCommandEvent += value; } remove { NewCommandEvent -= value; } }
+        public event NewObjectEventHandler NewObject { add { NewObjectEvent += value; } remove { NewObjectEvent -= value; } }
+        public event NewObjectsEventHandler NewObjects { add { NewObjectsEvent += value; } remove { NewObjectsEvent -= value; } }
+        public event RichTextBox_GotFocusEventHandler RichTextBox_GotFocus { add { RichTextBox_GotFocusEvent += value; } remove { RichTextBox_GotFocusEvent -= value; } }
+        public event RichTextFontChangedEventHandler RichTextFontChanged { add { RichTextFontChangedEvent += value; } remove { RichTextFontChangedEvent -= value; } }
+        public event RichTextCursorLocationEventHandler RichTextCursorLocation { add { RichTextCursorLocationEvent += value; } remove { RichTextCursorLocationEvent -= value; } }
         /// <summary>
         /// Static like the other settings events: the sender argument names the inbox kind.
         /// </summary>
-        public static event PenInversionChangedHandler PenInversionChanged { add { cp += value; } remove { cp -= value; } }
-        public event cmRefreshClickedEventHandler cmRefreshClicked { add { cq += value; } remove { cq -= value; } }
-        public event editLabelEventHandler editLabel { add { cr += value; } remove { cr -= value; } }
-        public event RequestInsertBackgroundEventHandler RequestInsertBackground { add { cs += value; } remove { cs -= value; } }
-        public event AddPageToSessionEventHandler AddPageToSession { add { ct += value; } remove { ct -= value; } }
-        public static event ActiveInboxOwnerChangedEventHandler ActiveInboxOwnerChanged { add { cu += value; } remove { cu -= value; } }
-        public static event BrowserFlagChangedEventHandler BrowserFlagChanged { add { cv += value; } remove { cv -= value; } }
-        public event SetEmbeddedPollBarVisibleEventHandler SetEmbeddedPollBarVisible { add { cx += value; } remove { cx -= value; } }
+        public static event PenInversionChangedHandler PenInversionChanged { add { PenInversionChangedEvent += value; } remove { PenInversionChangedEvent -= value; } }
+        public event cmRefreshClickedEventHandler cmRefreshClicked { add { cmRefreshClickedEvent += value; } remove { cmRefreshClickedEvent -= value; } }
+        public event editLabelEventHandler editLabel { add { editLabelEvent += value; } remove { editLabelEvent -= value; } }
+        public event RequestInsertBackgroundEventHandler RequestInsertBackground { add { RequestInsertBackgroundEvent += value; } remove { RequestInsertBackgroundEvent -= value; } }
+        public event AddPageToSessionEventHandler AddPageToSession { add { AddPageToSessionEvent += value; } remove { AddPageToSessionEvent -= value; } }
+        public static event ActiveInboxOwnerChangedEventHandler ActiveInboxOwnerChanged { add { ActiveInboxOwnerChangedEvent += value; } remove { ActiveInboxOwnerChangedEvent -= value; } }
+        public static event BrowserFlagChangedEventHandler BrowserFlagChanged { add { BrowserFlagChangedEvent += value; } remove { BrowserFlagChangedEvent -= value; } }
+        public event SetEmbeddedPollBarVisibleEventHandler SetEmbeddedPollBarVisible { add { SetEmbeddedPollBarVisibleEvent += value; } remove { SetEmbeddedPollBarVisibleEvent -= value; } }
 
         /// <summary>
         /// Raised through callSetTextBarVisible, also by the rich text boxes of this inbox.

@@ -56,10 +56,10 @@ namespace NordeDor.ElviLio.Controls
                     if (theLinkLabel != localTool.theActiveElement)
                     {
                         // find the model object that corresponds with this label
-                        var activeModelObjects = dScroll.Book.GetPages(dScroll.activePage);
+                        var activeModelPage = dScroll.Book.GetPages(dScroll.activePage);
                         foreach (
                             var theHyperText in
-                                activeModelObjects.GetItems().OfType<Link>())
+                                activeModelPage.GetItems().OfType<Link>())
                         {
                             // When found, update its values
                             if (theHyperText.UniqueID == theLinkLabel.UniqueID)
@@ -191,9 +191,9 @@ namespace NordeDor.ElviLio.Controls
                 if (pNum == dScroll.activePage)
                 {
                     DrawClrObj(theClrObj);
-                    if (dg != null)
+                    if (PreviewAnimationEnabledChangedEvent != null)
                     {
-                        dg(false);
+                        PreviewAnimationEnabledChangedEvent(false);
                     }
                     UpdateAnimationList();
                 }
@@ -201,9 +201,9 @@ namespace NordeDor.ElviLio.Controls
                 if (localTool.currentTool == toolType.TextModeTool && pNum == dScroll.activePage && EnableInput)
                     setTextModeVisible();
                 
-                if (cj != null)
+                if (NewObjectEvent != null)
                 {
-                    cj(theClrObj, pNum);
+                    NewObjectEvent(theClrObj, pNum);
                 }
             }
         }
@@ -256,13 +256,13 @@ namespace NordeDor.ElviLio.Controls
                             selectedPoll.ResizeToFitContent();
                             // ResizeToFitContent may change the requested size. When the final
                             // size differs from the requested one, the real size is reported back
-                            // through cx.
+                            // through SetEmbeddedPollBarVisibleEvent.
                             if (selectedPoll.TextFontSize != fontSize)
                             {
                                 // Show minimum size fontSize
-                                if (cx != null)
+                                if (SetEmbeddedPollBarVisibleEvent != null)
                                 {
-                                    cx(true, selectedPoll.Color.ConvertFromMediaColor(), selectedPoll.TextFontSize);
+                                    SetEmbeddedPollBarVisibleEvent(true, selectedPoll.Color.ConvertFromMediaColor(), selectedPoll.TextFontSize);
                                 }
                             }
                         }
@@ -281,9 +281,9 @@ namespace NordeDor.ElviLio.Controls
 
         void newPoll_EditPollRequested(ref DPoll poll, ref bool Cancelled)
         {
-            if (di != null)
+            if (EditPollRequestedEvent != null)
             {
-                di(ref poll, ref Cancelled);
+                EditPollRequestedEvent(ref poll, ref Cancelled);
             }
         }
 
@@ -295,9 +295,9 @@ namespace NordeDor.ElviLio.Controls
                 var selectedPoll = selectedCollection[0] as EmbeddedPoll;
                 var newPoll = selectedPoll.Poll;
                 var Cancelled = false;
-                if (di != null)
+                if (EditPollRequestedEvent != null)
                 {
-                    di(ref newPoll, ref Cancelled);
+                    EditPollRequestedEvent(ref newPoll, ref Cancelled);
                 }
                 // The poll is reassigned even when the edit was cancelled. Only a completed edit
                 // flags the selection as changed.
@@ -398,11 +398,11 @@ namespace NordeDor.ElviLio.Controls
                         if (localTool.activeTextMode)
                         {
                             // Non-text content cannot go into text mode, so the tool switches to
-                            // the preferred selection tool and listeners are told through ch.
+                            // the preferred selection tool and listeners are told through ToolChangedEvent.
                             localTool.currentTool = localTool.PreferredSelectionTool;
-                            if (ch != null)
+                            if (ToolChangedEvent != null)
                             {
-                                ch(localTool.currentTool, true);
+                                ToolChangedEvent(localTool.currentTool, true);
                             }
                         }
                         Point paste;
@@ -566,9 +566,9 @@ namespace NordeDor.ElviLio.Controls
                     if (localTool.activeTextMode)
                     {
                         localTool.currentTool = localTool.PreferredSelectionTool;
-                        if (ch != null)
+                        if (ToolChangedEvent != null)
                         {
-                            ch(localTool.currentTool, true);
+                            ToolChangedEvent(localTool.currentTool, true);
                         }
                     }
                     // Participants in a live session cannot paste whole pages. Everyone else sees
@@ -650,9 +650,9 @@ namespace NordeDor.ElviLio.Controls
                                 fullScreenTextBoxMod.Xaml = tempPage.TextModeContentsModXaml;
                                 fullScreenTextBoxPart.Xaml = tempPage.TextModeContentsPartXaml;
                             }
-                            if (cj != null)
+                            if (NewObjectEvent != null)
                             {
-                                cj(tempPage, dScroll.activePage);
+                                NewObjectEvent(tempPage, dScroll.activePage);
                             }
                             MyCanvas.Cursor = null;
                         }
@@ -665,9 +665,9 @@ namespace NordeDor.ElviLio.Controls
                     if (localTool.activeTextMode)
                     {
                         localTool.currentTool = localTool.PreferredSelectionTool;
-                        if (ch != null)
+                        if (ToolChangedEvent != null)
                         {
-                            ch(localTool.currentTool, true);
+                            ToolChangedEvent(localTool.currentTool, true);
                         }
                     }
                     var iData = Clipboard.GetDataObject();
@@ -697,9 +697,9 @@ namespace NordeDor.ElviLio.Controls
                     if (localTool.activeTextMode)
                     {
                         localTool.currentTool = localTool.PreferredSelectionTool;
-                        if (ch != null)
+                        if (ToolChangedEvent != null)
                         {
-                            ch(localTool.currentTool, true);
+                            ToolChangedEvent(localTool.currentTool, true);
                         }
                     }
                     var img = System.Windows.Forms.Clipboard.GetImage();
@@ -725,9 +725,9 @@ namespace NordeDor.ElviLio.Controls
                     if (localTool.activeTextMode)
                     {
                         localTool.currentTool = localTool.PreferredSelectionTool;
-                        if (ch != null)
+                        if (ToolChangedEvent != null)
                         {
-                            ch(localTool.currentTool, true);
+                            ToolChangedEvent(localTool.currentTool, true);
                         }
                     }
                     DrawingImage img;
@@ -756,9 +756,9 @@ namespace NordeDor.ElviLio.Controls
                     if (localTool.activeTextMode)
                     {
                         localTool.currentTool = localTool.PreferredSelectionTool;
-                        if (ch != null)
+                        if (ToolChangedEvent != null)
                         {
-                            ch(localTool.currentTool, true);
+                            ToolChangedEvent(localTool.currentTool, true);
                         }
                     }
                     var img = Win32.GetEnhMetafileOnClipboard();
@@ -807,7 +807,7 @@ namespace NordeDor.ElviLio.Controls
                 // still fits the 1024 x 768 page. Example: a selection with Right = 990 on the
                 // third repeat (offset 2) checks 990 + 42 = 1032, which exceeds 1024, so the
                 // offset wraps back to 0.
-                if (curPaste.Right + (14 * (_iPasteOffset + 1)) <= 1024 && curPaste.Bottom + (14 * (_iPasteOffset + 1)) <= 768)
+                if (curPaste.Right + (14 * (_iPasteOffset + 1)) <= DEFAULT_WIDTH && curPaste.Bottom + (14 * (_iPasteOffset + 1)) <= DEFAULT_HEIGHT)
                 {
                     _iPasteOffset++;
                 }
@@ -820,9 +820,9 @@ namespace NordeDor.ElviLio.Controls
                 if (useMouseLoc)
                 {
                     var tempPos = contextMenuPaste;
-                    var diff = MyCanvas.GetSelectionBounds();
-                    var xdif = tempPos.X - diff.Left;
-                    var ydif = tempPos.Y - diff.Top;
+                    var selectionBounds = MyCanvas.GetSelectionBounds();
+                    var xdif = tempPos.X - selectionBounds.Left;
+                    var ydif = tempPos.Y - selectionBounds.Top;
                     var translation = new System.Windows.Media.Matrix();
                     translation.Translate(xdif, ydif);
                     MyCanvas.GetSelectedStrokes().Transform(translation, false);
@@ -921,16 +921,16 @@ namespace NordeDor.ElviLio.Controls
             }
         }
 
-        private void InsertImageFromDataObj(bool useMouseLoc, DrawingImage i)
+        private void InsertImageFromDataObj(bool useMouseLoc, DrawingImage image)
         {
             try
             {
                 Commit();
-                if (i != null)
+                if (image != null)
                 {
                     var binaryLoc = "";
                     Point thePoint;
-                    var theSize = new System.Windows.Size(i.Width, i.Height);
+                    var theSize = new System.Windows.Size(image.Width, image.Height);
                     double factor = 1;
                     findScaleFactorHelper(ref theSize, ref factor, 0.95);
                     // get the binary from the DataObject
@@ -943,9 +943,9 @@ namespace NordeDor.ElviLio.Controls
                     {
                         // The image is centered on the 1024 x 768 page. Example: a 200 x 100 image
                         // at factor 1 is placed at (412, 334).
-                        thePoint = new Point(512 - (i.Width * factor) / 2, 384 - (i.Height * factor) / 2);   
+                        thePoint = new Point(512 - (image.Width * factor) / 2, 384 - (image.Height * factor) / 2);   
                     }
-                    ElviLio.Graphics.Image.PasteImage(i, ref binaryLoc);
+                    ElviLio.Graphics.Image.PasteImage(image, ref binaryLoc);
                     localTool.activeGraphic = true;
                     insertImageBox(binaryLoc, thePoint);
                 }

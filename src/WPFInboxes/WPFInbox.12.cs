@@ -125,8 +125,8 @@ namespace NordeDor.ElviLio.Controls
         #region Private Functions
         private void RichTextBox_RichTextFontChanged(String ftFam, System.Drawing.Color color, bool bold, bool italic, bool underline, float size, int jStyle, int bulletStyle, int lineSpacing)
         {
-            if (cm != null)
-                cm(ftFam, color, bold, italic, underline, size, jStyle, bulletStyle, lineSpacing);
+            if (RichTextFontChangedEvent != null)
+                RichTextFontChangedEvent(ftFam, color, bold, italic, underline, size, jStyle, bulletStyle, lineSpacing);
         }
 
         private void richTB_IsKeyboardFocusedChanged(object sender, DependencyPropertyChangedEventArgs e)
@@ -196,13 +196,13 @@ namespace NordeDor.ElviLio.Controls
                 dScroll.Book.isModified = true;
                 dScroll.CurrentPage.IsDirty = true;
                 dScroll.CurrentPage.canResizeFontMod = fullScreenTextBoxMod.ResizeIsOn;
-                if (cg != null) cg();
+                if (ModifiedEvent != null) ModifiedEvent();
                 // A box whose contents color is Red is sent and stored as private. Only the
                 // instructor's box goes through this check.
                 eo.isPrivate = fullScreenTextBoxMod.getContentsColor() == ContentsColor.Red;
                 dScroll.CurrentPage.isTextModePrivate = eo.isPrivate;
-                if (cj != null)
-                    cj(eo, dScroll.activePage);
+                if (NewObjectEvent != null)
+                    NewObjectEvent(eo, dScroll.activePage);
             }
             if (!fullScreenTextBoxPart.HasBeenSaved)
             {
@@ -215,9 +215,9 @@ namespace NordeDor.ElviLio.Controls
                 dScroll.Book.isModified = true;
                 dScroll.CurrentPage.canResizeFontPart = fullScreenTextBoxPart.ResizeIsOn;
                 dScroll.CurrentPage.IsDirty = true;
-                if (cg != null) cg();
-                if (cj != null)
-                    cj(eo, dScroll.activePage);
+                if (ModifiedEvent != null) ModifiedEvent();
+                if (NewObjectEvent != null)
+                    NewObjectEvent(eo, dScroll.activePage);
             }
         }
 
@@ -259,8 +259,8 @@ namespace NordeDor.ElviLio.Controls
                     Pointer p = new Pointer(new NordeDor.ElviLio.DPoint((int)_ptEnd.X - 32, (int)_ptEnd.Y), localTool.LastPanelPointered, 2, DEFAULT_WIDTH, DEFAULT_HEIGHT);
                     localTool.LastPanelPointered = dScroll.activePage;
 		            
-					if( ci != null)
-						ci(p);
+					if( NewCommandEvent != null)
+						NewCommandEvent(p);
                     _dptLastPointerSpot = new System.Windows.Point(_ptEnd.X - 32, _ptEnd.Y);
 					_bPointerHasMoved = false;
 				}
@@ -483,8 +483,8 @@ namespace NordeDor.ElviLio.Controls
         }
         private void cmItemOther_Click(object sender, RoutedEventArgs e)
         {
-            if( cs != null)
-                cs();
+            if( RequestInsertBackgroundEvent != null)
+                RequestInsertBackgroundEvent();
         }
         private void cmItemBlank_Click(object sender, RoutedEventArgs e)
         {
@@ -497,8 +497,8 @@ namespace NordeDor.ElviLio.Controls
             {
                 dScroll.refresh();
             }
-            if (cq != null)
-                cq();
+            if (cmRefreshClickedEvent != null)
+                cmRefreshClickedEvent();
         }
         /// <summary>
         /// An empty string maps to Guid.Empty. Any other value must parse as a Guid, or the
@@ -514,8 +514,8 @@ namespace NordeDor.ElviLio.Controls
             {
                 dScroll.PrivateNotesBG = Guid.Empty;
             }
-            if (de != null)
-                de(bgString);
+            if (RequestDefaultPrivateNotesBackgroundPreferenceChangeEvent != null)
+                RequestDefaultPrivateNotesBackgroundPreferenceChangeEvent(bgString);
         }
         private void cmItemDefLined_Click(object sender, RoutedEventArgs e)
         {
@@ -549,8 +549,8 @@ namespace NordeDor.ElviLio.Controls
         {
             Page CoPage = (Page)dScroll.CurrentPage.Copy();
             CoPage.RemoveAudioReferences();
-            if (ct != null)
-                ct(CoPage);
+            if (AddPageToSessionEvent != null)
+                AddPageToSessionEvent(CoPage);
         }
         #region cmPopupMenu
         private void cmDefault_Opened(object sender, RoutedEventArgs e)
@@ -560,7 +560,7 @@ namespace NordeDor.ElviLio.Controls
             if (cm.Name == "cmDefault")
             {
                 // Item 0 of cmDefault must be the paste item.
-                MenuItem cmItemPaste = (MenuItem)cm.Items[0];
+                MenuItem cmItemPaste = (MenuItem)cm.Items[(int)ContextMenuItemNames.Paste];
                 try
                 {
                     if (Clipboard.GetDataObject().GetDataPresent("NordeDorPage"))

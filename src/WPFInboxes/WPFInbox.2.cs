@@ -32,8 +32,8 @@ namespace NordeDor.ElviLio.Controls
         /// </summary>
         public event WebPanelVisibleChangedEventHandler WebPanelVisibleChanged
         {
-            add { db += value; }
-            remove { db -= value; }
+            add { WebPanelVisibleChangedEvent += value; }
+            remove { WebPanelVisibleChangedEvent -= value; }
         }
 
         /// <summary>
@@ -43,50 +43,50 @@ namespace NordeDor.ElviLio.Controls
         /// </summary>
         new public event LostNodeEventHandler LostNode
         {
-            add { dd += value; }
-            remove { dd -= value; }
+            add { LostNodeEvent += value; }
+            remove { LostNodeEvent -= value; }
         }
 
         new public event RequestDefaultPrivateNotesBackgroundPreferenceChangeEventHandler RequestDefaultPrivateNotesBackgroundPreferenceChange
         {
-            add { de += value; }
-            remove { de -= value; }
+            add { RequestDefaultPrivateNotesBackgroundPreferenceChangeEvent += value; }
+            remove { RequestDefaultPrivateNotesBackgroundPreferenceChangeEvent -= value; }
         }
 
         new public event NextAnimationEnabledChangedEventHandler NextAnimationEnabledChanged
         {
-            add { df += value; }
-            remove { df -= value; }
+            add { NextAnimationEnabledChangedEvent += value; }
+            remove { NextAnimationEnabledChangedEvent -= value; }
         }
 
         new public event PreviewAnimationEnabledChangedEventHandler PreviewAnimationEnabledChanged
         {
-            add { dg += value; }
-            remove { dg -= value; }
+            add { PreviewAnimationEnabledChangedEvent += value; }
+            remove { PreviewAnimationEnabledChangedEvent -= value; }
         }
 
         new public event SelectionContainsAnimatableChangedEventHandler SelectionContainsAnimatableChanged
         {
-            add { dh += value; }
-            remove { dh -= value; }
+            add { SelectionContainsAnimatableChangedEvent += value; }
+            remove { SelectionContainsAnimatableChangedEvent -= value; }
         }
 
         new public event EditPollRequestedHandler EditPollRequested
         {
-            add { di += value; }
-            remove { di -= value; }
+            add { EditPollRequestedEvent += value; }
+            remove { EditPollRequestedEvent -= value; }
         }
 
         new public event NavigationKeyPressedEventHandler NavigationKeyPressed
         {
-            add { dj += value; }
-            remove { dj -= value; }
+            add { NavigationKeyPressedEvent += value; }
+            remove { NavigationKeyPressedEvent -= value; }
         }
 
         new public event InboxBackgroundChangedEventHandler InboxBackgroundChanged
         {
-            add { dk += value; }
-            remove { dk -= value; }
+            add { InboxBackgroundChangedEvent += value; }
+            remove { InboxBackgroundChangedEvent -= value; }
         }
 
         /// <summary>
@@ -94,14 +94,14 @@ namespace NordeDor.ElviLio.Controls
         /// </summary>
         new public event InboxDeletePanel RequestInboxDeletePanel // this two function are put in so that the main window receives events from the widget slidedeletepanel
         {
-            add { dl += value; }
-            remove { dl -= value; }
+            add { RequestInboxDeletePanelEvent += value; }
+            remove { RequestInboxDeletePanelEvent -= value; }
         }
 
         new public event RequestExitPreviewAnimationHandler RequestExitPreviewAnimation
         {
-            add { dm += value; }
-            remove { dm -= value; }
+            add { RequestExitPreviewAnimationEvent += value; }
+            remove { RequestExitPreviewAnimationEvent -= value; }
         }
 
         /// <summary>
@@ -130,7 +130,7 @@ namespace NordeDor.ElviLio.Controls
         /// <summary>
         /// Starting visible area of 1024 by 768 units, in use until it is replaced.
         /// </summary>
-        protected Rect canvasVisibleArea = new Rect(0, 0, 1024, 768);
+        protected Rect canvasVisibleArea = new Rect(0, 0, DEFAULT_WIDTH, DEFAULT_HEIGHT);
 
         int renderingTier = -1;
 
@@ -373,8 +373,8 @@ namespace NordeDor.ElviLio.Controls
 
         static event IgnorePressureChangedHandler IgnorePressureChanged
         {
-            add { cy += value; }
-            remove { cy -= value; }
+            add { IgnorePressureChangedEvent += value; }
+            remove { IgnorePressureChangedEvent -= value; }
         }
 
         #endregion IgnorePressure
@@ -383,8 +383,8 @@ namespace NordeDor.ElviLio.Controls
         // RealTimeSmoothing support for all
         static event RealTimeSmoothingChangedHandler RealTimeSmoothingChanged
         {
-            add { cz += value; }
-            remove { cz -= value; }
+            add { RealTimeSmoothingChangedEvent += value; }
+            remove { RealTimeSmoothingChangedEvent -= value; }
         }
 
         #endregion RealTimeSmoothing
@@ -397,8 +397,8 @@ namespace NordeDor.ElviLio.Controls
         /// </summary>
         public static event CheckSpellingChangedHandler CheckSpellingChanged
         {
-            add { da += value; }
-            remove { da -= value; }
+            add { CheckSpellingChangedEvent += value; }
+            remove { CheckSpellingChangedEvent -= value; }
         }
         #endregion CheckSpelling
 

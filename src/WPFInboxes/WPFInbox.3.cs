@@ -38,7 +38,7 @@ namespace NordeDor.ElviLio.Controls
 
             // Snapshot of the selection before this handler changes it; compared at the end to
             // find the elements that lost selection.
-            ReadOnlyCollection<UIElement> uselectedElems = MyCanvas.GetSelectedElements();
+            ReadOnlyCollection<UIElement> previousSelection = MyCanvas.GetSelectedElements();
 
             //reset adorners
             removeResizeAdorner();
@@ -50,7 +50,7 @@ namespace NordeDor.ElviLio.Controls
                 // Set when a second animatable element is found; the scan stops there and
                 // firstIndex goes back to -1, so a multi-selection never reports an animation
                 // position.
-                bool cont2 = false;
+                bool multiSelected = false;
                 bool drawObject = false;
                 // Index of the selected element's first animation in the current page's animation
                 // list; stays -1 when nothing animatable is selected, when it has no animations,
@@ -62,7 +62,7 @@ namespace NordeDor.ElviLio.Controls
                     {
                         if (foundAnim)
                         {
-                            cont2 = true;
+                            multiSelected = true;
                             firstIndex = -1;
                             break;
                         }
@@ -87,15 +87,15 @@ namespace NordeDor.ElviLio.Controls
 
                 //here we are setting the value of the animatable true if there is one animatable in the list and false if
                 //  there are more than one animatables or if there are none.
-                if (dh != null)
+                if (SelectionContainsAnimatableChangedEvent != null)
                 {
                     // First argument is true only when exactly one item is selected in total,
                     // counting elements and strokes together, that item is animatable, and it is
                     // not a transparent text box. Example: one text box plus one stroke gives a
                     // count of 2, so false.
-                    dh(foundAnim
+                    SelectionContainsAnimatableChangedEvent(foundAnim
                             && MyCanvas.GetSelectedElements().Count + MyCanvas.GetSelectedStrokes().Count == 1
-                            && !drawObject, cont2, firstIndex);
+                            && !drawObject, multiSelected, firstIndex);
                 }
             }
             catch (Exception err)
@@ -165,11 +165,11 @@ namespace NordeDor.ElviLio.Controls
                 // element 0.
                 EmbeddedPoll p = (EmbeddedPoll)MyCanvas.GetSelectedElements()[0];
                 if
-                    (cx != null)
+                    (SetEmbeddedPollBarVisibleEvent != null)
                 {
                     // The text bar takes the poll's colour, converted from a WPF media colour, and
                     // the poll's font size.
-                    cx(true, ColorConversion.ConvertFromMediaColor(p.Color), p.TextFontSize);
+                    SetEmbeddedPollBarVisibleEvent(true, ColorConversion.ConvertFromMediaColor(p.Color), p.TextFontSize);
                 }
 
                 //make all adorners invisible
@@ -193,9 +193,9 @@ namespace NordeDor.ElviLio.Controls
                 // hide the text bar and reset it to the drawing colour at size 20.
                 callSetTextBarVisible(false, false);
 
-                if (cx != null)
+                if (SetEmbeddedPollBarVisibleEvent != null)
                 {
-                    cx(false, localTool.drawingColor, 20);
+                    SetEmbeddedPollBarVisibleEvent(false, localTool.drawingColor, 20);
                 }
 
                 // The flag makes the SelectionChanged raised by Select(null, null) return at the
@@ -211,7 +211,7 @@ namespace NordeDor.ElviLio.Controls
             MyCanvas.InvalidateVisual();
 
             //set the isSelected (and hence editable) properties of the other rtf boxes
-            IEnumerable<UIElement> deselectedElements = uselectedElems.Except(MyCanvas.GetSelectedElements());
+            IEnumerable<UIElement> deselectedElements = previousSelection.Except(MyCanvas.GetSelectedElements());
             // Elements in the entry snapshot that are no longer selected lose edit state.
             foreach (NordeDorRichTextBox c in deselectedElements.OfType<NordeDorRichTextBox>())
             {
@@ -337,9 +337,9 @@ namespace NordeDor.ElviLio.Controls
 
         private void dScroll_Modified()
         {
-            if (cg != null)
+            if (ModifiedEvent != null)
             {
-                cg();
+                ModifiedEvent();
             }
         }
 
@@ -452,13 +452,13 @@ namespace NordeDor.ElviLio.Controls
                 Commit();
 
                 // Deactivating while in text mode switches the tool to the pen and raises
-                // ch with the new tool.
+                // ToolChangedEvent with the new tool.
                 if (localTool.currentTool == toolType.TextModeTool && !value)
                 {
                     localTool.currentTool = toolType.PenTool;
-                    if (ch != null)
+                    if (ToolChangedEvent != null)
                     {
-                        ch(toolType.PenTool, true);
+                        ToolChangedEvent(toolType.PenTool, true);
                     }
                 }
                 else if (localTool.currentTool == toolType.TextModeTool)
@@ -701,8 +701,8 @@ namespace NordeDor.ElviLio.Controls
                 // These three settings are static, so changing one affects every inbox and raises
                 // its static toggle event once.
                 _bIgnorePressure = value;
-                if (cy != null)
-                    cy(value);
+                if (IgnorePressureChangedEvent != null)
+                    IgnorePressureChangedEvent(value);
             }
         }
 
@@ -712,8 +712,8 @@ namespace NordeDor.ElviLio.Controls
             set
             {
                 _bRealTimeSmoothing = value;
-                if (cz != null)
-                    cz(value);
+                if (RealTimeSmoothingChangedEvent != null)
+                    RealTimeSmoothingChangedEvent(value);
             }
         }
         public static bool CheckSpelling
@@ -722,8 +722,8 @@ namespace NordeDor.ElviLio.Controls
             set
             {
                 _bCheckSpelling = value;
-                if (da != null)
-                    da(value);
+                if (CheckSpellingChangedEvent != null)
+                    CheckSpellingChangedEvent(value);
             }
         }
         /// <summary>

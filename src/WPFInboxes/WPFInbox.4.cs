@@ -166,9 +166,9 @@ namespace NordeDor.ElviLio.Controls
             if (PreviewAnimations)
             {
                 e.Handled = true;
-                if (dm != null)
+                if (RequestExitPreviewAnimationEvent != null)
                 {
-                    dm(); // RequestExitPreviewAnimation event
+                    RequestExitPreviewAnimationEvent(); // RequestExitPreviewAnimation event
                 }
                 return;
             }
@@ -260,12 +260,12 @@ namespace NordeDor.ElviLio.Controls
                 // the on-screen drawing is skipped.
                 if (drawIt) DrawObject(temp);
 
-                // Record the object on the active page before raising cj, so handlers see it
+                // Record the object on the active page before raising NewObjectEvent, so handlers see it
                 // already stored.
                 dScroll.addObject(temp, dScroll.activePage);
-                if (cj != null)
+                if (NewObjectEvent != null)
                 {
-                    cj(temp, dScroll.activePage);
+                    NewObjectEvent(temp, dScroll.activePage);
                 }
             }
             catch (Exception e)
@@ -299,9 +299,9 @@ namespace NordeDor.ElviLio.Controls
             try
             {
                 base.removeEmbeddedPage();
-                if (db != null)
+                if (WebPanelVisibleChangedEvent != null)
                 {
-                    db(false, false, new Point(0, 0));
+                    WebPanelVisibleChangedEvent(false, false, new Point(0, 0));
                 }
             }
             catch (Exception err)
@@ -324,10 +324,10 @@ namespace NordeDor.ElviLio.Controls
                 pointArry[0] = new Point(InkSpaceConversion.DIPToInkSpace(webBrowserLocation.X), InkSpaceConversion.DIPToInkSpace(webBrowserLocation.Y));
                 pointArry[1] = new Point(InkSpaceConversion.DIPToInkSpace(EmbeddedPageHost.Width), InkSpaceConversion.DIPToInkSpace(EmbeddedPageHost.Height));
 
-                Image temp = new Image(Guid.NewGuid(), 2, DEFAULT_WIDTH, DEFAULT_HEIGHT, new DPoint(Convert.ToInt32(pointArry[0].X), Convert.ToInt32(pointArry[0].Y)), url, Convert.ToInt32(pointArry[1].X), Convert.ToInt32(pointArry[1].Y), (int)dpi.X);
+                Image temp = new Image(Guid.NewGuid(), (int)NordeDor.ElviLio.Enums.ObjectUserType.Background, DEFAULT_WIDTH, DEFAULT_HEIGHT, new DPoint(Convert.ToInt32(pointArry[0].X), Convert.ToInt32(pointArry[0].Y)), url, Convert.ToInt32(pointArry[1].X), Convert.ToInt32(pointArry[1].Y), (int)dpi.X);
                 DrawImage(temp);
 
-                WebPanel capturedPanel = new WebPanel(temp, 2);
+                WebPanel capturedPanel = new WebPanel(temp, (int)NordeDor.ElviLio.Enums.ObjectUserType.Background);
                 // Copy the live panel's URL into the captured picture. This relies on
                 // localTool.theWebPanel still being set, before Cancel or anything else clears it.
                 capturedPanel.URL = localTool.theWebPanel.URL;
@@ -335,9 +335,9 @@ namespace NordeDor.ElviLio.Controls
                 DrawObject(capturedPanel);
 
                 dScroll.addObject(capturedPanel, dScroll.activePage);
-                if (cj != null)
+                if (NewObjectEvent != null)
                 {
-                    cj(capturedPanel, dScroll.activePage);
+                    NewObjectEvent(capturedPanel, dScroll.activePage);
                 }
                 // Remove the live browser only after the captured panel has been added, so the
                 // page is never left without either.
@@ -358,12 +358,12 @@ namespace NordeDor.ElviLio.Controls
 
             string path = "";
 
-            System.Drawing.Graphics g1 = EmbeddedPage.CreateGraphics();
+            System.Drawing.Graphics browserGraphics = EmbeddedPage.CreateGraphics();
 
-            Bitmap MyBitMap = new Bitmap(EmbeddedPage.Width, EmbeddedPage.Height, g1); // Creates the bitmap
+            Bitmap MyBitMap = new Bitmap(EmbeddedPage.Width, EmbeddedPage.Height, browserGraphics); // Creates the bitmap
             System.Drawing.Graphics MainGraphics = System.Drawing.Graphics.FromImage(MyBitMap); // Creates the graphics
 
-            IntPtr destinationHDC = g1.GetHdc();
+            IntPtr destinationHDC = browserGraphics.GetHdc();
             IntPtr sourceHDC = MainGraphics.GetHdc();
 
             // Copy the visible browser pixels from the window DC into the bitmap's DC. The names
@@ -373,8 +373,8 @@ namespace NordeDor.ElviLio.Controls
             // save the bitmap while the HDC is held.
             MainGraphics.ReleaseHdc(sourceHDC);
             MainGraphics.Dispose();
-            g1.ReleaseHdc(destinationHDC);
-            g1.Dispose();
+            browserGraphics.ReleaseHdc(destinationHDC);
+            browserGraphics.Dispose();
 
             // PasteImage fills path by ref. The caller receives "" if it leaves path unset.
             Image.PasteImage(MyBitMap, ref path);
@@ -484,9 +484,9 @@ namespace NordeDor.ElviLio.Controls
         {
             dScroll.refresh();
 
-            if (cq != null)
+            if (cmRefreshClickedEvent != null)
             {
-                cq();
+                cmRefreshClickedEvent();
             }
         }
 
@@ -804,13 +804,13 @@ namespace NordeDor.ElviLio.Controls
         {
             try
             {
-                // A selected whole panel is removed through dl, except during a session. Execution
+                // A selected whole panel is removed through RequestInboxDeletePanelEvent, except during a session. Execution
                 // continues so any active insert is cancelled as well.
                 if (Selected && !dScroll.InSession)
                 {
                     //Removes the panel from the parent inbox
-                    if (dl != null)
-                        dl();
+                    if (RequestInboxDeletePanelEvent != null)
+                        RequestInboxDeletePanelEvent();
                 }
 
                 // Deleting while an object is being inserted just abandons that insert.
@@ -834,11 +834,11 @@ namespace NordeDor.ElviLio.Controls
                 Cancel();
                 if (animationChanged)
                 {
-                    // When the last animation is gone, the parent is told via dg(false).
+                    // When the last animation is gone, the parent is told via PreviewAnimationEnabledChangedEvent(false).
                     if (dScroll.CurrentPage.AnimationList.Count == 0)
                     {
                         //Notify the parent inbox of the change
-                        if (dg != null) dg(false);
+                        if (PreviewAnimationEnabledChangedEvent != null) PreviewAnimationEnabledChangedEvent(false);
                     }
 
                     UpdateAnimationList();
@@ -885,7 +885,7 @@ namespace NordeDor.ElviLio.Controls
                     // Elements are only un-animated outside a session and when the page has no
                     // AdvanceAnimation items. The animation list is saved once, before the first
                     // change, for undo.
-                    if (dScroll.CurrentPage.iList.Count(t1 => t1 is AdvanceAnimation) == 0)
+                    if (dScroll.CurrentPage.iList.Count(o => o is AdvanceAnimation) == 0)
                     {
                         if (tempDelObj.SavedAnimationListForUndo == null)
                             tempDelObj.SavedAnimationListForUndo = dScroll.CurrentPage.AnimationList.ToList();
@@ -915,21 +915,21 @@ namespace NordeDor.ElviLio.Controls
             {
                 if (DoesPropertyExist(stroke, g_UniqueID))
                 {
-                    // Strokes of type 2 may share an ID with one another, so the ID is added only
+                    // Table strokes may share an ID with one another, so the ID is added only
                     // if it is not already in the list. Other strokes add their own ID every time.
-                    if (DoesPropertyExist(stroke, g_OTypeID) && getObjectTypeFromStroke(stroke) == 2)
+                    if (DoesPropertyExist(stroke, g_OTypeID) && getObjectTypeFromStroke(stroke) == (int)ObjectType.Table)
                         //This stroke better be apart of a highlighter or inkerase
                     {
-                        bool found = true;
+                        bool notListed = true;
                         foreach (EditDet det in tempDelObj.EditList)
                         {
                             if (getUniqueIDFromStroke(stroke).Equals(det.ObjectID_String))
                             {
-                                found = false;
+                                notListed = false;
                                 break;
                             }
                         }
-                        if (found)
+                        if (notListed)
                         {
                             EditDet temp = new EditDet(new Guid(getUniqueIDFromStroke(stroke)));
                             tempDelObj.EditList.Add(temp);
@@ -946,12 +946,12 @@ namespace NordeDor.ElviLio.Controls
             }
             removeStrokesFromList(strokesToDelete);
 
-            // Record the delete object on the page before raising cj, in the same way inserts are
+            // Record the delete object on the page before raising NewObjectEvent, in the same way inserts are
             // recorded.
             dScroll.addObject(tempDelObj, dScroll.activePage);
-            if (cj != null)
+            if (NewObjectEvent != null)
             {
-                cj(tempDelObj, dScroll.activePage);
+                NewObjectEvent(tempDelObj, dScroll.activePage);
             }
 
             return true;

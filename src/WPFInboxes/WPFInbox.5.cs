@@ -53,10 +53,10 @@ namespace NordeDor.ElviLio.Controls
                 }
                 e.SetSelectedStrokes(content);
 
-                IEnumerable<INordeDorControl> types = e.GetSelectedElements().OfType<INordeDorControl>();
+                IEnumerable<INordeDorControl> selectedControls = e.GetSelectedElements().OfType<INordeDorControl>();
 
                 ArrayList eArray = new ArrayList();
-                foreach (INordeDorControl control in types)
+                foreach (INordeDorControl control in selectedControls)
                 {
                     // Controls are kept only when they are selectable and belong to this box's
                     // user type; UI elements that are not INordeDorControl are always dropped.
@@ -137,15 +137,15 @@ namespace NordeDor.ElviLio.Controls
                     ep.FontChangeAllowed = true;
                 }
 
-                // Polls leaving the selection lose edit and font rights, and cx is told once per
+                // Polls leaving the selection lose edit and font rights, and SetEmbeddedPollBarVisibleEvent is told once per
                 // poll with a fixed value of 20.
                 foreach (EmbeddedPoll ep in MyCanvas.GetSelectedElements().Except(e.GetSelectedElements()).OfType<EmbeddedPoll>())
                 {
                     ep.EditAllowed = false;
                     ep.DoNotBypass = false;
                     ep.FontChangeAllowed = false;
-                    if (cx != null)
-                        cx(false, localTool.drawingColor, 20);
+                    if (SetEmbeddedPollBarVisibleEvent != null)
+                        SetEmbeddedPollBarVisibleEvent(false, localTool.drawingColor, 20);
                 }
             }
             catch (Exception mcse)
@@ -179,17 +179,17 @@ namespace NordeDor.ElviLio.Controls
                 // The bounds are turned from device-independent pixels to ink space and then
                 // scaled by dpi / 96; at 96 dpi the factor is 1.
                 Rect rectSelection = MyCanvas.GetSelectionBounds();
-                Point adjustedSelectionSize = new Point(InkSpaceConversion.DIPToInkSpace(rectSelection.TopLeft.X), InkSpaceConversion.DIPToInkSpace(rectSelection.TopLeft.Y));
+                Point adjustedSelectionLocation = new Point(InkSpaceConversion.DIPToInkSpace(rectSelection.TopLeft.X), InkSpaceConversion.DIPToInkSpace(rectSelection.TopLeft.Y));
                 Point adjustedSelectionDimensions = new Point(InkSpaceConversion.DIPToInkSpace(rectSelection.Width), InkSpaceConversion.DIPToInkSpace(rectSelection.Height));
 
                 //handling when the user adjusts dpi
                 //DPI is stored in as points per inch.
-                adjustedSelectionSize.X = adjustedSelectionSize.X * (dpi.X / 96.0);
+                adjustedSelectionLocation.X = adjustedSelectionLocation.X * (dpi.X / 96.0);
                 // Both axes are scaled by dpi.X, including the Y values.
-                adjustedSelectionSize.Y = adjustedSelectionSize.Y * (dpi.X / 96.0);
+                adjustedSelectionLocation.Y = adjustedSelectionLocation.Y * (dpi.X / 96.0);
                 adjustedSelectionDimensions.X = adjustedSelectionDimensions.X * (dpi.X / 96.0);
                 adjustedSelectionDimensions.Y = adjustedSelectionDimensions.Y * (dpi.X / 96.0);
-                Rect rSelection = new Rect(adjustedSelectionSize.X, adjustedSelectionSize.Y, adjustedSelectionDimensions.X, adjustedSelectionDimensions.Y);
+                Rect rSelection = new Rect(adjustedSelectionLocation.X, adjustedSelectionLocation.Y, adjustedSelectionDimensions.X, adjustedSelectionDimensions.Y);
 
                 // Enclose the selection in a new EditObject
                 EditObj editObject = new EditObj(Guid.NewGuid(), (int)m_UserType, new DPoint((int)rSelection.X, (int)rSelection.Y), new DPoint((int)rSelection.Right, (int)rSelection.Bottom), DEFAULT_WIDTH, DEFAULT_HEIGHT, 96f);
@@ -314,15 +314,15 @@ namespace NordeDor.ElviLio.Controls
                         editObject.EditList.Add(editDet);
 
 
-                    // An object goes on the stack only when it has entries. cj gets the same
+                    // An object goes on the stack only when it has entries. NewObjectEvent gets the same
                     // object and page after it is added.
                     if (editObject.EditList.Count != 0)
                     {
                         //Add the xml to the command stack.
 
                         dScroll.addObject(editObject, dScroll.activePage);
-                        if (cj != null)
-                            cj(editObject, dScroll.activePage);
+                        if (NewObjectEvent != null)
+                            NewObjectEvent(editObject, dScroll.activePage);
                     }
 
                     // The animation list is refreshed once, after all elements are handled, rather
@@ -342,12 +342,12 @@ namespace NordeDor.ElviLio.Controls
 
         protected override void OnPreviewStylusDown(StylusDownEventArgs e)
         {
-            // While animations preview, any stylus press is used up and only dm is notified.
+            // While animations preview, any stylus press is used up and only RequestExitPreviewAnimationEvent is notified.
             if (PreviewAnimations)
             {
                 e.Handled = true;
-                if (dm != null)
-                    dm();
+                if (RequestExitPreviewAnimationEvent != null)
+                    RequestExitPreviewAnimationEvent();
                 return;
             }
             // A bypassable child that claims the hit takes the press before the ink canvas sees
@@ -411,8 +411,8 @@ namespace NordeDor.ElviLio.Controls
             if (PreviewAnimations)
             {
                 e.Handled = true;
-                if (dm != null)
-                    dm();
+                if (RequestExitPreviewAnimationEvent != null)
+                    RequestExitPreviewAnimationEvent();
                 return;
             }
 
@@ -451,10 +451,10 @@ namespace NordeDor.ElviLio.Controls
 
                     if (localTool.currentTool == toolType.GPCircleTool)
                     {
-                        // The group pointer circle is sent through ci, then drawn here.
+                        // The group pointer circle is sent through NewCommandEvent, then drawn here.
                         GroupPointerCircle GPcmd = new GroupPointerCircle((int)_ptStart.X, (int)_ptStart.Y, dScroll.activePage, GroupNumber, DEFAULT_HEIGHT, DEFAULT_WIDTH, 96);
-                        if (ci != null)
-                            ci(GPcmd);
+                        if (NewCommandEvent != null)
+                            NewCommandEvent(GPcmd);
                         InitGPCircle((int)_ptStart.X, (int)_ptStart.Y);
                     }
 
@@ -526,8 +526,7 @@ namespace NordeDor.ElviLio.Controls
                         }
                         else if (localTool.currentTool == toolType.PaletteTool)
                         {
-                            string fileName = clsDrawingTool.PalettePathAndFile;
-                            PaletteDown(fileName);
+                            PaletteDown(clsDrawingTool.PalettePathAndFile);
 
                         }
                     }
@@ -617,8 +616,8 @@ namespace NordeDor.ElviLio.Controls
             if (PreviewAnimations)
             {
                 e.Handled = true;
-                if (dm != null)
-                    dm();
+                if (RequestExitPreviewAnimationEvent != null)
+                    RequestExitPreviewAnimationEvent();
                 return;
             }
             //Give this inbox the focus.
@@ -706,7 +705,7 @@ namespace NordeDor.ElviLio.Controls
                     _ptEnd = new Point(e.GetPosition(MyCanvas).X, e.GetPosition(MyCanvas).Y);
 
                     // Start dragging the current selection beyond this canvas
-                    if (Mouse.LeftButton == MouseButtonState.Pressed && (!canvasVisibleArea.Contains(_ptEnd) || _ptEnd.X < 0 || _ptEnd.X > 1024 || _ptEnd.Y < 0 || _ptEnd.Y > 768) && !MyCanvas.IsSelectionEmpty)
+                    if (Mouse.LeftButton == MouseButtonState.Pressed && (!canvasVisibleArea.Contains(_ptEnd) || _ptEnd.X < 0 || _ptEnd.X > DEFAULT_WIDTH || _ptEnd.Y < 0 || _ptEnd.Y > DEFAULT_HEIGHT) && !MyCanvas.IsSelectionEmpty)
                     {
                         _bIsParent = true;
                         createDragDrop();
@@ -797,14 +796,14 @@ namespace NordeDor.ElviLio.Controls
                 renderingTier = RenderCapability.Tier >> 16;
             if (renderingTier > 1)
             {
-                double a = (double)(((NordeDorImage)MyCanvas.GetSelectedElements()[0]).GetValue(InkCanvas.LeftProperty));
-                double b = (double)(((NordeDorImage)MyCanvas.GetSelectedElements()[0]).GetValue(InkCanvas.TopProperty));
+                double moveX = (double)(((NordeDorImage)MyCanvas.GetSelectedElements()[0]).GetValue(InkCanvas.LeftProperty));
+                double moveY = (double)(((NordeDorImage)MyCanvas.GetSelectedElements()[0]).GetValue(InkCanvas.TopProperty));
                 // This is the offset from the image's current canvas position to the pointer less
                 // the grab offset. Example: at Left 100 with the pointer at 150 and offset 20, the
                 // image moves by 30.
-                a = _ptEnd.X - a - selectionOffset.X;
-                b = _ptEnd.Y - b - selectionOffset.Y;
-                MoveSelectedChildren(a, b);
+                moveX = _ptEnd.X - moveX - selectionOffset.X;
+                moveY = _ptEnd.Y - moveY - selectionOffset.Y;
+                MoveSelectedChildren(moveX, moveY);
             }
             else
             {

@@ -391,9 +391,9 @@ namespace NordeDor.ElviLio.Controls
             {
                 if (PreviewAnimations && e.Key != System.Windows.Input.Key.Space)
                 {
-                    if (dm != null)
+                    if (RequestExitPreviewAnimationEvent != null)
                     {
-                        dm.Invoke();
+                        RequestExitPreviewAnimationEvent.Invoke();
                     }
                     e.Handled = true;
                     return;
@@ -548,9 +548,9 @@ namespace NordeDor.ElviLio.Controls
                     {
                         key = System.Windows.Forms.Keys.End;
                     }
-                    if (dj != null)
+                    if (NavigationKeyPressedEvent != null)
                     {
-                        dj.Invoke(key);
+                        NavigationKeyPressedEvent.Invoke(key);
                     }
                 }
             }
@@ -641,9 +641,9 @@ namespace NordeDor.ElviLio.Controls
 
             if (PreviewAnimations)
             {
-                if (dm != null)
+                if (RequestExitPreviewAnimationEvent != null)
                 {
-                    dm.Invoke();
+                    RequestExitPreviewAnimationEvent.Invoke();
                 }
                 return;
             }
@@ -657,8 +657,8 @@ namespace NordeDor.ElviLio.Controls
                     string number = sInfo.FileName;
                     number = number.Remove(0, 9);
 
-                    if (cc != null)
-                        cc.Invoke(Int32.Parse(number));
+                    if (PanelLinkClickEvent != null)
+                        PanelLinkClickEvent.Invoke(Int32.Parse(number));
                 }
                 else
                 {
@@ -693,18 +693,18 @@ namespace NordeDor.ElviLio.Controls
         {
             if (PreviewAnimations)
             {
-                if (dm != null)
+                if (RequestExitPreviewAnimationEvent != null)
                 {
-                    dm.Invoke();
+                    RequestExitPreviewAnimationEvent.Invoke();
                 }
                 return;
             }
 
             LinkLabel instance = sender as LinkLabel;
 
-            if (instance != null && cr != null)
+            if (instance != null && editLabelEvent != null)
             {
-                cr.Invoke(instance.URI, instance.DisplayText, ColorConversion.ConvertFromMediaColor(instance.TextColor), instance.UseTooltip, instance.UniqueID);
+                editLabelEvent.Invoke(instance.URI, instance.DisplayText, ColorConversion.ConvertFromMediaColor(instance.TextColor), instance.UseTooltip, instance.UniqueID);
             }
         }
 
@@ -830,8 +830,8 @@ namespace NordeDor.ElviLio.Controls
                         break;
                 }
 
-                if (ch != null)
-                    ch.Invoke(localTool.currentTool, false);
+                if (ToolChangedEvent != null)
+                    ToolChangedEvent.Invoke(localTool.currentTool, false);
 
                 foreach (EmbeddedPoll poll in MyCanvas.Children.OfType<EmbeddedPoll>())
                 {

@@ -291,7 +291,7 @@ namespace NordeDor.ElviLio.Controls
 
                 // Remember whether the palette tool was active before the tool is switched to
                 // selection. In palette mode the image is neither selected nor finished.
-                bool p = this.localTool.currentTool == toolType.PaletteTool;
+                bool paletteMode = this.localTool.currentTool == toolType.PaletteTool;
 
                 this.localTool.activeGraphic = false;
 
@@ -328,7 +328,7 @@ namespace NordeDor.ElviLio.Controls
 
                 try
                 {
-                    if (!p)
+                    if (!paletteMode)
                     {
                         this.MyCanvas.Select(new UIElement[] { theImage });
                     }
@@ -342,13 +342,13 @@ namespace NordeDor.ElviLio.Controls
                     // As with the other inserts, an image that failed to become selected is
                     // finished immediately. This is skipped in palette mode because selection was
                     // never attempted there.
-                    if (!this.MyCanvas.GetSelectedElements().Contains(theImage) && !p)
+                    if (!this.MyCanvas.GetSelectedElements().Contains(theImage) && !paletteMode)
                     {
                         this.FinishActiveGraphic(false);
                     }
                 }
 
-                Panel.SetZIndex(theImage, 10);
+                Panel.SetZIndex(theImage, (int)ZOrder.Image);
 
                 return theImage;
             }
@@ -402,16 +402,16 @@ namespace NordeDor.ElviLio.Controls
                 this.dScroll.Book.isModified = true;
                 this.dScroll.CurrentPage.IsDirty = true;
 
-                if (dk != null)
+                if (InboxBackgroundChangedEvent != null)
                 {
-                    dk.Invoke();
+                    InboxBackgroundChangedEvent.Invoke();
                 }
 
                 // The background change is sent to the session only while one is running and a
                 // handler is attached.
-                if (this.dScroll.InSession && ci != null)
+                if (this.dScroll.InSession && NewCommandEvent != null)
                 {
-                    ci(new BackSet(this.dScroll.activePage, this.dScroll.CurrentPage.Background));
+                    NewCommandEvent(new BackSet(this.dScroll.activePage, this.dScroll.CurrentPage.Background));
                 }
 
                 // Projector mode does not refresh the scroll view here.
@@ -546,7 +546,7 @@ namespace NordeDor.ElviLio.Controls
             BoxType oldType = ActiveInboxOwner;
             _bActiveInboxOwner = newType;
             if (oldType != ActiveInboxOwner)
-                if (cu != null) cu();
+                if (ActiveInboxOwnerChangedEvent != null) ActiveInboxOwnerChangedEvent();
         }
 
         public static BrowserFlag BrowserFlag
@@ -561,9 +561,9 @@ namespace NordeDor.ElviLio.Controls
                 {
                     bf_BrowserFlag = value;
 
-                    if (cv != null)
+                    if (BrowserFlagChangedEvent != null)
                     {
-                        cv();
+                        BrowserFlagChangedEvent();
                     }
                 }
             }
@@ -636,9 +636,9 @@ namespace NordeDor.ElviLio.Controls
                     EmbeddedPageHost.Width = loc.Width;
                     EmbeddedPageHost.Height = loc.Height;
 
-                    if (db != null)
+                    if (WebPanelVisibleChangedEvent != null)
                     {
-                        db(true, o.EmbeddedContentSpecified, loc.Location);
+                        WebPanelVisibleChangedEvent(true, o.EmbeddedContentSpecified, loc.Location);
                     }
 
                     System.Uri url;
@@ -698,18 +698,18 @@ namespace NordeDor.ElviLio.Controls
             }
         }
 
-        private bool DetectMissingPlugin(string p, out string error)
+        private bool DetectMissingPlugin(string content, out string error)
         {
             error = "NordeDor cannot display the embedded content.  The necessary plug-in is missing or outdated.";
-            if (string.IsNullOrEmpty(p))
+            if (string.IsNullOrEmpty(content))
             {
                 return false;
             }
 
             // Only content that mentions YouTube or declares a Flash object is checked. Any other
             // content, including Silverlight, is reported as not missing.
-            string pl = p.ToLower();
-            if (pl.Contains("youtube.com") || pl.Contains("type=\"application/x-shockwave-flash\""))
+            string lowerContent = content.ToLower();
+            if (lowerContent.Contains("youtube.com") || lowerContent.Contains("type=\"application/x-shockwave-flash\""))
             {
                 try
                 {
@@ -762,7 +762,7 @@ namespace NordeDor.ElviLio.Controls
                     return true;
                 }
             }
-            else if (pl.Contains("type=\"application/x-silverlight"))
+            else if (lowerContent.Contains("type=\"application/x-silverlight"))
             {
                 return false;
             }
@@ -801,8 +801,7 @@ namespace NordeDor.ElviLio.Controls
             // overload passes false.
             for (int i = 0; i < oList.Count; i++)
             {
-                NordeDor.ElviLio.Graphics.GraphicsObject o = oList[i];
-                this.DrawObject(o, true);
+                this.DrawObject(oList[i], true);
             }
         }
 
@@ -868,9 +867,9 @@ namespace NordeDor.ElviLio.Controls
                     {
                         base.DrawObject(o);
 
-                        if (this.cg != null)
+                        if (this.ModifiedEvent != null)
                         {
-                            cg();
+                            ModifiedEvent();
                         }
                         break;
                     }
@@ -890,9 +889,7 @@ namespace NordeDor.ElviLio.Controls
                         break;
                     }
 
-                    AdvanceAnimation ani = o as AdvanceAnimation;
-
-                    this.DrawAdvanceAnimation(ani, suppressDraw);
+                    this.DrawAdvanceAnimation(o as AdvanceAnimation, suppressDraw);
 
                     break;
 
@@ -904,9 +901,7 @@ namespace NordeDor.ElviLio.Controls
 
         protected override bool DrawDelObj(ref NordeDor.ElviLio.Graphics.DelObj o)
         {
-            bool theValue = base.DrawDelObj(ref o);
-
-            return theValue;
+            return base.DrawDelObj(ref o);
         }
 
         #endregion draw methods
@@ -944,9 +939,9 @@ namespace NordeDor.ElviLio.Controls
                     this.AnimationIndex = dScroll.CurrentPage.AnimationList.Count - 1;
                 }
 
-                if (this.dg != null)
+                if (this.PreviewAnimationEnabledChangedEvent != null)
                 {
-                    dg(true);
+                    PreviewAnimationEnabledChangedEvent(true);
                 }
             }
         }
@@ -959,16 +954,16 @@ namespace NordeDor.ElviLio.Controls
             this.Commit();
             dScroll.addObject(new UndoAnimation() { AnimationList = dScroll.CurrentPage.AnimationList.ToList<Animation>() }, dScroll.activePage);
 
-            foreach (var i in this.MyCanvas.Children.OfType<IAnimatable>())
+            foreach (var animatable in this.MyCanvas.Children.OfType<IAnimatable>())
             {
-                this.UnAnimateElement(i);
+                this.UnAnimateElement(animatable);
             }
 
             dScroll.CurrentPage.AnimationList.Clear();
 
-            if (this.dg != null)
+            if (this.PreviewAnimationEnabledChangedEvent != null)
             {
-                dg(false);
+                PreviewAnimationEnabledChangedEvent(false);
             }
             this.UpdateAnimationList();
             dScroll.redrawbox(dScroll.activePage);
@@ -978,9 +973,9 @@ namespace NordeDor.ElviLio.Controls
         {
             dScroll.addObject(new UndoAnimation() { AnimationList = dScroll.CurrentPage.AnimationList.ToList<Animation>() }, dScroll.activePage);
             UnAnimateSelectedElements();
-            if (dScroll.CurrentPage.AnimationList.Count == 0 && this.dg != null)
+            if (dScroll.CurrentPage.AnimationList.Count == 0 && this.PreviewAnimationEnabledChangedEvent != null)
             {
-                dg(false);
+                PreviewAnimationEnabledChangedEvent(false);
             }
             this.UpdateAnimationList();
         }
@@ -988,15 +983,15 @@ namespace NordeDor.ElviLio.Controls
         private void UnAnimateSelectedElements()
         {
 
-            foreach (var i in this.MyCanvas.GetSelectedElements().OfType<IAnimatable>())
+            foreach (var animatable in this.MyCanvas.GetSelectedElements().OfType<IAnimatable>())
             {
-                this.UnAnimateElement(i);
+                this.UnAnimateElement(animatable);
             }
         }
 
         public void UnAnimateElement(IAnimatable ia)
         {
-            NordeDor.ElviLio.Graphics.RichText tmp;
+            NordeDor.ElviLio.Graphics.RichText richText;
 
             if (ia.HasAnimation)
             {
@@ -1029,12 +1024,12 @@ namespace NordeDor.ElviLio.Controls
                 for (int i = 0; i < dScroll.CurrentPage.iList.Count; i++)
                 {
                     NordeDor.ElviLio.Graphics.GraphicsObject o = dScroll.CurrentPage.iList[i];
-                    tmp = o as NordeDor.ElviLio.Graphics.RichText;
-                    if (tmp != null)
+                    richText = o as NordeDor.ElviLio.Graphics.RichText;
+                    if (richText != null)
                     {
-                        if (tmp.UniqueID.Equals(ia.UniqueID))
+                        if (richText.UniqueID.Equals(ia.UniqueID))
                         {
-                            tmp.HasAnimation = false;
+                            richText.HasAnimation = false;
                         }
                     }
                 }

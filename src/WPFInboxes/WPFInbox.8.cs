@@ -216,7 +216,7 @@ namespace NordeDor.ElviLio.Controls
                 if (b_PreviewAnimations != value)
                 {
                     // Pending edits are committed before preview is switched on. Turning preview
-                    // on resets the index to before the first step, and turning it off calls df
+                    // on resets the index to before the first step, and turning it off calls NextAnimationEnabledChangedEvent
                     // with false.
                     if (!b_PreviewAnimations)
                     {
@@ -231,9 +231,9 @@ namespace NordeDor.ElviLio.Controls
                     }
                     else
                     {
-                        if (df != null)
+                        if (NextAnimationEnabledChangedEvent != null)
                         {
-                            df(false);
+                            NextAnimationEnabledChangedEvent(false);
                         }
                     }
                     
@@ -530,11 +530,11 @@ namespace NordeDor.ElviLio.Controls
             
 
             Point[] ptList = new Point[5];
-            ptList[0] = new Point((double)ptBox[0].X, (double)ptBox[0].Y);
-            ptList[1] = new Point((double)ptBox[0].X, (double)ptBox[1].Y);
-            ptList[2] = new Point((double)ptBox[1].X, (double)ptBox[1].Y);
-            ptList[3] = new Point((double)ptBox[1].X, (double)ptBox[0].Y);
-            ptList[4] = new Point((double)ptBox[0].X, (double)ptBox[0].Y);
+            ptList[0] = new Point(ptBox[0].X, ptBox[0].Y);
+            ptList[1] = new Point(ptBox[0].X, ptBox[1].Y);
+            ptList[2] = new Point(ptBox[1].X, ptBox[1].Y);
+            ptList[3] = new Point(ptBox[1].X, ptBox[0].Y);
+            ptList[4] = new Point(ptBox[0].X, ptBox[0].Y);
 
             DrawStrokeFromPoints(ref ptList);
 
@@ -609,7 +609,7 @@ namespace NordeDor.ElviLio.Controls
             Page p = dScroll.CurrentPage;
 
             // AnimationIndex points at the last step shown, so the next step to show is at
-            // AnimationIndex + 1. The advance is recorded on the page and sent through cj only
+            // AnimationIndex + 1. The advance is recorded on the page and sent through NewObjectEvent only
             // during a session. Outside a session it is only drawn.
             if (AnimationIndex + 1 < p.AnimationCount)
             {
@@ -623,9 +623,9 @@ namespace NordeDor.ElviLio.Controls
                 if (dScroll.InSession)
                 {
                     dScroll.CurrentPage.IsDirty = true;
-                    if (cj != null)
+                    if (NewObjectEvent != null)
                     {
-                        cj(aanim, dScroll.activePage);
+                        NewObjectEvent(aanim, dScroll.activePage);
                     }
                     dScroll.addObject(aanim, dScroll.activePage);
                 }
@@ -639,14 +639,14 @@ namespace NordeDor.ElviLio.Controls
             // is cleared directly, without redrawing.
             if (AnimationIndex >= p.AnimationList.Count - 1)
             {
-                if (df != null)
+                if (NextAnimationEnabledChangedEvent != null)
                 {
-                    df(false);
+                    NextAnimationEnabledChangedEvent(false);
                 }
                 b_PreviewAnimations = false;
-                if (dg != null)
+                if (PreviewAnimationEnabledChangedEvent != null)
                 {
-                    dg(true);
+                    PreviewAnimationEnabledChangedEvent(true);
                 }
             }
             return aanim;
@@ -681,9 +681,9 @@ namespace NordeDor.ElviLio.Controls
                                 PageNumber = page
                             };
                             dScroll.addObject(aa, page);
-                            if (cj != null)
+                            if (NewObjectEvent != null)
                             {
-                                cj(aa, page);
+                                NewObjectEvent(aa, page);
                             }
                         }
                         else
@@ -705,15 +705,15 @@ namespace NordeDor.ElviLio.Controls
             base.UpdateAnimations();
             Page p = dScroll.CurrentPage;
 
-            if (df != null)
+            if (NextAnimationEnabledChangedEvent != null)
             {
-                // df is true only while previewing or in a session, when the page has steps and
+                // NextAnimationEnabledChangedEvent is true only while previewing or in a session, when the page has steps and
                 // some are still not shown.
-                df((PreviewAnimations || dScroll.InSession) && p.AnimationCount > 0 && AnimationIndex < p.AnimationList.Count - 1);
+                NextAnimationEnabledChangedEvent((PreviewAnimations || dScroll.InSession) && p.AnimationCount > 0 && AnimationIndex < p.AnimationList.Count - 1);
             }
-            if (dg != null)
+            if (PreviewAnimationEnabledChangedEvent != null)
             {
-                dg(p.AnimationCount > 0);
+                PreviewAnimationEnabledChangedEvent(p.AnimationCount > 0);
             }
         }
         #endregion
@@ -724,14 +724,14 @@ namespace NordeDor.ElviLio.Controls
             if (localTool.activeStraightLine && straightLineType == LineType.Dashed)
             {
                 // Start and end group markers bracket the dash strokes so that together they form
-                // one dashed line. Each marker is added to the page and passed to cj in the same
+                // one dashed line. Each marker is added to the page and passed to NewObjectEvent in the same
                 // order as the strokes.
                 NordeDor.ElviLio.Graphics.Group dashed = new Group(GroupType.StartDashed);
 
                 dScroll.addObject(dashed, dScroll.activePage);
-                if (cj != null)
+                if (NewObjectEvent != null)
                 {
-                    cj(dashed, dScroll.activePage);
+                    NewObjectEvent(dashed, dScroll.activePage);
                 }
 
                 Point[] dPoints = new Point[] { new Point(), new Point() };
@@ -756,9 +756,9 @@ namespace NordeDor.ElviLio.Controls
 
                 dashed = new Group(GroupType.EndDashed);
                 dScroll.addObject(dashed, dScroll.activePage);
-                if (cj != null)
+                if (NewObjectEvent != null)
                 {
-                    cj(dashed, dScroll.activePage);
+                    NewObjectEvent(dashed, dScroll.activePage);
                 }
             }
             else

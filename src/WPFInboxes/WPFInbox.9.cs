@@ -55,7 +55,7 @@ namespace NordeDor.ElviLio.Controls {
                     switch (getObjectTypeFromStroke(theStroke))
                     {
                         // the case for a strokeType whcih is a pen-stroke
-                        case 0:
+                        case (int)ObjectType.InkStroke:
                             Guid penID = new Guid(getUniqueIDFromStroke(theStroke));
                             int userTypePen = getUserTypeFromStroke(theStroke);
 
@@ -83,7 +83,7 @@ namespace NordeDor.ElviLio.Controls {
                             break;
 
                         // the case for a strokeType which is a table
-                        case 2:
+                        case (int)ObjectType.Table:
                             // A table is drawn as several strokes that share one unique id. They
                             // are gathered in currentStrokeGroup until the expected count is
                             // reached, and only then is one Table object emitted.
@@ -233,7 +233,7 @@ namespace NordeDor.ElviLio.Controls {
                         NordeDorImage wImage = (NordeDorImage)ctrl;
 						NordeDor.ElviLio.Graphics.Image temp = null;
 						Point topLeft = new Point(InkSpaceConversion.DIPToInkSpace((double)wImage.GetValue(InkCanvas.LeftProperty)), InkSpaceConversion.DIPToInkSpace((double)wImage.GetValue(InkCanvas.TopProperty)));
-						Size imageSize = new Size(InkSpaceConversion.DIPToInkSpace((double)wImage.Width), InkSpaceConversion.DIPToInkSpace((double)wImage.Height));
+						Size imageSize = new Size(InkSpaceConversion.DIPToInkSpace(wImage.Width), InkSpaceConversion.DIPToInkSpace(wImage.Height));
                         DialogResult result;
 						// Only a communication error answered with Retry runs the loop again;
 						// every other outcome leaves after one attempt.
@@ -246,13 +246,13 @@ namespace NordeDor.ElviLio.Controls {
 							{
 								result = System.Windows.Forms.MessageBox.Show(Errors.getMessage(temp.RetCode), Properties.Resources.NordeDor, MessageBoxButtons.RetryCancel);
 							}
-							else if (temp.RetCode == 900000102)
+							else if (temp.RetCode == Errors.ERR_NO_NODE)
 							{
-								// For this return code, no message is shown; the dd callback is
+								// For this return code, no message is shown; the LostNodeEvent callback is
 								// invoked when one is set.
-								if (dd != null)
+								if (LostNodeEvent != null)
 								{
-									dd();
+									LostNodeEvent();
 								}
 							}
 							else if (temp.RetCode != 0)
@@ -443,12 +443,12 @@ namespace NordeDor.ElviLio.Controls {
 					Cancel();
 					return;
 				}
-				int numberOfSelectedElements = MyCanvas.GetSelectedStrokes().Count;
+				int selectedStrokeCount = MyCanvas.GetSelectedStrokes().Count;
 				int elementCount = MyCanvas.GetSelectedElements().Count;
 				// A selection is cancelled rather than undoing page objects, so undo never removes
 				// an item the user is holding. An animated text box is also cancelled instead of
 				// undoing its text.
-				if (numberOfSelectedElements == 0 && elementCount == 1 && MyCanvas.GetSelectedElements()[0] is NordeDorRichTextBox
+				if (selectedStrokeCount == 0 && elementCount == 1 && MyCanvas.GetSelectedElements()[0] is NordeDorRichTextBox
 					&& !((NordeDorRichTextBox)MyCanvas.GetSelectedElements()[0]).HasAnimation)
 				{
 					NordeDorRichTextBox temp = MyCanvas.GetSelectedElements()[0] as NordeDorRichTextBox;
@@ -463,7 +463,7 @@ namespace NordeDor.ElviLio.Controls {
 						return;
 					}
 				}
-				else if (numberOfSelectedElements > 0 || elementCount > 0)
+				else if (selectedStrokeCount > 0 || elementCount > 0)
 				{
 					Cancel();
 					return;
@@ -563,13 +563,13 @@ namespace NordeDor.ElviLio.Controls {
 							{
 								MyCanvas.Select(el);
 							}
-							// An undone inserted object also loses its animation. dg(false)
+							// An undone inserted object also loses its animation. PreviewAnimationEnabledChangedEvent(false)
 							// reports that the page has no animations left.
 							if (el[0] is IAnimatable && ((IAnimatable)el[0]).HasAnimation)
 							{
 								UnAnimateElement(el[0] as IAnimatable);
-								if (dScroll.CurrentPage.AnimationList.Count == 0 && dg != null)
-									dg(false);
+								if (dScroll.CurrentPage.AnimationList.Count == 0 && PreviewAnimationEnabledChangedEvent != null)
+									PreviewAnimationEnabledChangedEvent(false);
 								UpdateAnimationList();
 							}
 							_bSelectionChanged = false;
@@ -631,8 +631,8 @@ namespace NordeDor.ElviLio.Controls {
 										{
 											UnAnimateElement(d_temp as IAnimatable);
 
-											if ((dScroll.CurrentPage.AnimationList.Count == 0) && (dg != null))
-												dg(false);
+											if ((dScroll.CurrentPage.AnimationList.Count == 0) && (PreviewAnimationEnabledChangedEvent != null))
+												PreviewAnimationEnabledChangedEvent(false);
 											UpdateAnimationList();
 										}
 									}
@@ -674,8 +674,7 @@ namespace NordeDor.ElviLio.Controls {
 						}
 						else if (obj is UndoAnimation)
 						{
-							UndoAnimation tObj = obj as UndoAnimation;
-							RestoreAnimationList(tObj.AnimationList);
+							RestoreAnimationList((obj as UndoAnimation).AnimationList);
 
 						}
 						else
@@ -725,8 +724,8 @@ namespace NordeDor.ElviLio.Controls {
                 }
             }
 
-            if (dScroll.CurrentPage.AnimationList.Count == 0 && dg != null)
-                dg(false);
+            if (dScroll.CurrentPage.AnimationList.Count == 0 && PreviewAnimationEnabledChangedEvent != null)
+                PreviewAnimationEnabledChangedEvent(false);
             UpdateAnimationList();
         }
 
@@ -772,9 +771,9 @@ namespace NordeDor.ElviLio.Controls {
                         fullScreenTextBoxPart.Xaml = toPasteOn.TextModeContentsPartXaml;
                     }
 
-                    // cj, when set, is told which page was pasted and where.
-                    if (cj != null)
-                        cj(toPasteOn, pageNum);
+                    // NewObjectEvent, when set, is told which page was pasted and where.
+                    if (NewObjectEvent != null)
+                        NewObjectEvent(toPasteOn, pageNum);
                 }//end if check for if the user did not want to be prompted again				
             }//end if for check if the clipboard data has a page in it
         }

@@ -79,13 +79,13 @@ namespace NordeDor.ElviLio.Controls
                     // applications can take it, on top of the GraphicsObject list added below.
                     if (uiArr.Length == 1 && sc.Count == 0 && (uiArr[0]) is NordeDorImage)
                     {
-                        NordeDorImage kp = uiArr[0] as NordeDorImage;
+                        NordeDorImage image = uiArr[0] as NordeDorImage;
                         if (!isDragDrop)
                         {
                             // The system clipboard is overwritten here, so a copy of a single
                             // image replaces whatever the clipboard held before.
                             Clipboard.Clear();
-                            Clipboard.SetImage((BitmapSource)kp.Source);
+                            Clipboard.SetImage((BitmapSource)image.Source);
 
                             // We need to call get data preset, before we can access the bitmap.
                             // If we don't do this will mess up understanding what is in the data object.
@@ -99,13 +99,13 @@ namespace NordeDor.ElviLio.Controls
                             // A drag hands out a file path instead, named after the image's
                             // UniqueID, so dragging the same image again reuses the file already
                             // written.
-                            string[] filenames = { (System.Environment.GetEnvironmentVariable("TEMP") + "\\NordeDor\\img30\\" + kp.UniqueID.ToString() + ".png") };
+                            string[] filenames = { (System.Environment.GetEnvironmentVariable("TEMP") + "\\NordeDor\\img30\\" + image.UniqueID.ToString() + ".png") };
                             if (!File.Exists(filenames[0]))
                             {
                                 using (FileStream fs = new FileStream(filenames[0], FileMode.Create))
                                 {
                                     PngBitmapEncoder enc = new PngBitmapEncoder();
-                                    enc.Frames.Add(BitmapFrame.Create((BitmapSource)kp.Source));
+                                    enc.Frames.Add(BitmapFrame.Create((BitmapSource)image.Source));
                                     enc.Save(fs);
                                 }
                             }
@@ -241,14 +241,14 @@ namespace NordeDor.ElviLio.Controls
                 return;
             }
 
-            // While animations are previewed a drop does nothing except call dm.
+            // While animations are previewed a drop does nothing except call RequestExitPreviewAnimationEvent.
             if (PreviewAnimations)
             {
                 e.Handled = true;
 
-                if (dm != null)
+                if (RequestExitPreviewAnimationEvent != null)
                 {
-                    dm();
+                    RequestExitPreviewAnimationEvent();
                 }
 
                 return;
@@ -280,11 +280,11 @@ namespace NordeDor.ElviLio.Controls
                     try
                     {
                         // Note that you can have more than one file.
-                        string[] test = e.Data.GetData(System.Windows.DataFormats.FileDrop) as string[];
-                        string s = test[0].ToLower();
+                        string[] files = e.Data.GetData(System.Windows.DataFormats.FileDrop) as string[];
+                        string s = files[0].ToLower();
 
                         // If file is an image
-                        if (test != null && (s.EndsWith(".jpg") || s.EndsWith(".png") || s.EndsWith(".bmp") || s.EndsWith(".gif")))
+                        if (files != null && (s.EndsWith(".jpg") || s.EndsWith(".png") || s.EndsWith(".bmp") || s.EndsWith(".gif")))
                         {
                             insertImageBox(s, _ptEnd);
                         }
@@ -299,16 +299,16 @@ namespace NordeDor.ElviLio.Controls
                 {
                     try
                     {
-                        BitmapImage kp = e.Data.GetData(DataFormats.Bitmap) as BitmapImage;
-                        string local = kp.UriSource.AbsolutePath;
+                        BitmapImage bitmap = e.Data.GetData(DataFormats.Bitmap) as BitmapImage;
+                        string local = bitmap.UriSource.AbsolutePath;
                         contextMenuPaste = _ptEnd;
                         insertImageBox(local, _ptEnd);
 
-                        if (kp.CanFreeze)
+                        if (bitmap.CanFreeze)
                         {
-                            kp.Freeze();
+                            bitmap.Freeze();
                         }
-                        kp = null;
+                        bitmap = null;
                     }
                     catch (Exception exp)
                     {
@@ -320,13 +320,13 @@ namespace NordeDor.ElviLio.Controls
                 {
                     try
                     {
-                        System.Drawing.Bitmap test = e.Data.GetData("System.Drawing.Bitmap") as System.Drawing.Bitmap;
-                        if (test != null)
+                        System.Drawing.Bitmap droppedBitmap = e.Data.GetData("System.Drawing.Bitmap") as System.Drawing.Bitmap;
+                        if (droppedBitmap != null)
                         {
                             contextMenuPaste = _ptEnd;
-                            InsertImageFromDataObj(true, test);
-                            test.Dispose();
-                            test = null;
+                            InsertImageFromDataObj(true, droppedBitmap);
+                            droppedBitmap.Dispose();
+                            droppedBitmap = null;
                         }
                     }
                     catch (Exception exp)
@@ -341,13 +341,13 @@ namespace NordeDor.ElviLio.Controls
                     // into the same edit.
                     Commit();
 
-                    MemoryStream cl = (MemoryStream)e.Data.GetData(StrokeCollection.InkSerializedFormat);
+                    MemoryStream strokeStream = (MemoryStream)e.Data.GetData(StrokeCollection.InkSerializedFormat);
                     try
                     {
                         // The stream may have been read while the drag was in progress, so it is
                         // rewound before the strokes are loaded.
-                        cl.Position = 0;
-                        StrokeCollection raw = new StrokeCollection(cl);
+                        strokeStream.Position = 0;
+                        StrokeCollection raw = new StrokeCollection(strokeStream);
                     
                         // Each dropped stroke gets a new unique ID and is stamped with this
                         // inbox's user type, so it is never confused with the source stroke.
@@ -368,9 +368,9 @@ namespace NordeDor.ElviLio.Controls
                     }
                     finally
                     {
-                        if (cl != null)
+                        if (strokeStream != null)
                         {
-                            cl.Dispose();
+                            strokeStream.Dispose();
                         }
                     }
                 }
@@ -393,8 +393,8 @@ namespace NordeDor.ElviLio.Controls
                     // Text boxes are placed with their top-left corner at the drop point.
                     if (boxTemp != null)
                     {
-                        boxTemp.SetValue(InkCanvas.TopProperty, (double)_ptEnd.Y);
-                        boxTemp.SetValue(InkCanvas.LeftProperty, (double)_ptEnd.X);
+                        boxTemp.SetValue(InkCanvas.TopProperty, _ptEnd.Y);
+                        boxTemp.SetValue(InkCanvas.LeftProperty, _ptEnd.X);
                     }
                 }
             }
@@ -456,7 +456,7 @@ namespace NordeDor.ElviLio.Controls
         }
         
         /// <summary>
-        /// Records a stroke as a Pen graphics object on the active page and notifies cj. The
+        /// Records a stroke as a Pen graphics object on the active page and notifies NewObjectEvent. The
         /// stroke's ID, user type and object type properties are set here, so a stroke that fails
         /// to serialize is left without them.
         /// </summary>
@@ -480,9 +480,9 @@ namespace NordeDor.ElviLio.Controls
 
             this.dScroll.addObject(pen, this.dScroll.activePage);
 
-            if (cj != null)
+            if (NewObjectEvent != null)
             {
-                cj(pen, dScroll.activePage);
+                NewObjectEvent(pen, dScroll.activePage);
             }
         }
     
@@ -523,8 +523,8 @@ namespace NordeDor.ElviLio.Controls
                 newBox = new NordeDorRichTextBox();
                 newBox.Background = System.Windows.Media.Brushes.Transparent;
                 newBox.BorderBrush = null;
-                newBox.Height = 768;
-                newBox.Width = 1024;
+                newBox.Height = DEFAULT_HEIGHT;
+                newBox.Width = DEFAULT_WIDTH;
                 newBox.SetValue(InkCanvas.TopProperty, (double)(0));
                 newBox.SetValue(InkCanvas.LeftProperty, (double)(0));
                 newBox.Removable = false;
@@ -535,8 +535,8 @@ namespace NordeDor.ElviLio.Controls
                 MyCanvas.Children.Add(newBox);
                 // The size is set again after the box is added, so that the 1024x768 page size has
                 // its margins taken off; e.g. margins of 5 on each side give 1014x758.
-                newBox.Height = 768 - (newBox.Margin.Top + newBox.Margin.Bottom);
-                newBox.Width = 1024 - (newBox.Margin.Left + newBox.Margin.Right);
+                newBox.Height = DEFAULT_HEIGHT - (newBox.Margin.Top + newBox.Margin.Bottom);
+                newBox.Width = DEFAULT_WIDTH - (newBox.Margin.Left + newBox.Margin.Right);
                 Panel.SetZIndex(newBox, isMod ? (int)ZOrder.TextModeMod : (int)ZOrder.TextModePart);
                 BrushConverter convert = new BrushConverter();
                 // Only named drawing colours can be turned into a brush by name, so other colours
@@ -588,9 +588,9 @@ namespace NordeDor.ElviLio.Controls
                 {
                     e.Handled = true;
 
-                    if (dm != null)
+                    if (RequestExitPreviewAnimationEvent != null)
                     {
-                        dm();
+                        RequestExitPreviewAnimationEvent();
                     }
                     return;
                 }
@@ -608,9 +608,9 @@ namespace NordeDor.ElviLio.Controls
 
         void RichTextBox_AutoScrollToCaret(System.Drawing.Point thePos)
         {
-            if(cn != null)
+            if(RichTextCursorLocationEvent != null)
             {
-                cn(thePos);
+                RichTextCursorLocationEvent(thePos);
             }
         }
         
@@ -929,14 +929,14 @@ namespace NordeDor.ElviLio.Controls
                     localTool.currentTool = toolType.EraserTool;
                     wasInverted = true;
 
-                    if (cp != null)
+                    if (PenInversionChangedEvent != null)
                     {
-                        cp(MyBoxType, true);
+                        PenInversionChangedEvent(MyBoxType, true);
                     }
 
-                    if (ch != null)
+                    if (ToolChangedEvent != null)
                     {
-                        ch(localTool.currentTool, true);
+                        ToolChangedEvent(localTool.currentTool, true);
                     }
                 }
             }
@@ -950,14 +950,14 @@ namespace NordeDor.ElviLio.Controls
                     localTool.currentTool = oldTool;
                     wasInverted = false;
 
-                    if (cp != null)
+                    if (PenInversionChangedEvent != null)
                     {
-                        cp(MyBoxType, false);
+                        PenInversionChangedEvent(MyBoxType, false);
                     }
 
-                    if (ch != null)
+                    if (ToolChangedEvent != null)
                     {
-                        ch(localTool.currentTool, true);
+                        ToolChangedEvent(localTool.currentTool, true);
                     }
                 }
             }
@@ -1011,11 +1011,9 @@ namespace NordeDor.ElviLio.Controls
             {
                 foreach (Adorner adorner in m_CanvasAdornerLayer.GetAdorners(MyCanvas))
                 {
-                    Adorner temp = adorner;
-                    if (temp is NordeDorResizeAdorner)
+                    if (adorner is NordeDorResizeAdorner)
                     {
-                        m_CanvasAdornerLayer.Remove(temp);
-                        temp = null;
+                        m_CanvasAdornerLayer.Remove(adorner);
                     }
                 }
             }

@@ -439,8 +439,7 @@ namespace NordeDor.ElviLio.Controls
 				{
 					Book.InsertPage(1, new Page());
 				}
-				int pageNum = 1;
-				redrawbox(pageNum);
+				redrawbox(1);
 			}
 		}
 
@@ -605,8 +604,8 @@ namespace NordeDor.ElviLio.Controls
 			// stamped so this runs only once per page.
 			if (string.IsNullOrEmpty(p.Version))
 			{
-				p.TextModeContentsMod = RichText.stripTabs(p.TextModeContentsMod, 1024, 768, false, 1);
-				p.TextModeContentsPart = RichText.stripTabs(p.TextModeContentsPart, 1024, 768, false, 1);
+				p.TextModeContentsMod = RichText.stripTabs(p.TextModeContentsMod, BaseBox.DEFAULT_WIDTH, BaseBox.DEFAULT_HEIGHT, false, 1);
+				p.TextModeContentsPart = RichText.stripTabs(p.TextModeContentsPart, BaseBox.DEFAULT_WIDTH, BaseBox.DEFAULT_HEIGHT, false, 1);
 				p.Version = System.Windows.Forms.Application.ProductVersion;
 			}
 
@@ -636,7 +635,7 @@ namespace NordeDor.ElviLio.Controls
 							// use their own box, ptEnd minus ptStart.
 							if (eo.isRemovable)
 							{
-								ed.Rtf = RichText.stripTabs(ed.Rtf, 1024, 768, false, 1);
+								ed.Rtf = RichText.stripTabs(ed.Rtf, BaseBox.DEFAULT_WIDTH, BaseBox.DEFAULT_HEIGHT, false, 1);
 							}
 							else
 							{

@@ -124,14 +124,14 @@ namespace NordeDor.ElviLio.Controls
                 // Each item is stored on the active page before listeners are told about it, so a
                 // listener that reads the page will find it there.
                 dScroll.addObject(iList, dScroll.activePage);
-                if (ck != null)
+                if (NewObjectsEvent != null)
                 {
-                    ck(iList, dScroll.activePage);
+                    NewObjectsEvent(iList, dScroll.activePage);
                 }
 
                 localTool.currentTool = toolType.SelectionTool;
-                List<UIElement> l = new List<UIElement>();
-                StrokeCollection sc = new StrokeCollection();
+                List<UIElement> elements = new List<UIElement>();
+                StrokeCollection strokes = new StrokeCollection();
 
                 foreach (GraphicsObject obj in iList)
                 {
@@ -144,7 +144,7 @@ namespace NordeDor.ElviLio.Controls
                         // never run on them.
                         if (!DoesPropertyExist(s, g_UniqueID)) continue;
                         if (!getUniqueIDFromStroke(s).Equals(obj.UniqueID.ToString())) continue;
-                        sc.Add(s);
+                        strokes.Add(s);
                         break;
                     }
                     if (!found)
@@ -155,7 +155,7 @@ namespace NordeDor.ElviLio.Controls
                             {
                                 if (((INordeDorControl)child).UniqueID.Equals(obj.UniqueID))
                                 {
-                                    l.Add(child);
+                                    elements.Add(child);
                                     break;
                                 }
                             }
@@ -165,7 +165,7 @@ namespace NordeDor.ElviLio.Controls
                 // Selects the new strokes and controls together, so the pasted group moves as one
                 // piece. offsetPaste then places it, using the mouse location when useMouseLoc is
                 // true.
-                MyCanvas.Select(sc, l);
+                MyCanvas.Select(strokes, elements);
                 localTool.activePasteorDrop = true;
                 offsetPaste(useMouseLoc);
             }
@@ -343,12 +343,12 @@ namespace NordeDor.ElviLio.Controls
             try
             {
                 // Unlike lines, circles and arrows, answer boxes and tables are also stored on the
-                // page and reported to cj.
+                // page and reported to NewObjectEvent.
                 dScroll.addObject(localTool.theAnswerBox, dScroll.activePage);
                 DrawObject(localTool.theAnswerBox);
-                if (cj != null)
+                if (NewObjectEvent != null)
                 {
-                    cj(localTool.theAnswerBox, dScroll.activePage);
+                    NewObjectEvent(localTool.theAnswerBox, dScroll.activePage);
                 }
             }
             catch (Exception theException)
@@ -375,9 +375,9 @@ namespace NordeDor.ElviLio.Controls
                 localTool.theTable.ptEnd.X = (int)(localTool.theTable.ptEnd.X * (dpi.X / 96.0));
                 localTool.theTable.ptEnd.Y = (int)(localTool.theTable.ptEnd.Y * (dpi.Y / 96.0));
                 DrawObject(localTool.theTable);
-                if (cj != null)
+                if (NewObjectEvent != null)
                 {
-                    cj(localTool.theTable, dScroll.activePage);
+                    NewObjectEvent(localTool.theTable, dScroll.activePage);
                 }
             }
             catch (Exception theException)
@@ -419,9 +419,9 @@ namespace NordeDor.ElviLio.Controls
                 if (localTool.theDelObj.EditList.Count != 0)
                 {
                     dScroll.addObject(localTool.theDelObj, dScroll.activePage);
-                    if (cj != null)
+                    if (NewObjectEvent != null)
                     {
-                        cj(localTool.theDelObj, dScroll.activePage);
+                        NewObjectEvent(localTool.theDelObj, dScroll.activePage);
                     }
                 }
             }
@@ -465,13 +465,13 @@ namespace NordeDor.ElviLio.Controls
                         {
                             dRetryResult = System.Windows.Forms.MessageBox.Show(Errors.getMessage(localTool.theImage.RetCode), Properties.Resources.NordeDor, System.Windows.Forms.MessageBoxButtons.RetryCancel);
                         }
-                        else if (localTool.theImage.RetCode == 900000102)
+                        else if (localTool.theImage.RetCode == Errors.ERR_NO_NODE)
                         {
-                            // This return code calls dd, and then the image is built once more
+                            // This return code calls LostNodeEvent, and then the image is built once more
                             // below, with truncating casts in place of rounding.
-                            if (dd != null)
+                            if (LostNodeEvent != null)
                             {
-                                dd();
+                                LostNodeEvent();
                             }
                         }
                         else if (localTool.theImage.RetCode != 0)
@@ -484,20 +484,20 @@ namespace NordeDor.ElviLio.Controls
                     if (dRetryResult != System.Windows.Forms.DialogResult.Cancel && localTool.theImage.RetCode == 0)
                     {
                         dScroll.addObject(localTool.theImage, dScroll.activePage);
-                        if (cj != null)
+                        if (NewObjectEvent != null)
                         {
-                            cj(localTool.theImage, dScroll.activePage);
+                            NewObjectEvent(localTool.theImage, dScroll.activePage);
                         }
                     }
-                    else if (dRetryResult != System.Windows.Forms.DialogResult.Cancel && localTool.theImage.RetCode == 900000102)
+                    else if (dRetryResult != System.Windows.Forms.DialogResult.Cancel && localTool.theImage.RetCode == Errors.ERR_NO_NODE)
                     {
                         localTool.theImage = new NordeDor.ElviLio.Graphics.Image(dImage.UniqueID, (int)this.m_UserType, DEFAULT_WIDTH, DEFAULT_HEIGHT, new DPoint((int)p.X, (int)p.Y), dImage.FilePath, (int)s.Width, (int)s.Height, 96);
                         if (localTool.theImage.RetCode == 0)
                         {
                             dScroll.addObject(localTool.theImage, dScroll.activePage);
-                            if (cj != null)
+                            if (NewObjectEvent != null)
                             {
-                                cj(localTool.theImage, dScroll.activePage);
+                                NewObjectEvent(localTool.theImage, dScroll.activePage);
                             }
                         }
                     }
@@ -571,9 +571,9 @@ namespace NordeDor.ElviLio.Controls
                         localTool.theRichText.isPrivate = activeTextBox.getContentsColor() == ContentsColor.Private;
                         localTool.theRichText.HasAnimation = activeTextBox.HasAnimation;
                         dScroll.addObject(localTool.theRichText, dScroll.activePage);
-                        if (cj != null)
+                        if (NewObjectEvent != null)
                         {
-                            cj(localTool.theRichText, dScroll.activePage);
+                            NewObjectEvent(localTool.theRichText, dScroll.activePage);
                         }
                         if (activeTextBox.HasAnimation)
                         {
@@ -641,9 +641,9 @@ namespace NordeDor.ElviLio.Controls
                     link.Alias = theCaptionObj.DisplayText;
                     link.Caption = theCaptionObj.URI;
                     dScroll.addObject(link, dScroll.activePage);
-                    if (cj != null)
+                    if (NewObjectEvent != null)
                     {
-                        cj(link, dScroll.activePage);
+                        NewObjectEvent(link, dScroll.activePage);
                     }
                 }
                 else
@@ -679,9 +679,9 @@ namespace NordeDor.ElviLio.Controls
                     TimeStamp time = localTool.theTimeStamp;
                     time.ptStart = new DPoint((int)p.X, (int)p.Y);
                     dScroll.addObject(time, dScroll.activePage);
-                    if (cj != null)
+                    if (NewObjectEvent != null)
                     {
-                        cj(time, dScroll.activePage);
+                        NewObjectEvent(time, dScroll.activePage);
                     }
                 }
                 else
@@ -725,9 +725,9 @@ namespace NordeDor.ElviLio.Controls
                     activeEmbeddedPoll.TextFontSizeChanged = false;
                     activeEmbeddedPoll.ColorChanged = false;
                     dScroll.addObject(poll, dScroll.activePage);
-                    if (cj != null)
+                    if (NewObjectEvent != null)
                     {
-                        cj(poll, dScroll.activePage);
+                        NewObjectEvent(poll, dScroll.activePage);
                     }
                 }
                 else
@@ -797,11 +797,11 @@ namespace NordeDor.ElviLio.Controls
                     {
                         p.Y = 30;
                     }
-                    Point p1 = new Point(InkSpaceConversion.DIPToInkSpace(p.X), InkSpaceConversion.DIPToInkSpace(p.Y));
-                    Size s1 = new Size(InkSpaceConversion.DIPToInkSpace(200), InkSpaceConversion.DIPToInkSpace(100));
-                    p1.X *= (dpi.X / 96.0);
-                    p1.Y *= (dpi.X / 96.0);
-                    localTool.theRichText = new RichText(Guid.NewGuid(), (int)this.m_UserType, 96, new DPoint((int)p1.X, (int)p1.Y), DEFAULT_WIDTH, DEFAULT_HEIGHT, (int)s1.Width, (int)s1.Height, "", localTool.drawingColor.Name == "Purple");
+                    Point inkLocation = new Point(InkSpaceConversion.DIPToInkSpace(p.X), InkSpaceConversion.DIPToInkSpace(p.Y));
+                    Size inkSize = new Size(InkSpaceConversion.DIPToInkSpace(200), InkSpaceConversion.DIPToInkSpace(100));
+                    inkLocation.X *= (dpi.X / 96.0);
+                    inkLocation.Y *= (dpi.X / 96.0);
+                    localTool.theRichText = new RichText(Guid.NewGuid(), (int)this.m_UserType, 96, new DPoint((int)inkLocation.X, (int)inkLocation.Y), DEFAULT_WIDTH, DEFAULT_HEIGHT, (int)inkSize.Width, (int)inkSize.Height, "", localTool.drawingColor.Name == "Purple");
 
                     NordeDorRichTextBox newText = DrawTextBox(ref localTool.theRichText);
 
@@ -858,7 +858,7 @@ namespace NordeDor.ElviLio.Controls
 
                     _bOpenControls = true;
 
-                    // The box takes focus and cl is raised only after WPF has loaded it. Focus
+                    // The box takes focus and RichTextBox_GotFocusEvent is raised only after WPF has loaded it. Focus
                     // cannot be given before then.
                     newText.Loaded += richTB_Loaded;
 
@@ -902,9 +902,9 @@ namespace NordeDor.ElviLio.Controls
             try
             {
                 (sender as NordeDorRichTextBox).Focus();
-                if (cl != null)
+                if (RichTextBox_GotFocusEvent != null)
                 {
-                    cl();
+                    RichTextBox_GotFocusEvent();
                 }
             }
             catch (Exception theException)

@@ -63,20 +63,20 @@ namespace NordeDor.ElviLio.Controls.PowerPoint
 
         private ButtonItem GetButton()
         {
-            ButtonItem temp;
+            ButtonItem button;
 
             if (m_buttoncache.Count == 1)
             {
-                temp = new ButtonItem();
+                button = new ButtonItem();
             }
             else
             {
-                temp = m_buttoncache.Dequeue();
+                button = m_buttoncache.Dequeue();
             }
             // Every button handed out gets the click handler attached, whether it is new or
             // reused, and ReturnButton detaches it.
-            temp.Click += new EventHandler(temp_Click);
-            return temp;
+            button.Click += new EventHandler(button_Click);
+            return button;
         }
 
         private void ReturnButton(ButtonItem item)
@@ -89,7 +89,7 @@ namespace NordeDor.ElviLio.Controls.PowerPoint
             // The handler is removed here because GetButton adds it again on every reuse, and a
             // button left with two handlers would raise the click logic twice. A new delegate on
             // the same method and instance removes the existing subscription.
-            item.Click -= new EventHandler(temp_Click);
+            item.Click -= new EventHandler(button_Click);
             m_buttoncache.Enqueue(item);
         }
 
@@ -189,7 +189,7 @@ namespace NordeDor.ElviLio.Controls.PowerPoint
         }
 
 
-        void temp_Click(object sender, EventArgs e)
+        void button_Click(object sender, EventArgs e)
         {
             try
             {

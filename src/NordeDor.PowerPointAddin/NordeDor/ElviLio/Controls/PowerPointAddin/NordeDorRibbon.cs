@@ -548,8 +548,8 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
                                     try
                                     {
                                         breakForEach = true;
-                                        string str = shape.Tags[TAG_L_DYKNOWDATA];
-                                        DPoll poll = DPoll.xmlDeserialize(str);
+                                        string xmlPoll = shape.Tags[TAG_L_DYKNOWDATA];
+                                        DPoll poll = DPoll.xmlDeserialize(xmlPoll);
                                         frmPowerPointPolling pollDialog = new frmPowerPointPolling(poll);
                                         DialogResult dr = pollDialog.ShowDialog(PowerPointAppHandle);
                                         Microsoft.Office.Interop.PowerPoint.Slide activeSlide = (Microsoft.Office.Interop.PowerPoint.Slide)Globals.NordeDorAddIn.Application.ActivePresentation.Application.ActiveWindow.View.Slide;
@@ -828,10 +828,10 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
             {
                 foreach (RibbonDropDownItem item in gallery1.Items)
                 {
-                    string str = item.Label;
+                    string label = item.Label;
                     // The colour "Purple" matches the gallery item whose label contains "Private",
                     // and the loop keeps searching after it.
-                    if (fontColor == "Purple" && str.Contains("Private"))
+                    if (fontColor == "Purple" && label.Contains("Private"))
                     {
                         gallery1.SelectedItem = item;
                     }

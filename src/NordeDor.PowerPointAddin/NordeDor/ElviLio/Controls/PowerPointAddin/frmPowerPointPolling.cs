@@ -46,7 +46,7 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
         public frmPowerPointPolling(DPoll poll)
             : this()
         {
-            if ((object)poll == null)
+            if (poll == null)
             {
                 poll = new DPoll();
             }
@@ -64,8 +64,7 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
                 // Above 96 DPI the form is resized to fit the poll control with 20-pixel gaps. A
                 // Bottom of 400 and a 50-high group give 400+20+50+20 = 490, and the group's Top
                 // becomes 490-50-20 = 420.
-                var testHeight = pollCreator1.Bottom + 20 + gbActionButtons.Height + 20;
-                Height = testHeight;
+                Height = pollCreator1.Bottom + 20 + gbActionButtons.Height + 20;
                 gbActionButtons.Top = Height - gbActionButtons.Height - 20;
                 // Keeps equal margins on both sides: the width minus twice the left offset.
                 gbActionButtons.Width = Width - 2*gbActionButtons.Left;
@@ -94,8 +93,8 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
             // click takes the wrong branch.
             if (btnNext.Text == Resources.Next)
             {
-                bool tmpActionButtonNextIsEnabled = pollCreator1.ShowNextPanel();
-                if (tmpActionButtonNextIsEnabled)
+                bool showedNextPanel = pollCreator1.ShowNextPanel();
+                if (showedNextPanel)
                 {
                     if (EditMode)
                     {
@@ -105,7 +104,7 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
                     {
                         btnNext.Text = Resources.InsertPoll;
                     }
-                    btnBack.Enabled = tmpActionButtonNextIsEnabled;
+                    btnBack.Enabled = showedNextPanel;
                 }
                 else
                 {
@@ -123,11 +122,11 @@ namespace NordeDor.ElviLio.Controls.PowerPointAddin
         }
         private void btnBack_Click(object sender, EventArgs e)
         {
-            bool tmpActionButtonBackIsEnabled = pollCreator1.ShowPreviousPanel();
-            if (tmpActionButtonBackIsEnabled)
+            bool showedPreviousPanel = pollCreator1.ShowPreviousPanel();
+            if (showedPreviousPanel)
             {
-                btnNext.Enabled = tmpActionButtonBackIsEnabled;
-                btnBack.Enabled = !tmpActionButtonBackIsEnabled;
+                btnNext.Enabled = showedPreviousPanel;
+                btnBack.Enabled = !showedPreviousPanel;
 
             }
             else
