@@ -95,7 +95,8 @@ namespace NordeDor.ElviLio.Controls
         #endregion
 
         #region Events
-        // The other events and all the delegates are in WPFInbox.1.cs and WPFInbox.12.cs.
+        // The other events are in WPFInbox.EventsAndRubberBand.cs, WPFInbox.Construction.cs and
+        // WPFInbox.ClearAndPaste.cs; the delegates are in WPFInbox.DelegatesAndTextMode.cs.
         #region PageChanged
         /// <summary>
         /// Occurs when the current page has been changed
