@@ -18,18 +18,18 @@ namespace NordeDor.Common
 		public static string Message(int nFlags)
 		{
 			string strMessage = string.Empty;
-			bool flag = false;
+			bool hasLabel = false;
 			if ((nFlags & ComputerLockFlags.SCREEN) != 0)
 			{
 				strMessage += "Attn-Scrn";
-				flag = true;
+				hasLabel = true;
 			}
             else if ((nFlags & ComputerLockFlags.KEYBOARD) != 0)
             {
-                if (flag)
+                if (hasLabel)
                     strMessage += ",";
                 strMessage += "Attn-Kb/Mouse";
-                flag = true;
+                hasLabel = true;
             }
 			return strMessage;
 		}

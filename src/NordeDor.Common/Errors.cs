@@ -1629,8 +1629,7 @@ namespace NordeDor.Common
 
 				// 800000001 has one text for sitNum 1300 and a default text for any other value.
 				case 800000001:
-					int nInstCode = sitNum;
-					if (nInstCode == 1300)
+					if (sitNum == 1300)
 						sReturn = NordeDor.Common.Properties.Resources.WARN_INVALID_INSTID_OR_SHORTNAME_1300;
 					else
 						sReturn = NordeDor.Common.Properties.Resources.WARN_INVALID_INSTID_OR_SHORTNAME_DEFAULT;
@@ -1653,8 +1652,7 @@ namespace NordeDor.Common
 				case 800000007:
 					// For 800000007 and 800000008, sitNum 1003 and 1004 each get their own text,
 					// and any other value gets the default text.
-					int iInstCode2 = sitNum;
-					switch (iInstCode2)
+					switch (sitNum)
 					{
 						case 1003:
 							sReturn = NordeDor.Common.Properties.Resources.WARN_NOTEBOOK_TOOBIG_1003;
@@ -1668,8 +1666,7 @@ namespace NordeDor.Common
 					}
 					break;
 				case 800000008:
-					int iInstCode = sitNum;
-					switch (iInstCode)
+					switch (sitNum)
 					{
 						case 1003:
 							sReturn = NordeDor.Common.Properties.Resources.WARN_NOTEBOOK_INCOMPATIBLE_1003;
@@ -1685,8 +1682,7 @@ namespace NordeDor.Common
 				// For sitNum 1003 or 1004 this returns an empty string, not the default text, so
 				// callers receive no message for those cases.
 				case 800000009:
-					int iInstCode3 = sitNum;
-					switch (iInstCode3)
+					switch (sitNum)
 					{
 						case 1003:
 						case 1004:

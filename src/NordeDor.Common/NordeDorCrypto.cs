@@ -139,8 +139,7 @@ namespace NordeDor.Common
                     mem.Read(plain, 0, (int)mem.Length);
                     memry.Close();
                     mem.Close();
-                    string strText = Encoding.UTF8.GetString(plain);
-                    plainText = strText;
+                    plainText = Encoding.UTF8.GetString(plain);
                 }
 
                 return res;

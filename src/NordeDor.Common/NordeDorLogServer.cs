@@ -39,8 +39,7 @@ namespace NordeDor.Common
                 {
                     if ( this.Proxy == null )
                     {
-                        System.Net.IWebProxy proxy = System.Net.WebRequest.DefaultWebProxy;
-                        this.Proxy = proxy;
+                        this.Proxy = System.Net.WebRequest.DefaultWebProxy;
                     }
 
                     if (this.Proxy != null && this.Proxy.GetProxy(new Uri(this.Url)).ToString() != this.Url)

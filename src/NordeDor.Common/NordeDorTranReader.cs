@@ -14,12 +14,12 @@ namespace NordeDor.Common
 
         public NordeDorTranReader(string strXml)
         {
-            string text = strXml ?? string.Empty;
-            m_reader = new XmlTextReader(new StringReader(text));
+            string xml = strXml ?? string.Empty;
+            m_reader = new XmlTextReader(new StringReader(xml));
             m_reader.XmlResolver = null;
             m_reader.DtdProcessing = DtdProcessing.Prohibit;
             m_reader.WhitespaceHandling = WhitespaceHandling.None;
-            if (text.TrimStart().StartsWith("<?xml"))
+            if (xml.TrimStart().StartsWith("<?xml"))
                 m_reader.Read();
         }
 

@@ -604,7 +604,7 @@ namespace NordeDor.Communication
 				// gives a 4096-byte array.
 				dtr.Reader.MoveToContent();
                 fileData = new byte[nChunkLen];
-                dtr.Reader.ReadBase64(fileData, 0, (int)nChunkLen);
+                dtr.Reader.ReadBase64(fileData, 0, nChunkLen);
 			}
 			catch(Exception e)
 			{

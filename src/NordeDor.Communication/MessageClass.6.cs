@@ -687,7 +687,7 @@ namespace NordeDor.Communication
             {
                 // -1 from the server means keep the local setting; Save is only called when the
                 // value actually changes, to avoid rewriting settings on every startup.
-                if (loggingDefault != (int)settings.LoggingDefault && loggingDefault != -1)
+                if (loggingDefault != settings.LoggingDefault && loggingDefault != -1)
                 {
                     settings.LoggingDefault = loggingDefault;
                     settings.Save();

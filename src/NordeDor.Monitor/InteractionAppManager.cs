@@ -64,7 +64,7 @@ namespace NordeDor.Monitor
         public delegate void ChatMessagesSubmittedHandler(List<MonitorChat> messages);
 
         private ChatMessagesSubmittedHandler ChatMessagesSubmittedHandle;
-        private System.Timers.Timer messageTimer2;
+        private System.Timers.Timer messageTimer;
         private bool allowChatting = false;
         private bool processingChats = false;
         public event ChatMessagesSubmittedHandler messagesSubmitted
@@ -548,8 +548,7 @@ namespace NordeDor.Monitor
                     }
                 }
 
-                ParameterizedThreadStart dof = new ParameterizedThreadStart(ProcessFileTransferState);
-                this._asynchUpdateFileTransfer = new Thread(dof);
+                this._asynchUpdateFileTransfer = new Thread(new ParameterizedThreadStart(ProcessFileTransferState));
                 Log.WriteFormatted(ClassName, "File Transfer - Launching Thread");
                 this._asynchUpdateFileTransfer.Start(newState);
 
@@ -914,7 +913,7 @@ namespace NordeDor.Monitor
                                 if (data.chatState != (Int32)ChatState.HIDDEN &&
                                     data.chatState != (Int32)ChatState.OPEN)
                                 {
-                                    if (this.messageTimer2 == null)
+                                    if (this.messageTimer == null)
                                     {
                                         StartChatListening();
                                     }
@@ -923,7 +922,7 @@ namespace NordeDor.Monitor
                                         SetMessageTimer(true);
                                     }
                                 }
-                                else if (this.messageTimer2 != null)
+                                else if (this.messageTimer != null)
                                 {
                                     SetMessageTimer(false);
                                     Log.WriteFormatted(ClassName, "HandleChatState - Participant message timers stopped.");
@@ -1058,17 +1057,17 @@ namespace NordeDor.Monitor
         {
             try
             {
-                if (this.messageTimer2 == null)
+                if (this.messageTimer == null)
                 {
                     Log.WriteFormatted(ClassName, "StartChatListening - Participant message timer starting.");
-                    this.messageTimer2 = new System.Timers.Timer();
+                    this.messageTimer = new System.Timers.Timer();
                     // Polls once per second, in milliseconds.
-                    this.messageTimer2.Interval = 1000;
-                    this.messageTimer2.Elapsed += new ElapsedEventHandler(ChatMessageTimer);
+                    this.messageTimer.Interval = 1000;
+                    this.messageTimer.Elapsed += new ElapsedEventHandler(ChatMessageTimer);
                     // Set before Start so the first tick already sees permission to restart
                     // itself.
                     this.allowChatting = true;
-                    this.messageTimer2.Start();
+                    this.messageTimer.Start();
                 }
             }
             catch (Exception e)
@@ -1085,19 +1084,19 @@ namespace NordeDor.Monitor
         /// </summary>
         public void SetMessageTimer(bool start)
         {
-            if (this.messageTimer2 != null)
+            if (this.messageTimer != null)
             {
                 if (start)
                 {
                     Log.WriteFormatted(ClassName, "SetMessageTimer - Starting Timer");
                     allowChatting = true;
-                    this.messageTimer2.Start();
+                    this.messageTimer.Start();
                 }
                 else
                 {
                     Log.WriteFormatted(ClassName, "SetMessageTimer - Stopping Timer");
                     allowChatting = false;
-                    this.messageTimer2.Stop();
+                    this.messageTimer.Stop();
                 }
             }
         }
@@ -1111,7 +1110,7 @@ namespace NordeDor.Monitor
             string curFN = null;
             // Stopped while the tick runs, so a slow remote call cannot overlap the next tick. It
             // restarts below only if chatting is still allowed.
-            this.messageTimer2.Stop();
+            this.messageTimer.Stop();
             try
             {
                 List<MonitorChat> chats = null;
@@ -1133,7 +1132,7 @@ namespace NordeDor.Monitor
 
             if (this.allowChatting)
             {
-                this.messageTimer2.Start();
+                this.messageTimer.Start();
             }
 
         }

@@ -207,7 +207,7 @@ namespace NordeDor.Monitor
         public override int UpdateUserAppState(MonitorEventWksState state)
         {
             Log.WriteFormatted(this.ClassName, "UPDATE_MODERN_APP_STATE -- ModernUIAppManager");
-            return (int)RpcExecute<ModernUIServer>(keepAlive: true, logPrefix: "UPDATE_MODERN_APP_STATE", doIt: (robj) =>
+            return RpcExecute<ModernUIServer>(keepAlive: true, logPrefix: "UPDATE_MODERN_APP_STATE", doIt: (robj) =>
             {
                 this.myState = state;
                 robj.setMyState(state);
@@ -218,7 +218,7 @@ namespace NordeDor.Monitor
         public int OpenApplications(MonitorEventAppPackage AppPkg)
         {
             Log.WriteFormatted(this.ClassName, "OpenApplications");
-            return (int)RpcExecute<ModernUIServer>(keepAlive: false, logPrefix: "OpenApplications", doIt: (robj) =>
+            return RpcExecute<ModernUIServer>(keepAlive: false, logPrefix: "OpenApplications", doIt: (robj) =>
             {
                 return robj.OpenApplications(AppPkg);
             });
@@ -309,7 +309,7 @@ namespace NordeDor.Monitor
         public int CloseApplications(MonitorEventAppPackage AppPkg)
         {
             Log.WriteFormatted(this.ClassName, "CloseApplications");
-            return (int)RpcExecute<ModernUIServer>(keepAlive: false, logPrefix: "CloseApplications", doIt: (robj) =>
+            return RpcExecute<ModernUIServer>(keepAlive: false, logPrefix: "CloseApplications", doIt: (robj) =>
             {
                 return robj.CloseApplications(AppPkg);
             });

@@ -145,15 +145,15 @@ namespace NordeDor.Monitor
         {
             if (newState != null)
             {
-                bool flag = false;
-                bool flag2 = false;
-                bool flag3 = false;
-                flag2 = (newState.chatState > 0);
-                flag3 = (newState.oFileTransfer != null && (newState.oFileTransfer.UniqueID != Guid.Empty || !newState.oFileTransfer.FileRequestHandled));
-                flag = (flag2 || flag3);
-                this.mnuOpenChat.Enabled = flag2;
-                this.mnuOpenFileTransfer.Enabled = flag3;
-                this.niMain.Visible = flag;
+                bool trayIconVisible = false;
+                bool chatAvailable = false;
+                bool fileTransferAvailable = false;
+                chatAvailable = (newState.chatState > 0);
+                fileTransferAvailable = (newState.oFileTransfer != null && (newState.oFileTransfer.UniqueID != Guid.Empty || !newState.oFileTransfer.FileRequestHandled));
+                trayIconVisible = (chatAvailable || fileTransferAvailable);
+                this.mnuOpenChat.Enabled = chatAvailable;
+                this.mnuOpenFileTransfer.Enabled = fileTransferAvailable;
+                this.niMain.Visible = trayIconVisible;
             }
             else
             {
@@ -203,8 +203,7 @@ namespace NordeDor.Monitor
         {
             // The close is queued first: End arrives on a thread of this channel, and under Mono
             // unregistering the channel aborts its threads, this one included.
-            CloseDelegate closeDelegate = new CloseDelegate(((INordeDorProcessServer)this).CloseThis);
-            base.BeginInvoke(closeDelegate);
+            base.BeginInvoke(new CloseDelegate(((INordeDorProcessServer)this).CloseThis));
             ((INordeDorProcessServer)this).StopIPC();
         }
 

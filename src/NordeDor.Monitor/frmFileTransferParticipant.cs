@@ -480,8 +480,8 @@ namespace NordeDor.Monitor
 
             if (this.IsFileTransferInProgress)
             {
-                FileTransferUploadFileGroup FileGroup = null;
-                FileTransferUploadFile File = null;
+                FileTransferUploadFileGroup uploadGroup = null;
+                FileTransferUploadFile uploadFile = null;
 
                 string strProgresLabelFormat = Properties.Resources.SubmittingFilesXofY;
                 string strProgresCompleteLabelFormat = Properties.Resources.AllXFilesSuccessfullySubmitted;
@@ -490,16 +490,15 @@ namespace NordeDor.Monitor
                 {
                     // There are X files to submit
                     case FileTranserUploadEventType.EVENTTYPE_FILE_GROUP_QUEUED:
-                        FileGroup = data.data as FileTransferUploadFileGroup;
-                        if (FileGroup != null)
+                        uploadGroup = data.data as FileTransferUploadFileGroup;
+                        if (uploadGroup != null)
                         {
                             pbProgress.Value = 0;
-                            // The bar counts bytes for the whole group. The int cast holds because
-                            // MaxTotalFileSizeLimit is an int.
-                            pbProgress.Maximum = (int)FileGroup.nTotalFilesBytes;
+                            // The bar counts bytes for the whole group.
+                            pbProgress.Maximum = uploadGroup.nTotalFilesBytes;
                             // The label names the file about to go: with 0 of 3 uploaded it is
                             // given 1 and 3.
-                            lbProgress.Text = string.Format(strProgresLabelFormat, FileGroup.nFilesUploaded + 1, FileGroup.nFilesCount);
+                            lbProgress.Text = string.Format(strProgresLabelFormat, uploadGroup.nFilesUploaded + 1, uploadGroup.nFilesCount);
                         }
                         break;
                     
@@ -510,38 +509,38 @@ namespace NordeDor.Monitor
                     
                     // Total number of files have been submitted
                     case FileTranserUploadEventType.EVENTTYPE_FILE_GROUP_COMPLETE:
-                        FileGroup = data.data as FileTransferUploadFileGroup;
-                        if (FileGroup != null)
+                        uploadGroup = data.data as FileTransferUploadFileGroup;
+                        if (uploadGroup != null)
                         {
                             // A Value outside 0..Maximum throws ArgumentOutOfRangeException. The
                             // catch keeps such a mismatch from stopping the completion handling
                             // below.
                             try
                             {
-                                pbProgress.Value = (int)FileGroup.nTotalFilesBytesUploaded;
+                                pbProgress.Value = uploadGroup.nTotalFilesBytesUploaded;
                             }
                             catch (Exception xcp)
                             {
                                 Log.WriteException(xcp);
                             }
-                            lbProgress.Text = string.Format(strProgresCompleteLabelFormat, FileGroup.nFilesUploaded);
+                            lbProgress.Text = string.Format(strProgresCompleteLabelFormat, uploadGroup.nFilesUploaded);
                             PrepareForCompletion();
                         }
                         break;
                     
                     // File is being submitted
                     case FileTranserUploadEventType.EVENTTYPE_FILE_SUBMIT_START:
-                        File = data.data as FileTransferUploadFile;
-                        if (File != null)
+                        uploadFile = data.data as FileTransferUploadFile;
+                        if (uploadFile != null)
                         {
-                            lbProgress.Text = string.Format(strProgresLabelFormat, File.nFilesUploaded + 1, File.nFilesCount);
-                            SetFileUploadStatusInListView(File, data.EventType);
+                            lbProgress.Text = string.Format(strProgresLabelFormat, uploadFile.nFilesUploaded + 1, uploadFile.nFilesCount);
+                            SetFileUploadStatusInListView(uploadFile, data.EventType);
                         }
                         break;
                     
                     // File submission failed
                     case FileTranserUploadEventType.EVENTTYPE_FILE_SUBMIT_CANCELLED:
-                        File = data.data as FileTransferUploadFile;
+                        uploadFile = data.data as FileTransferUploadFile;
                         try
                         {
                             pbProgress.Value = pbProgress.Maximum;
@@ -554,8 +553,8 @@ namespace NordeDor.Monitor
                     
                     // File submission Complete
                     case FileTranserUploadEventType.EVENTTYPE_FILE_SUBMIT_COMPLETE:
-                        File = data.data as FileTransferUploadFile;
-                        if (File != null)
+                        uploadFile = data.data as FileTransferUploadFile;
+                        if (uploadFile != null)
                         {
                             try
                             {
@@ -565,18 +564,18 @@ namespace NordeDor.Monitor
                             {
                                 Log.WriteException(xcp);
                             }
-                            SetFileUploadStatusInListView(File, data.EventType);
+                            SetFileUploadStatusInListView(uploadFile, data.EventType);
                         }
                         break;
                     
                     // File could not be uploaded
                     case FileTranserUploadEventType.EVENTTYPE_FILE_NOT_UPLOADED:
-                        File = data.data as FileTransferUploadFile;
-                        if (File != null)
+                        uploadFile = data.data as FileTransferUploadFile;
+                        if (uploadFile != null)
                         {
                             // The bar is emptied for a file that could not be uploaded.
                             pbProgress.Value = 0;
-                            SetFileUploadStatusInListView(File, data.EventType);
+                            SetFileUploadStatusInListView(uploadFile, data.EventType);
                         }
                         break;
                     default:
@@ -784,7 +783,7 @@ namespace NordeDor.Monitor
                     // Else if the method was called from the Drag and Drop event: process the files.
                     else
                     {
-                        filenames = files as string[];
+                        filenames = files;
                         ProcessFilesToAdd(ref nCurrentTotalFileSizeInOutbox, nMaxOutboxSizeInMB, Monitor.Properties.Resources.FileCannotBeAddedForANumberOfReasons, ref rejectedFilenames, filenames, false);
                     }
                 }
@@ -1042,8 +1041,8 @@ namespace NordeDor.Monitor
         /// </summary>
         public bool ShowTransferRetryNotice(int nInRetCode)
         {
-            bool blockRetry = false;
-            DialogResult showResource = DialogResult.OK;
+            bool retry = false;
+            DialogResult answer = DialogResult.OK;
             if (Errors.IsCommunicationError(nInRetCode))
             {
                 string localizedString = string.Empty;
@@ -1055,28 +1054,28 @@ namespace NordeDor.Monitor
                     localizedString = string.Format(Properties.Resources.CommunicationErrorInterruptedFileSubmittion, nInRetCode);
                 }
 
-                showResource = System.Windows.Forms.MessageBox.Show(this, string.Format(Properties.Resources.RetryAfterError, localizedString), NordeDor.Monitor.Properties.Resources.NordeDor, System.Windows.Forms.MessageBoxButtons.RetryCancel, System.Windows.Forms.MessageBoxIcon.Stop, System.Windows.Forms.MessageBoxDefaultButton.Button1);
+                answer = System.Windows.Forms.MessageBox.Show(this, string.Format(Properties.Resources.RetryAfterError, localizedString), NordeDor.Monitor.Properties.Resources.NordeDor, System.Windows.Forms.MessageBoxButtons.RetryCancel, System.Windows.Forms.MessageBoxIcon.Stop, System.Windows.Forms.MessageBoxDefaultButton.Button1);
             }
             else
             {
-                showResource = MessageBox.Show(this, string.Format(Properties.Resources.UnexpectedErrorOccurredDuringFileSend, nInRetCode), NordeDor.Monitor.Properties.Resources.NordeDor, MessageBoxButtons.OK, MessageBoxIcon.Stop, MessageBoxDefaultButton.Button1);
+                answer = MessageBox.Show(this, string.Format(Properties.Resources.UnexpectedErrorOccurredDuringFileSend, nInRetCode), NordeDor.Monitor.Properties.Resources.NordeDor, MessageBoxButtons.OK, MessageBoxIcon.Stop, MessageBoxDefaultButton.Button1);
                 Log.WriteFormatted(MYCLASSNAME, string.Format("ShowTransferRetryNotice() - The user has been notified of unexpected error {0} and now closing the form.", nInRetCode));
                 InvokeCancelAndCloseForm();
                 return false;
             }
 
-            if (showResource == System.Windows.Forms.DialogResult.Cancel)
+            if (answer == System.Windows.Forms.DialogResult.Cancel)
             {
-                showResource = System.Windows.Forms.MessageBox.Show(this, Properties.Resources.ModeratorWillNotReceiveSubmittedFileRetry, NordeDor.Monitor.Properties.Resources.NordeDor, System.Windows.Forms.MessageBoxButtons.RetryCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1);
+                answer = System.Windows.Forms.MessageBox.Show(this, Properties.Resources.ModeratorWillNotReceiveSubmittedFileRetry, NordeDor.Monitor.Properties.Resources.NordeDor, System.Windows.Forms.MessageBoxButtons.RetryCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1);
             }
 
-            blockRetry = (showResource == System.Windows.Forms.DialogResult.Retry);
-            if (blockRetry == false)
+            retry = (answer == System.Windows.Forms.DialogResult.Retry);
+            if (retry == false)
             {
                 Log.WriteFormatted(MYCLASSNAME, string.Format("ShowTransferRetryNotice() - The user declined to retry the file submission. Closing the form."));
                 InvokeCancelAndCloseForm();
             }
-            return blockRetry;
+            return retry;
         }
 
         /// <summary>
@@ -1259,7 +1258,7 @@ namespace NordeDor.Monitor
                     {
                         bool isReady = true;
 
-                        FileInfo tmp = new FileInfo(file.FilePath);
+                        FileInfo fileInfo = new FileInfo(file.FilePath);
                         bool isNetworkDrive = false;
                         DriveInfo dInfo = null;
 
@@ -1285,7 +1284,7 @@ namespace NordeDor.Monitor
 
                         // Determine if the file is okay for submission.
                         // If file exists
-                        if (isReady && !tmp.Exists)
+                        if (isReady && !fileInfo.Exists)
                         {
                             isReady = false;
                             Log.WriteFormatted(MYCLASSNAME, string.Format("File is offline ({0}). Skipping submission of the file.", file.FilePath));
@@ -1297,7 +1296,7 @@ namespace NordeDor.Monitor
                             isSuccessful = false;
                         }
                         // Is File Available in the local File System
-                        if ( isReady && (tmp.Attributes & FileAttributes.Offline) == FileAttributes.Offline)
+                        if ( isReady && (fileInfo.Attributes & FileAttributes.Offline) == FileAttributes.Offline)
                         {
                             isReady = false;
                             Log.WriteFormatted(MYCLASSNAME, string.Format("File is offline ({0}). Skipping submission of the file.", file.FilePath));
@@ -1309,14 +1308,14 @@ namespace NordeDor.Monitor
                             isSuccessful = false;
                         }
                         // If file is encrypted, decrypt it.
-                        if (isReady && (tmp.Attributes & FileAttributes.Encrypted) == FileAttributes.Encrypted)
+                        if (isReady && (fileInfo.Attributes & FileAttributes.Encrypted) == FileAttributes.Encrypted)
                         {
                             try
                             {
                                 Log.WriteFormatted(MYCLASSNAME, string.Format("Decrypting file ({0}).", file.FilePath));
                                 // FileInfo.Decrypt removes EFS encryption from the file on disk
                                 // itself, not from a copy.
-                                tmp.Decrypt();
+                                fileInfo.Decrypt();
                             }
                             catch (Exception xcp)
                             {

@@ -207,7 +207,7 @@ namespace ModernUIProcess
             // Filters URLs with mode 2 using an allow list of two Google host names, and then
             // turns on the Aero Peek block.
             var blocker = new LegacyUrlController("TEST");
-            blocker.DoUrlFiltering(2, new URLWhiteList
+            blocker.DoUrlFiltering((int)Definitions.URLFilter.Deny, new URLWhiteList
             {
                 urls =
                     new List<UrlEntry>
@@ -216,8 +216,7 @@ namespace ModernUIProcess
                         new UrlEntry { urlEntry = "www.google.com" }
                     }
             });
-            var aeroPeek = AeroPeekBlocker.Instance;
-            aeroPeek.Block();
+            AeroPeekBlocker.Instance.Block();
         }
 
         /// <summary>

@@ -19,9 +19,9 @@ namespace NordeDor.Monitor.Bridges
             ClassName = nameForLogger;
         }
 
-        public virtual void DoUrlFiltering(int flag, URLWhiteList uRLWhiteList)
+        public virtual void DoUrlFiltering(int urlFilter, URLWhiteList whiteList)
         {
-            bool isActive = isActiveDetector.PlanIsActive(flag, uRLWhiteList);
+            bool isActive = isActiveDetector.PlanIsActive(urlFilter, whiteList);
 
             // An inactive plan clears all lists and stops watching before returning, so an Allow
             // plan with no urls turns blocking off.
@@ -34,16 +34,16 @@ namespace NordeDor.Monitor.Bridges
 
             List<string> urls;
 
-            if (flag == (int)Definitions.URLFilter.Allow)
+            if (urlFilter == (int)Definitions.URLFilter.Allow)
             {
                 Log.WriteFormatted(ClassName, "Blacklist (wait... what?");
-                urls = uRLWhiteList.urls.Select(u => u.strUrlName).ToList<string>();
+                urls = whiteList.urls.Select(u => u.strUrlName).ToList<string>();
                 UrlBlocker.Instance.Block(urls);
             }
             else
             {
                 Log.WriteFormatted(ClassName, "Whitelist. time to block");
-                urls = uRLWhiteList.urls.Select(u => u.strUrlName).ToList<string>();
+                urls = whiteList.urls.Select(u => u.strUrlName).ToList<string>();
                 UrlBlocker.Instance.Allow(urls);
             }
         }

@@ -828,7 +828,7 @@ namespace NordeDor.Monitor.Controls
             {
                 // The previous pick is restored by its displayed text, so it is lost if that
                 // participant is no longer listed.
-                cboParts.SelectedItem = (object)indexSaver;
+                cboParts.SelectedItem = indexSaver;
             }
             // The pending recipient is used once, whether or not it matched.
             UserIDinWaiting = string.Empty;

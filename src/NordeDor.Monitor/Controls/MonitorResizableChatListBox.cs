@@ -187,21 +187,21 @@ namespace NordeDor.Monitor.Controls
                 {
                     if (i == _selectedIndex)
                         g.FillRectangle(SystemBrushes.Highlight, 0, y, ClientSize.Width, chat.MessageHeight);
-                    Brush text = i == _selectedIndex ? SystemBrushes.HighlightText : Brushes.Black;
+                    Brush textBrush = i == _selectedIndex ? SystemBrushes.HighlightText : Brushes.Black;
                     float top = y + Pad;
                     string header = Header(chat);
                     if (header.Length > 0)
                     {
-                        g.DrawString(header, fontSender, chat.Moderator && i != _selectedIndex ? Brushes.DarkBlue : text, new RectangleF(Pad, top, width, ClientSize.Height));
+                        g.DrawString(header, fontSender, chat.Moderator && i != _selectedIndex ? Brushes.DarkBlue : textBrush, new RectangleF(Pad, top, width, ClientSize.Height));
                         top += g.MeasureString(header, fontSender, width).Height;
                     }
                     if (!string.IsNullOrEmpty(chat.Quote))
                     {
-                        g.DrawString(chat.Quote, fontQuote, i == _selectedIndex ? text : Brushes.Gray, new RectangleF(Pad + 8, top, width - 8, ClientSize.Height));
+                        g.DrawString(chat.Quote, fontQuote, i == _selectedIndex ? textBrush : Brushes.Gray, new RectangleF(Pad + 8, top, width - 8, ClientSize.Height));
                         top += g.MeasureString(chat.Quote, fontQuote, width).Height;
                     }
                     bool status = chat.SendCode == SCode.StatusMessage;
-                    g.DrawString(chat.ChatMessage ?? string.Empty, status ? fontQuote : fontMessage, status && i != _selectedIndex ? Brushes.Gray : text, new RectangleF(Pad, top, width, ClientSize.Height));
+                    g.DrawString(chat.ChatMessage ?? string.Empty, status ? fontQuote : fontMessage, status && i != _selectedIndex ? Brushes.Gray : textBrush, new RectangleF(Pad, top, width, ClientSize.Height));
                 }
                 y += chat.MessageHeight;
             }

@@ -47,8 +47,7 @@ namespace NordeDor.Monitor.Forms
             SetApps = apploader_Completed;
             // Starts off-screen, so nothing is visible until the host places the form.
             this.Location = new Point(-9999, -9999);
-            var bottomToLeft = this.Height - panel1.Location.Y;
-            panel1.Height = bottomToLeft;
+            panel1.Height = this.Height - panel1.Location.Y;
             panel1.Width = this.Width;
             columnThreshold = GetColumnThreshold();
             this.Layout += new LayoutEventHandler(frmModernBlocker_Layout);
@@ -138,8 +137,7 @@ namespace NordeDor.Monitor.Forms
         {
             try
             {
-                int thresh = this.metroTilePanel1.Size.Height/(AppTileSize.Height + tileSpacing);
-                return thresh;
+                return this.metroTilePanel1.Size.Height/(AppTileSize.Height + tileSpacing);
             }
             catch (Exception ex)
             {

@@ -70,7 +70,7 @@ namespace WinOSServices.Applications
 
         public static string GetPackageFullName(Int32 iPID)
         {
-            string r_pkgfn = string.Empty;
+            string packageFullName = string.Empty;
 
             IntPtr hndlProc = Win32.OpenProcess(ProcessAccessFlags.QueryInformation, false, (UInt32)iPID);
 
@@ -82,28 +82,28 @@ namespace WinOSServices.Applications
                 StringBuilder sb = new StringBuilder((int)length);
                 int result = Win32.GetPackageFullName(hndlProc, ref length, sb);
 
-                if (result == (int)0)
+                if (result == 0)
                 {
-                    r_pkgfn = sb.ToString();
+                    packageFullName = sb.ToString();
                 }
                 else if (122 == result)
                 {
                     sb = new StringBuilder((int)length);
                     if (Win32.GetPackageFullName(hndlProc, ref length, sb) == 0)
                     {
-                        r_pkgfn = sb.ToString();
+                        packageFullName = sb.ToString();
                     }
                 }
 
                 Win32.CloseHandle(hndlProc);
             }
             // Returns an empty string when the process cannot be opened or has no package.
-            return r_pkgfn;
+            return packageFullName;
         }
 
         public static string GetPackageFamilyName(Int32 iPID)
         {
-            string r_pkgfn = string.Empty;
+            string packageFamilyName = string.Empty;
 
             IntPtr hndlProc = Win32.OpenProcess(ProcessAccessFlags.QueryInformation, false, (UInt32)iPID);
 
@@ -114,23 +114,23 @@ namespace WinOSServices.Applications
                 StringBuilder sb = new StringBuilder((int)length);
                 int result = Win32.GetPackageFamilyName(hndlProc, ref length, sb);
 
-                if (result == (int)0)
+                if (result == 0)
                 {
-                    r_pkgfn = sb.ToString();
+                    packageFamilyName = sb.ToString();
                 }
                 else if (122 == result)
                 {
                     sb = new StringBuilder((int)length);
                     if (Win32.GetPackageFamilyName(hndlProc, ref length, sb) == 0)
                     {
-                        r_pkgfn = sb.ToString();
+                        packageFamilyName = sb.ToString();
                     }
                 }
 
                 Win32.CloseHandle(hndlProc);
             }
 
-            return r_pkgfn;
+            return packageFamilyName;
         }
 
         /// <summary>

@@ -6,17 +6,17 @@ namespace NordeDor.Monitor.Features.UrlBlock
     {
         /// <summary>
         /// Deny is active even with an empty list, Allow only with at least one url, and None or
-        /// any unknown flag turns filtering off.
+        /// any unknown urlFilter turns filtering off.
         /// </summary>
-        public bool PlanIsActive(int flag, URLWhiteList uRLWhiteList)
+        public bool PlanIsActive(int urlFilter, URLWhiteList whiteList)
         {
-            switch (flag)
+            switch (urlFilter)
             {
                 case (int)Definitions.URLFilter.Deny:
                     return true;
                 case (int)Definitions.URLFilter.Allow:
                     // Check list count
-                    return uRLWhiteList.urls.Count > 0;
+                    return whiteList.urls.Count > 0;
                 case (int)Definitions.URLFilter.None:
                 default:
                     return false;

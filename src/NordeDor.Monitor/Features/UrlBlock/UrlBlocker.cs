@@ -168,8 +168,7 @@ namespace NordeDor.Monitor.Features.UrlBlock
             var lastText = state == null ? null : state.LastText;
 
             /*We are typing here if either the omnibar is focused, or the document is not present*/
-            var active = !browser.BaseElementAvailable || (browser.BaseElementAvailable && browser.IsTyping(lastText));
-            return active;
+            return !browser.BaseElementAvailable || (browser.BaseElementAvailable && browser.IsTyping(lastText));
         }
 
         /// <summary>
@@ -205,12 +204,12 @@ namespace NordeDor.Monitor.Features.UrlBlock
                 if (CurrentlyActive(browser))
                 {
                     Log.WriteFormatted("UrlBlocker", string.Format("{0} browser reported user typing in edit bar", browser.BrowserType));
-                    string text = String.Empty;
+                    string omnibarText = String.Empty;
                     try
                     {
                         // Reading can fail if the browser has just closed; the text then stays
                         // empty.
-                        text = browser.OmnibarText;
+                        omnibarText = browser.OmnibarText;
                     }
                     catch
                     {
@@ -224,7 +223,7 @@ namespace NordeDor.Monitor.Features.UrlBlock
                             BrowserId = browser.BrowserId,
                             State = BlockingState.AE_FOCUS_WAIT,
                             LastTypingCheckUtc = _time.UtcNow,
-                            LastText = text,
+                            LastText = omnibarText,
                             BrowserType = browser.BrowserType
                         };
                     }
@@ -439,8 +438,7 @@ namespace NordeDor.Monitor.Features.UrlBlock
         private bool ShouldCloseModal(Browser browser)
         {
             Log.WriteFormatted("UrlBlocker", "ShouldCloseModal Called");
-            var isInTitleWaitState = this.stateManager.BrowserInTitleWait(browser.BrowserType);
-            return isInTitleWaitState;
+            return this.stateManager.BrowserInTitleWait(browser.BrowserType);
         }
 
         private void CloseModal(Browser browser)

@@ -31,8 +31,8 @@ namespace WinOSServices.Applications.StoreApps
         public ProgramListing GetListing(Process p, IntPtr hwnd)
         {
             string slbl = string.Empty;
-            string pkgfn = string.Empty;
-            string pkgfmln = string.Empty;
+            string packageFullName = string.Empty;
+            string packageFamilyName = string.Empty;
 
             IntPtr childHwnd = IntPtr.Zero;
             childHwnd = GetWindowsAppChildWindowWeCareAbout(hwnd);
@@ -50,7 +50,7 @@ namespace WinOSServices.Applications.StoreApps
             string parentWindowText = Win32.GetWindowText(hwnd);
             string childWindowText = Win32.GetWindowText(childHwnd);
 
-            string ii = Win32.GetWindowText(p.MainWindowHandle);
+            string mainWindowText = Win32.GetWindowText(p.MainWindowHandle);
 
             // Package names are read from the process that owns the CoreWindow child, not from p.
             // For framed apps p is the frame host and has no package of its own.
@@ -66,12 +66,12 @@ namespace WinOSServices.Applications.StoreApps
             // switch is absent, a is -1 and the substring starts at index 11.
             string cmdlserverName = cmdl.Substring(a + 12);
 
-            pkgfn = ProcessHelper.GetPackageFullName(uiauthpid);
-            pkgfmln = ProcessHelper.GetPackageFamilyName(uiauthpid);
+            packageFullName = ProcessHelper.GetPackageFullName(uiauthpid);
+            packageFamilyName = ProcessHelper.GetPackageFamilyName(uiauthpid);
 
             pl.progTitle = childWindowText;
-            pl.progInternalName = pkgfmln;
-            pl.packageFullName = pkgfn;
+            pl.progInternalName = packageFamilyName;
+            pl.packageFullName = packageFullName;
 
             return pl;
         }
