@@ -112,7 +112,7 @@ namespace NordeDor.Communication
 
     /// <summary>
     /// Audio, image upload and monitor start/stop transactions. FIND_SET_WKS_4_DEMO_MODE (4523)
-    /// and MCR_GET_TAKEN_USER_WKS (4505) are the numbers MessageClass.4.cs notes beside them.
+    /// and MCR_GET_TAKEN_USER_WKS (4505) are the numbers MessageClass.AudioAndWorkstations.cs notes beside them.
     /// </summary>
     public enum MsgId
     {
