@@ -1497,16 +1497,15 @@ Partial Public Class frmFileReceive
     Private Function FileIsExecutableType(ByVal filepath As String) As Boolean
         Dim bRet As Boolean = False
         If Not String.IsNullOrEmpty(filepath) Then
-            ' Only these eight extensions are blocked, without regard to case. Any other extension
-            ' is opened with its associated program.
-            Dim bExecutable As Boolean = (filepath.ToLower().EndsWith(".exe") = True) OrElse _
-                (filepath.ToLower().EndsWith(".com") = True) OrElse _
-                (filepath.ToLower().EndsWith(".bat") = True) OrElse _
-                (filepath.ToLower().EndsWith(".js") = True) OrElse _
-                (filepath.ToLower().EndsWith(".msi") = True) OrElse _
-                (filepath.ToLower().EndsWith(".pif") = True) OrElse _
-                (filepath.ToLower().EndsWith(".vbs") = True) OrElse _
-                (filepath.ToLower().EndsWith(".wsf") = True)
+            ' Windows program, installer, shortcut and script types are blocked, without regard to
+            ' case; Windows ignores trailing dots and spaces in a name, so they are trimmed first.
+            ' Any other extension is opened with its associated program.
+            Dim blocked As String() = {".exe", ".com", ".bat", ".cmd", ".pif", ".scr", ".cpl", ".msc", ".hta", ".lnk", ".url", ".scf", ".settingcontent-ms", _
+                ".js", ".jse", ".vbs", ".vbe", ".vb", ".wsf", ".wsh", ".wsc", ".ws", ".sct", ".ps1", ".psm1", ".psd1", ".ps1xml", ".psc1", _
+                ".py", ".pyw", ".pyc", ".pyz", ".pyzw", ".jar", ".chm", ".hlp", ".reg", ".inf", ".ins", ".isp", ".shb", ".shs", ".gadget", ".diagcab", _
+                ".msi", ".msp", ".mst", ".msu", ".application", ".appref-ms", ".xbap", ".appx", ".appxbundle", ".msix", ".msixbundle", ".appinstaller"}
+            Dim sName As String = filepath.TrimEnd("."c, " "c)
+            Dim bExecutable As Boolean = blocked.Any(Function(ext) sName.EndsWith(ext, StringComparison.OrdinalIgnoreCase))
 
             bRet = bExecutable = True
         End If
