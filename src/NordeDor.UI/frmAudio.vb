@@ -50,8 +50,12 @@ Public Class frmAudio
     End Sub
 
     Private Sub btnDownload_Click(sender As System.Object, e As System.EventArgs) Handles btnDownload.Click
-        ' Text that is not a valid GUID throws here.
-        Dim guid As Guid = New Guid(txtGuid.Text)
+        ' Text that is not a valid GUID names no audio file, so it gets that error.
+        Dim guid As Guid
+        If Not Guid.TryParse(txtGuid.Text, guid) Then
+            MessageBox.Show(Me, Errors.getMessage(Errors.ERR_NORDEDOR_AUDIOFILE_DOES_NOT_EXIST), My.Resources.velravex.NordeDorError, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return
+        End If
         af = New AudioFile(guid)
         af.numNuggetsRequested = NumericUpDown1.Value
         ' Attached before GetFile so progress raised during the call is seen.
@@ -105,10 +109,11 @@ Public Class frmAudio
             Case AudioEventCode.UploadFileComplete
                 value = CType(o.data, Int32)
                 Dim elapsed As TimeSpan
-                ' Milliseconds times 10000 gives ticks; e.g. 90000 ms is 1 min 30 s. Only Minutes
-                ' and Seconds are shown, so whole hours are dropped.
-                elapsed = New TimeSpan(value * 10000)
-                msg = String.Format(My.Resources.velravex.UploadAudioCompleteElapsedTime, elapsed.Minutes.ToString, elapsed.Seconds.ToString)
+                ' Milliseconds times 10000 gives ticks, multiplied as Long so long transfers do not
+                ' overflow; e.g. 90000 ms is 1 min 30 s. Whole minutes include the hours, so
+                ' 3723000 ms shows 62 min 3 s.
+                elapsed = New TimeSpan(value * 10000L)
+                msg = String.Format(My.Resources.velravex.UploadAudioCompleteElapsedTime, Math.Floor(elapsed.TotalMinutes).ToString, elapsed.Seconds.ToString)
 
                 Me.Invoke(New lblSpeedDelegate(AddressOf lblSpeed), lblStatusUpdate, msg)
 
@@ -134,8 +139,8 @@ Public Class frmAudio
 
                 value = CType(o.data, Int32)
                 Dim elapsed As TimeSpan
-                elapsed = New TimeSpan(value * 10000)
-                msg = String.Format(My.Resources.velravex.DownloadAudioCompleteElapsedTime, elapsed.Minutes.ToString, elapsed.Seconds.ToString)
+                elapsed = New TimeSpan(value * 10000L)
+                msg = String.Format(My.Resources.velravex.DownloadAudioCompleteElapsedTime, Math.Floor(elapsed.TotalMinutes).ToString, elapsed.Seconds.ToString)
                 Me.Invoke(New lblSpeedDelegate(AddressOf lblSpeed), lblStatusUpdate, msg)
             Case AudioEventCode.FileTransferError
                 errCode = CType(o.data, Int32)

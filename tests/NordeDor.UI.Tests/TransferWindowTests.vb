@@ -21,4 +21,18 @@ Public Class TransferWindowTests
         Next
         Assert.False(CBool(check.Invoke(form, New Object() {"C:\Class\s1_essay.docx"})))
     End Sub
+
+    <Fact>
+    Public Sub Audio_CompletionTimeCountsWholeMinutesPastAnHour()
+        Using form As New frmAudio("")
+            Dim handle As IntPtr = form.Handle
+            Dim callback As MethodInfo = GetType(frmAudio).GetMethod("audioEventCallback", Hidden)
+            Dim status As ToolStripItem = DirectCast(form.Controls.Find("dlgStatusStrip", True).Single(), StatusStrip).Items("lblStatusUpdate")
+            ' The transfer reports its elapsed milliseconds: 1 h 2 min 3 s.
+            callback.Invoke(form, New Object() {New AudioEventData With {.EventType = AudioEventCode.UploadFileComplete, .data = 3723000.0}})
+            Assert.EndsWith(": 62, 3", status.Text)
+            callback.Invoke(form, New Object() {New AudioEventData With {.EventType = AudioEventCode.DownloadFileComplete, .data = 3723000.0}})
+            Assert.EndsWith(": 62, 3", status.Text)
+        End Using
+    End Sub
 End Class
