@@ -36,6 +36,9 @@ Public Class frmSendDiagnosticInfo
     Private m_error As Boolean = False
 
     Private Sub frmSendDiagnosticInfo_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        ' However the form is closed (Cancel, the close box or the end of the run), the worker stops
+        ' and no longer calls into the form.
+        bClose = True
         ' Success is read back from the status label. UpdateStatus sets "Complete" before it calls
         ' Close, so this text must match what SendLogData passes.
         If (Me.lblStatus.Text.ToLower.Equals("complete")) Then
@@ -223,8 +226,10 @@ Public Class frmSendDiagnosticInfo
                     Exit For
                 End If
 
-                statusUpdate = New UpdateStatusDel(AddressOf UpdateStatus)
-                Me.Invoke(statusUpdate, 0, 0, "Compressing File " & nCurrFile.ToString & " of " & arrFiles.Count.ToString)
+                If Not bClose Then
+                    statusUpdate = New UpdateStatusDel(AddressOf UpdateStatus)
+                    Me.Invoke(statusUpdate, 0, 0, "Compressing File " & nCurrFile.ToString & " of " & arrFiles.Count.ToString)
+                End If
 
                 ' An empty name means compression failed. That file is skipped and the loop goes
                 ' on to the next one.
@@ -407,10 +412,13 @@ Public Class frmSendDiagnosticInfo
 
             End If
         Catch ex As Exception
-            ' Any other failure ends the run with the "Error" status.
+            ' Any other failure ends the run with the "Error" status, unless the form is already
+            ' closed, where it is only logged.
             Log.WriteException(ex)
-            Dim statusUpdate As UpdateStatusDel = New UpdateStatusDel(AddressOf UpdateStatus)
-            Me.Invoke(statusUpdate, 0, 1, "Error")
+            If Not bClose Then
+                Dim statusUpdate As UpdateStatusDel = New UpdateStatusDel(AddressOf UpdateStatus)
+                Me.Invoke(statusUpdate, 0, 1, "Error")
+            End If
         End Try
     End Sub
 

@@ -16,6 +16,7 @@ Public Class SendDiagnosticInfoTests
         Public ReadOnly Boxes As New List(Of String())
         Public Status As String
         Public Closed As Boolean
+        Public Worker As Thread
     End Class
 
     Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "nordedor-ui-tests-" & Guid.NewGuid().ToString("N"))
@@ -102,8 +103,11 @@ Public Class SendDiagnosticInfoTests
         End Try
     End Function
 
-    ''' <summary>Opens the form, picks the days, presses Send and waits until it is done.</summary>
-    Private Shared Function Send(firstDay As Date, lastDay As Date) As Outcome
+    ''' <summary>
+    ''' Opens the form, picks the days, presses Send (and closes the form right after it when
+    ''' closeAtOnce is set, as the close box does) and waits until the form is done.
+    ''' </summary>
+    Private Shared Function Send(firstDay As Date, lastDay As Date, Optional closeAtOnce As Boolean = False) As Outcome
         Dim result As New Outcome
         Dim ui As New Thread(
             Sub()
@@ -127,11 +131,13 @@ Public Class SendDiagnosticInfoTests
                         CType(form.Controls.Find("dtpEndDate", True)(0), DateTimePicker).Value = lastDay
                         CType(form.Controls.Find("dtpStartDate", True)(0), DateTimePicker).Value = firstDay
                         CType(form.Controls.Find("btnSend", True)(0), Button).PerformClick()
+                        If closeAtOnce Then form.Close()
                     End Sub
                 AddHandler form.FormClosed, Sub() result.Closed = True
                 watcher.Start()
                 Application.Run(form)
                 result.Status = status.Text
+                result.Worker = form.GetType().GetField("SendThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)
                 watcher.Stop()
             End Sub)
         ui.SetApartmentState(ApartmentState.STA)
@@ -206,5 +212,18 @@ Public Class SendDiagnosticInfoTests
         Assert.Equal("Complete", outcome.Status)
         Assert.Equal("Upload Successful", Assert.Single(outcome.Boxes)(0))
         Assert.Empty(Uploads())
+    End Sub
+
+    <Fact>
+    Public Sub ClosingTheFormDuringTheUploadStopsItQuietly()
+        UseLogService(False)
+        WriteLog("closed-" & Guid.NewGuid().ToString("N"))
+
+        Dim outcome As Outcome = Send(Date.Today, Date.Today, closeAtOnce:=True)
+
+        ' The upload thread ends on its own, without calling into the closed form (such a call
+        ' threw on that thread and ended the whole process).
+        Assert.True(outcome.Worker.Join(120000), "the upload did not stop")
+        Assert.Empty(outcome.Boxes)
     End Sub
 End Class
