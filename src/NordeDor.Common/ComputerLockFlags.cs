@@ -12,8 +12,8 @@ namespace NordeDor.Common
 		public const int KEYBOARD = 0x0004;
 
 		/// <summary>
-		/// Yields at most one label: SCREEN takes precedence over KEYBOARD, and MOUSE alone gives
-		/// an empty string.
+		/// Lists a label for each locked part, joined by commas: "Attn-Scrn" for SCREEN and
+		/// "Attn-Kb/Mouse" for KEYBOARD or MOUSE; CLEAR gives an empty string.
 		/// </summary>
 		public static string Message(int nFlags)
 		{
@@ -24,7 +24,7 @@ namespace NordeDor.Common
 				strMessage += "Attn-Scrn";
 				hasLabel = true;
 			}
-            else if ((nFlags & ComputerLockFlags.KEYBOARD) != 0)
+            if ((nFlags & (ComputerLockFlags.KEYBOARD | ComputerLockFlags.MOUSE)) != 0)
             {
                 if (hasLabel)
                     strMessage += ",";

@@ -17,6 +17,7 @@ Public Class MonitorDialogTests
             Control(Of CheckBox)(dlg, "cbBlankScreens").Checked = True
             dlg.btnOk_Click(Nothing, EventArgs.Empty)
             Assert.Equal(7, dlg.LockFlags)
+            Assert.Equal("Attn-Scrn,Attn-Kb/Mouse", ComputerLockFlags.Message(dlg.LockFlags))
             Assert.Equal("Eyes front", dlg.AttentionMSG)
         End Using
     End Sub
