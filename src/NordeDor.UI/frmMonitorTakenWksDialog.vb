@@ -88,8 +88,8 @@ Public Class frmMonitorTakenWksDialog
                 If result = System.Windows.Forms.DialogResult.OK Then
                     Me.DialogResult = Windows.Forms.DialogResult.OK
                 Else
-                    ' Exit Sub still runs the Finally block, so the expected count is lowered even
-                    ' though the dialog stays open.
+                    ' Exit Sub still runs the Finally block, which leaves the expected count alone
+                    ' while the dialog stays open.
                     Exit Sub
                 End If
 
@@ -134,14 +134,15 @@ Public Class frmMonitorTakenWksDialog
                 Me.DialogResult = Windows.Forms.DialogResult.Abort
             End Try
         Finally
-            'set the expected workstation count to the default whether it happened or not.
-
-            m_mcr.ExpectedWorkstationCount -= (chkLstUsers.Items.Count - chkLstUsers.CheckedItems.Count)
-            'If we have gone under 1 workstation, set value to 1 (aka our instructor)
-            If (m_mcr.ExpectedWorkstationCount < 1) Then
-                ' Unticked items are removed from the count, e.g. expected 3, five listed, one
-                ' ticked gives 3 - 4 = -1, raised to 1.
-                m_mcr.ExpectedWorkstationCount = 1
+            'once the dialog closes, set the expected workstation count to the default whether it happened or not.
+            If Not Me.DialogResult = Windows.Forms.DialogResult.None Then
+                m_mcr.ExpectedWorkstationCount -= (chkLstUsers.Items.Count - chkLstUsers.CheckedItems.Count)
+                'If we have gone under 1 workstation, set value to 1 (aka our instructor)
+                If (m_mcr.ExpectedWorkstationCount < 1) Then
+                    ' Unticked items are removed from the count, e.g. expected 3, five listed, one
+                    ' ticked gives 3 - 4 = -1, raised to 1.
+                    m_mcr.ExpectedWorkstationCount = 1
+                End If
             End If
         End Try
     End Sub
@@ -158,12 +159,14 @@ Public Class frmMonitorTakenWksDialog
     End Sub
 
     Private Sub chklstusers_itemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckEventArgs) Handles chkLstUsers.ItemCheck
-        ' ItemCheck fires before the item's state changes, so this count still reflects the
-        ' previous state.
-        If Me.chkLstUsers.CheckedItems.Count = Me.chkLstUsers.Items.Count Then
+        ' ItemCheck fires before the item's state changes, so the count is corrected by the new
+        ' state. Detached so setting chkAll here does not tick or untick every item.
+        RemoveHandler Me.chkAll.CheckedChanged, AddressOf Me.chkAll_CheckedChanged
+        If Me.chkLstUsers.CheckedItems.Count + If(e.NewValue = CheckState.Checked, 1, -1) = Me.chkLstUsers.Items.Count Then
             Me.chkAll.Checked = True
         Else
             Me.chkAll.Checked = False
         End If
+        AddHandler Me.chkAll.CheckedChanged, AddressOf Me.chkAll_CheckedChanged
     End Sub
 End Class

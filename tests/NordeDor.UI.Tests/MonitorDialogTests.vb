@@ -86,4 +86,20 @@ Public Class MonitorDialogTests
             dlg.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub TakenWks_UntickingAndRetickingOneItemKeepsTheOthersAndSelectAllInStep()
+        Using dlg As New frmMonitorTakenWksDialog()
+            Dim users = Control(Of CheckedListBox)(dlg, "chkLstUsers")
+            Dim all = Control(Of CheckBox)(dlg, "chkAll")
+            users.Items.AddRange(New Object() {"s01", "s02", "s03"})
+            all.Checked = True
+            users.SetItemChecked(1, False)
+            Assert.False(all.Checked)
+            Assert.Equal(2, users.CheckedItems.Count)
+            users.SetItemChecked(1, True)
+            Assert.True(all.Checked)
+            Assert.Equal(3, users.CheckedItems.Count)
+        End Using
+    End Sub
 End Class
