@@ -204,7 +204,8 @@ Public Class ViewClass
 
     End Function
     Public Overridable Function ModeratorPrivelages(ByVal ClassID As Guid) As Boolean
-        Return ToFlag(FindString("DCLASSID", "DCLASSUSERTYPEID", ClassID.ToString, ViewData))
+        ' Only the teacher's class role counts; a member's role, a missing class or column does not.
+        Return FindString("DCLASSID", "DCLASSUSERTYPEID", ClassID.ToString, ViewData) = CStr(UserType.TEACHER)
     End Function
     Public Overridable Function ReloadItems() As Integer
 

@@ -102,4 +102,22 @@ Public Class MonitorDialogTests
             Assert.Equal(3, users.CheckedItems.Count)
         End Using
     End Sub
+
+    Private Class OneClassView
+        Inherits ViewClass
+        Public Sub New(ByVal classId As Guid, ByVal role As Integer)
+            ViewData = New System.Data.DataSet()
+            Dim dex = ViewData.Tables.Add("DEX")
+            dex.Columns.Add("DCLASSID", GetType(String))
+            dex.Columns.Add("DCLASSUSERTYPEID", GetType(Integer))
+            dex.Rows.Add(classId.ToString(), role)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub VisionStart_OnlyTheClassTeacherHasModeratorRights()
+        Dim id = Guid.NewGuid()
+        Assert.True(New OneClassView(id, UserType.TEACHER).ModeratorPrivelages(id))
+        Assert.False(New OneClassView(id, UserType.User).ModeratorPrivelages(id))
+    End Sub
 End Class
