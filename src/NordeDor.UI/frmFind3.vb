@@ -13,8 +13,9 @@ Partial Public Class frmFind3
     ''' whenever no find dialog is open.
     ''' </summary>
     Private Shared m_Instance As frmFind3
-    Private SearchedItems As List(Of String) 'to hold previously searched items
-    Private sThisNotebook, sOpenNotebooks, sServerNotebooks, sAllNotebooks As String  'for storing select scope choices in finds combobox
+    Private SearchedItems As New List(Of String) 'to hold previously searched items
+    'for storing select scope choices in finds combobox
+    Private sThisNotebook As String = My.Resources.ThisNotebook, sOpenNotebooks As String = My.Resources.OpenNotebooks, sServerNotebooks As String = My.Resources.ServerNotebooks, sAllNotebooks As String = My.Resources.AllNotebooks
     Private g_TextModeModID, g_TextModePartID As Guid 'placeholders to use as IDs for the Full Text Text Boxes since we don't have a Boxes instance to get them from
     Private CurrentDoc As frmDocument 'Document whose pages are currently being searched
     Private SearchPageNo As Integer 'used to track what page we are on during multi page searches
@@ -37,7 +38,7 @@ Partial Public Class frmFind3
     Private bQuickFind As Boolean = False 'to allow far faster searches from the documents instead of grabbing all the images and re-rendering them
     Protected ClassList As DataSet
     Private lastHighlighted As lastHighlightedEnum
-    Dim searchRichTextBox As RichTextBox
+    Dim searchRichTextBox As New RichTextBox
     Private startingDocument As frmDocument 'Keeps track of the first document that is seen.  If we get to the same document during the search and are searching all open notebooks then we have looped through the entire search.  The find is complete.  Prevents infinite loop.
     Private startPageNo As Integer ''Keeps track of the first note page number that is seen.  If we get to the same page during the search and are only searching one notebook then we have looped through the entire search.  The find is complete.  Prevents infinite loop.
 
@@ -213,7 +214,9 @@ Partial Public Class frmFind3
             ' FindNext never yields 0.
             SearchPageNo = 1
             iCurrentControl = 0
+            iCurrentRun = 0
             iCurrentIndex = 0
+            searchLocation = CurrentSearchLocation.PowerPoint
             pbTotal.Value = 0
             pbTotal.Visible = False
             statusLabel.Text = ""
@@ -389,7 +392,8 @@ Partial Public Class frmFind3
             If iCurrentIndex < runList(iCurrentRun).Text.Length Then
                 If ContainedInObj(runList(iCurrentRun), iCurrentIndex, searchText, rtbFindOptions) Then
                     bFoundOnPage = True
-                    Navigate(CurrentDoc, pageNo, findLocation.Page)
+                    ' A hit in the private margin opens the margin, so the highlight is on screen.
+                    Navigate(CurrentDoc, pageNo, If(highlightInbox Is mdiNORDEDOR.Instance.StudentMargin, findLocation.Margin, findLocation.Page))
                     ' The highlight is given the run's position in this list, so it depends on
                     ' collecting the runs in document order.
                     highlightInbox.highlightFoundText(textboxGuid, iCurrentRun, searchText, iCurrentIndex, rtbFindOptions)
@@ -1368,7 +1372,9 @@ Partial Public Class frmFind3
                     ' The value in column 5 of the first class row chooses the term labels: 2 for
                     ' semesters, 3 for trimesters, 4 for quarters, and anything else for class
                     ' periods.
-                    If ClassList.Tables("DEX").Rows(0).Item(5) = 2 Then
+                    If ClassList.Tables("DEX") Is Nothing OrElse ClassList.Tables("DEX").Rows.Count = 0 Then
+                        ' No class rows, so the designer's term labels stay.
+                    ElseIf ClassList.Tables("DEX").Rows(0).Item(5) = 2 Then
                         lvNotebooks.Columns(4).Text = My.Resources.welleto.SemesterYear
                     ElseIf ClassList.Tables("DEX").Rows(0).Item(5) = 3 Then
                         lvNotebooks.Columns(4).Text = My.Resources.welleto.TrimesterYear

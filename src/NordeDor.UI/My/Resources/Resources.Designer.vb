@@ -51,6 +51,12 @@ Namespace My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property AllNotebooks() As String
+            Get
+                Return ResourceManager.GetString("AllNotebooks", resourceCulture)
+            End Get
+        End Property
+
         Friend ReadOnly Property AllowAll() As String
             Get
                 Return ResourceManager.GetString("AllowAll", resourceCulture)
@@ -1382,6 +1388,12 @@ Namespace My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property OpenNotebooks() As String
+            Get
+                Return ResourceManager.GetString("OpenNotebooks", resourceCulture)
+            End Get
+        End Property
+
         Friend ReadOnly Property OpenOrCloseApplicationsOnAllWks() As String
             Get
                 Return ResourceManager.GetString("OpenOrCloseApplicationsOnAllWks", resourceCulture)
@@ -1846,6 +1858,12 @@ Namespace My.Resources
         Friend ReadOnly Property SendPoll() As String
             Get
                 Return ResourceManager.GetString("SendPoll", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property ServerNotebooks() As String
+            Get
+                Return ResourceManager.GetString("ServerNotebooks", resourceCulture)
             End Get
         End Property
 
