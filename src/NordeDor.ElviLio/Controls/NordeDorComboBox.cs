@@ -90,6 +90,7 @@ namespace NordeDor.ElviLio.Controls
 			// The list width is the widest measured entry plus 30 pixels. maxwid only ever grows,
 			// so removing a long item does not narrow the list.
 			this.DropDownWidth = maxwid + 30;
+			base.OnDropDown(e);
 		}
 
     }
