@@ -667,8 +667,9 @@ namespace NordeDor.ElviLio.Controls
          */
         public void DrawPage(Page page, int pNum, bool isSessionScroll)
         {
-            // Draws the page onto this box's canvas and the text dictionaries. Any exception is
-            // logged and the page stays partly drawn.
+            // Draws the page onto this box's canvas and the text dictionaries. An object or text
+            // mode content that throws is logged and left out, and the rest of the page is still
+            // drawn. Any other exception is logged and the page stays partly drawn.
             try
             {
                 currPage = page;
@@ -688,7 +689,14 @@ namespace NordeDor.ElviLio.Controls
                        || (current.theUserType == (int)ObjectUserType.Participant && DispPart)
                        || (current.theUserType == (int)ObjectUserType.Background && DispBack))
                     {
-                        DrawObject(current);
+                        try
+                        {
+                            DrawObject(current);
+                        }
+                        catch (Exception ex)
+                        {
+                            Log.WriteException(ex);
+                        }
                     }
                 }
 
@@ -698,7 +706,14 @@ namespace NordeDor.ElviLio.Controls
                 // and text entries by ID.
                 UpdateAnimations(page);
 
-                SetTextModeContents(page.TextModeContentsMod, page.TextModeContentsModXaml, page.TextModeContentsPart, page.TextModeContentsPartXaml);
+                try
+                {
+                    SetTextModeContents(page.TextModeContentsMod, page.TextModeContentsModXaml, page.TextModeContentsPart, page.TextModeContentsPartXaml);
+                }
+                catch (Exception ex)
+                {
+                    Log.WriteException(ex);
+                }
 
                 //draw the username
                 if (b_UseName)
